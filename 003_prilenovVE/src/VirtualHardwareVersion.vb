@@ -1,0 +1,16 @@
+#Region "VirtualHardwareVersion"
+Public Enum VirtualHardwareVersion
+    ''' <summary>
+    ''' Unknown is 0, so an unassigned value of this type reads as Unknown.
+    ''' </summary>
+    Unknown
+    EsxVmVersion4 = 100
+    EsxVmVersion7 = 101
+    EsxVmVersion8 = 102
+    EsxVmVersion9 = 103
+    EsxVmVersion10 = 104
+
+    HyperVGeneration1 = 200
+    HyperVGenertaion2 = 201
+End Enum
+#End Region

@@ -1,0 +1,19 @@
+using System.Windows.Forms;
+using prileno.vCCAPI;
+using prileno.vCCDesktopFrontend.Events;
+using prileno.vCCDesktopFrontend.Localization;
+
+namespace prileno.vCCDesktopFrontend.Controls
+{
+    public class TimeFramesObject
+    {
+        public void ShowTimeFrameAdministration(System.Drawing.Icon icoWindow)
+        {
+            TimeFrames timeFrames = new TimeFrames();
+            // The icon is set before ShowDialog, which blocks the caller modally until the dialog
+            // closes.
+            timeFrames.Icon = icoWindow;
+            timeFrames.ShowDialog();
+        }
+    }
+}

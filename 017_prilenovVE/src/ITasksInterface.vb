@@ -1,0 +1,34 @@
+Imports prileno.vCCAPI
+
+''' <summary>
+''' Task Status values
+''' </summary>
+Public Enum TaskStatus
+  '0-99
+  [Unknown] = -1
+  ''' <summary>
+  ''' Queued is zero, so a default TaskStatus reads as Queued; Unknown is -1 and TaskNotFound 100.
+  ''' </summary>
+  Queued = 0
+  Running = 1
+  [Success] = 2
+  [ErrorOccurred] = 3
+  Cancelled = 4
+
+  '100-999 IDataAccess Errors
+  TaskNotFound = 100
+End Enum
+
+''' <summary>
+''' Possible Events if Task has been successfully finished
+''' </summary>
+Public Enum TaskSuccessEvent As Byte
+  [None] = 0
+  PowerStateRefresh = 1
+  RefreshVMProperties = 2
+  PowerOnAndRefreshProperties = 3
+  SendVMPropertiesAfterClone = 4
+  SendVMPropertiesAfterCreate = 5
+  StartFollowUp = 6
+  NotifyDeleted = 7
+End Enum
