@@ -5,7 +5,6 @@ using CloudAdminAPI.DataObjects;
 using CloudAdminCommon.DataObjects;
 using CloudAdminCommon.Access;
 using CloudAdminAPI.Interfaces;
-using CloudAdminAPI.Utilities;
 using CloudAdminCommon;
 using CommonHelper.Helper;
 using CloudAdminPSModule.PSDataObjects;

@@ -2,7 +2,6 @@ using CloudAdminPSModule.PSDataObjects;
 using CloudAdminCommon.DataObjects;
 using CloudAdminAPI.Interfaces;
 using CloudAdminAPI.DataObjects;
-using CloudAdminAPI.Security;
 
 
 namespace CloudAdminPSModule.Helper

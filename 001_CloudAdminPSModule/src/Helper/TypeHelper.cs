@@ -2,7 +2,7 @@ using System;
 
 using CloudAdminAPI;
 using CloudAdminAPI.Interfaces;
-using CloudAdminAPI.BaseIds;
+using static CloudAdminAPI.BaseIds;
 
 namespace CloudAdminPSModule.Helper
 {

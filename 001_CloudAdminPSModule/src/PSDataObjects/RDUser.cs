@@ -1,11 +1,8 @@
 using System;
 using System.Management.Automation;
 using CloudAdminAPI;
-using CloudAdminAPI.Database;
 using CloudAdminAPI.DataObjects;
 using CloudAdminAPI.Interfaces;
-using CloudAdminAPI.Utilities;
-using CommonHelper.Database;
 using CommonHelper.Helper;
 using CloudAdminCommon;
 using CloudAdminCommon.Access;

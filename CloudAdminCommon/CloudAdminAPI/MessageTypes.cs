@@ -1,0 +1,11 @@
+namespace CloudAdminAPI.Access
+{
+    /// <summary>
+    /// Kinds of message.
+    /// </summary>
+    public enum MessageTypes
+    {
+        Information,
+        Error
+    }
+}
