@@ -30,5 +30,8 @@ namespace prileno.vCCCommonLib.Configuration
         WindowsSID = 1,
         Password = 2,
         Standard = 3,
+
+        // names the other parts use
+        LocalPassword = Password
     }
 }

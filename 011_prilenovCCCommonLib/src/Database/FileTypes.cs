@@ -40,5 +40,8 @@ namespace prileno.vCCCommonLib.Database
         vPDSetupProgramCs = 52,
 
         DownloadLinksZip = 60,
+
+        // names the other parts use
+        ConnectionIcon = 70
     }
 }

@@ -9,6 +9,13 @@ namespace prileno.vCCCommonLib.Dialogs
         UserOnly = 0,
         GroupOnly = 1,
         UserAndGroups = 2,
-        Computers = 3
+        Computers = 3,
+
+        // names the other parts use
+        User = UserOnly,
+        Users = UserOnly,
+        RD = UserOnly,
+        Group = GroupOnly,
+        SearchMultipleObjects = UserAndGroups
     }
 }

@@ -21,6 +21,12 @@ namespace prileno.vCCCommonLib.Dialogs
         /// <summary>
         /// Fehlervorganghinweis
         /// </summary>
-        Error
+        Error,
+
+        // names the other parts use
+        Info = Information,
+        Normal = Information,
+        Ok = Successful,
+        Success = Successful
     }
 }

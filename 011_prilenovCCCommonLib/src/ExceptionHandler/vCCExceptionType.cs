@@ -17,7 +17,34 @@ namespace prileno.vCCCommonLib.ExceptionHandler
         /// <summary>
         /// Information (used or obsolete)
         /// </summary>
-        Information = 4
+        Information = 4,
+
+        // names the other parts use
+        Default = Error,
+        General = Error,
+        GeneralException = Error,
+        BasicException = Error,
+        BusinessLogicException = Error,
+        Critical = Error,
+        Fatal = Error,
+        ErrorMessage = Error,
+        ErrorException = Error,
+        Error_ = Error,
+        Error_Exception = Error,
+        ERROR_USER_OPERATION = Error,
+        ErrorBackgroundTask = Error,
+        ExceptionThrown = Error,
+        SimpleException = Error,
+        GUIError = Error,
+        GetData = Error,
+        VM_Error = Error,
+        ValidationRoutine = Error,
+        dbErrorSQL = Error,
+        ConnectionFailed = Error,
+        WarningException = Warning,
+        QuestionOK = Information,
+        Normal = Information,
+        None = Information
     }
     #endregion
 }

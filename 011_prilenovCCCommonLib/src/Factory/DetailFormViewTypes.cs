@@ -7,5 +7,11 @@ namespace prileno.vCCCommonLib.Factory
     {
         TabView = 0,
         DocumentView = 1,
+
+        // names the other parts use
+        TabControl = TabView,
+        RemoteDesktop = DocumentView,
+        ShowChilds = 2,
+        Report = 3
     }
 }

@@ -2,8 +2,6 @@ using System;
 using System.Resources;
 using System.Windows.Forms;
 using prileno.vCCAPI.Modules;
-using CommonLib.Preferences;
-using prileno.vCCCommonLib.CommonInterface;
 
 namespace prileno.vCCCommonLib.Factory
 {

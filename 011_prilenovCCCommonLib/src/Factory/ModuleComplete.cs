@@ -1,6 +1,5 @@
 using System;
 
-using prileno.vCCCommonLib.LicenseManagement;
 
 namespace prileno.vCCCommonLib.Factory
 {

@@ -107,7 +107,23 @@ namespace prileno.vCCCommonLib.Factory
         ReportingRefreshDelay = 6000,
 
         /// <summary>Policy (bool-list of all cached modules)</summary>
-        vPD_ActiveView = 7000
+        vPD_ActiveView = 7000,
+
+        // names the other parts use
+        HideHints = ShowHintsDialog,
+        LOGIN_START = UserLoginData,
+        EssxShowOnlyVMs = vVMESXFarmFolderPageShowOnlyVMs,
+        HyperV_Show_Only_VMs = vMSHFarmFolderPageShowOnlyVMs,
+        vCenterShowOnlyVMs = 1304,
+        VMwareTasksFlexGridLayout = 1305,
+        VMwareEventsFlexGridLayout = 1306,
+        VMwareAlarmsFlexGridLayout = 1307,
+        VMwareVMWareVCestructureOptions = 1308,
+        VMwareVMWareVIestructureOptions = 1309,
+        VMwareXenServerestructureOptions = 1314,
+        VEMsVpcShow = 1330,
+        VEMsVsShow = 1331,
+        VEXenShow = 1332
 
     }
 }

@@ -461,6 +461,10 @@ namespace prileno.vCCCommonLib.Helper
 
 		VOSDEPLOY_DIALOG_CREATE_SYS_PREP_CONFIG = 12,
 		VOSDEPLOY_DIALOG_IMAGE_DETAILS = 13,
-		#endregion
+		#endregion,
+
+		// names the other parts use
+		RemoteDesktopConnections_FindConnection = VRD_FIND,
+		HelpSearchTopic = VCC_DIALOG_FIND
 	}
 }

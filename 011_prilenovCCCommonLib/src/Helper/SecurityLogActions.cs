@@ -7,6 +7,9 @@ namespace prileno.vCCCommonLib.Helper
 		/// Values start at 1, so a zero value matches no action.
 		/// </summary>
 		Logon = 1,
-		Logout = 2
+		Logout = 2,
+
+		// names the other parts use
+		StartDesktop = 3
 	}
 }

@@ -904,7 +904,7 @@ public class TreeNodeHelper : ITreeNodeHelper
     /// readable data items. A locked parent passes its lock to data item children unless the parent
     /// type has LockWithoutChilds.
     /// </summary>
-    public void CreateChildTreeNodeItemsForDataItem(NodeObjectType type, TreeNodeItem parentItem, bool disableSecurity, bool withoutLockInfo)
+    public void CreateChildTreeNodeItemsForDataItem(NodeObjectType type, TreeNodeItem parentItem, bool disableSecurity = false, bool withoutLockInfo = false)
     {
         NodeObjectType parentType = m_NodeObjectTypes.GetItem(parentItem.ObjectType);
         foreach (ChildNodeObjectType childNode in type.AllChilds)
@@ -963,7 +963,7 @@ public class TreeNodeHelper : ITreeNodeHelper
     /// returns that same item. An extended image key with no mapping falls back to the type's
     /// image.
     /// </summary>
-    public TreeNodeItem CreateTreeNodeItemDataItem(NodeObjectType type, TreeNodeItem item, bool disableSecurity, bool withoutLockInfo)
+    public TreeNodeItem CreateTreeNodeItemDataItem(NodeObjectType type, TreeNodeItem item, bool disableSecurity = false, bool withoutLockInfo = false)
     {
         bool connectChilds = true;
 

@@ -15,6 +15,7 @@ using prileno.vCCAPI.Resources;
 using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.ModuleAccess;
+using Modules = prileno.vCCAPI.Modules;
 
 #endregion
 

@@ -20,6 +20,11 @@ namespace prileno.vCCCommonLib.Security
 			ObjectType = objectType;
 			ExternalId = string.Empty;
 		}
+		public SecurityDataItem(int id, string externalId)
+		{
+			Id = id;
+			ExternalId = externalId;
+		}
 		public SecurityDataItem(int id, vCCAPI.ObjectTypes objectType, string externalId)
 		{
 			Id = id;
@@ -51,7 +56,7 @@ namespace prileno.vCCCommonLib.Security
 		}
 		public override int GetHashCode()
 		{
-			return base.GetHashCode();
+			return Id;
 		}
 
 	}

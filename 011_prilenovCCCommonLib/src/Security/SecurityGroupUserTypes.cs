@@ -9,5 +9,12 @@ namespace prileno.vCCCommonLib.Security
 		LocalAccount = 1,
 		/// <summary>Text for an internal useraccount user</summary>
 		InternalUsername= 2,
+
+		// names the other parts use
+		DomainUser = ActiveDirectory,
+		Active = ActiveDirectory,
+		LocalUser = LocalAccount,
+		Username = InternalUsername,
+		Native = InternalUsername
 	}
 }

@@ -9,5 +9,9 @@ namespace prileno.vCCCommonLib.User
 		DomainIntegrated = 0,
 		DomainUsernamePassword = 1,
 		StandaloneUsernamePassword = 2,
+
+		// names the other parts use
+		NT = DomainIntegrated,
+		Native = StandaloneUsernamePassword
 	}
 }

@@ -15,7 +15,15 @@ namespace prileno.vCCCommonLib.Factory.Preferences
         /// <summary>
         /// Schlüssel für benutzer- und computerbezogene Einstellungen
         /// </summary>
-        User = 1
+        User = 1,
+
+        // names the other parts use
+        General = Global,
+        CommonPreferences = Global,
+        ClientConnections = Global,
+        Icons = Global,
+        UserSpecificPreferences = User,
+        TreeView = User
     }
 
     /// <summary>
@@ -190,6 +198,42 @@ namespace prileno.vCCCommonLib.Factory.Preferences
         /// This is the highest value and the last member; new keys go after it with the next free
         /// number.
         /// </summary>
-        FactoryFoundation = 62
+        FactoryFoundation = 62,
+
+        // names the other parts use
+        LICENSE_KEY = CoreLicense,
+        LOGGING = CoreActivateSecurityLog,
+        SecurityGeneral_EnableSecurityLog = CoreActivateSecurityLog,
+        SecurityLogAutomaticRemove = CoreDeleteSecurityLogEntries,
+        SecurityLogRemoveLogsOlderThan = CoreDeleteSecurityLogDays,
+        ErrorLogAutomaticRemove = CoreDeleteErrorLogEntries,
+        ErrorLogRemoveLogsOlderThan = CoreDeleteErrorLogDays,
+        ChangeLogAutomaticRemove = CoreDeleteChangeLogEntries,
+        ChangeLogRemoveLogsOlderThan = CoreDeleteChangeLogDays,
+        AllowLocalAccounts = CoreAllowLocalAccounts,
+        UseAuthorization = vRD_ActivateAuthentication,
+        UseActiveDirectoryGroups = vRD_ActivateAuthentication,
+        AllowParsePublicPwd = vRD_AllowParsePublicPwd,
+        vRDSaveUserInformationInHistoryList = vRD_LogConsoleUserInConnectionHistory,
+        vRDIconListXml = vRD_Icons,
+        ConnHistorySize_MaxAge = vRD_ConnectionHistoryDeleteDays,
+        ConnHistorySize_MaxCount = vRD_ConnectionHistoryDeleteEntries,
+        WakeOnLanMode = vRD_WOL_Method,
+        WakeOnLanPortNumber = vRD_WOL_Port,
+        ClientWindowSizes = vRD_WindowSizes,
+        vRD_QuickConnect = vRD_QuickConnectList,
+        DesktopClient_NonTrustedDomains = NonTrustedDomains,
+        General_ConnState = ConnectionStates,
+        ConnectionsLastState = ConnectionStates,
+        vRD_TabStates_XML = ConnectionStates,
+        Config = UPConfig,
+        UpgradeDbPassword = UpgradePassword,
+        DesktopLayoutDefinition = DockingLayout,
+        Layout_DockControls = DockingLayout,
+        NavigationPaneLayoutDefinition = NavigationPane,
+        GeneralUi_ToolstripLayout = DotNetBarManager,
+        GeneralUi_ShowOverviewGroup = 63,
+        USERMANTYPE = 64,
+        vRDConvertLegacyData = 65
     }
 }

@@ -147,6 +147,19 @@ namespace prileno.vCCCommonLib.Factory.Security
         /// <summary>vRD Rolle für Import/Export von Daten</summary>
         vRDExportAndImport = 814,
         /// <summary>vRD Rolle für automatisch wiederherstellen der Verbindungen nach letztem Stand</summary>
-        vRDConnectAll = 815
+        vRDConnectAll = 815,
+
+        // names the other parts use
+        VMWareOperator = vVEVMOperator,
+        VMWareAdministrator = vVEVMAdministrator,
+        vVEEditGlobalSessionAccountVMware = vVEVMSaveAccount,
+        XenServerOperator = vVECXSCommands,
+        XenServerAdministrator = vVECXSDeleteCommand,
+        vVEEditGlobalSessionAccountXen = vVECXSSaveAccount,
+        HyperVOperator = vVEMSHCommands,
+        HyperVAdministrator = vVEMSHDeleteCommand,
+        vVEEditGlobalSessionAccountMSH = vVEMSHSaveAccount,
+        VirtualEnvironmentDesktop = 631,
+        VirtualEnvironmentAdmin = 632
 	}
 }
