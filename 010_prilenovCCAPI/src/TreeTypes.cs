@@ -20,8 +20,9 @@ namespace prileno.vCCAPI
     /// </summary>
     public enum MenuDisplayType
     {
-        Normal = 0,
+        Nothing = 0,
         Lock,
+        Unlock,
     }
 
     /// <summary>
