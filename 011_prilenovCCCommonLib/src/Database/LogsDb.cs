@@ -7,7 +7,7 @@ using prileno.vCCCommonLib.Helper;
 namespace prileno.vCCCommonLib.Database
 {
     /// <summary>
-    /// The log tables: security log entries and the removal of old entries.
+    /// The log table: change, error and security entries, and the removal of old entries.
     /// </summary>
     public static class LogsDb
     {
@@ -37,6 +37,32 @@ namespace prileno.vCCCommonLib.Database
             finally
             {
                 provider.CloseConnection();
+            }
+        }
+
+        /// <summary>
+        /// Adds an error to the error log of the database; an error that can't be written there
+        /// raises no other.
+        /// </summary>
+        public static void InsertErrorLog(string source, string message, string detail)
+        {
+            if (GetXmlConfiguration.FileMode || GetXmlConfiguration.OfflineMode)
+            {
+                return;
+            }
+            try
+            {
+                DataItemsDb.Execute("vConsoleInsertErrorLog", p =>
+                {
+                    p.AddParameter("@Username", DbType.String, 150, ConfigDb.CurrentUserName);
+                    p.AddParameter("@Machine", DbType.String, 100, Environment.MachineName);
+                    p.AddParameter("@Source", DbType.String, 100, source);
+                    p.AddParameter("@Message", DbType.String, 4000, message ?? string.Empty);
+                    p.AddParameter("@Details", DbType.String, 4000, detail ?? string.Empty);
+                });
+            }
+            catch (Exception)
+            {
             }
         }
 

@@ -109,6 +109,7 @@ namespace prileno.vCCCommonLib.Security
 				oDbProvider.AddParameter("@Type", DbType.Int32, 4, user.UserType);
 
 				oDbProvider.ExecuteNonQuery();
+				user.Id = System.Convert.ToInt32(oDbProvider.GetOutputParameter("@UserId"));
 			}
 			finally
 			{
