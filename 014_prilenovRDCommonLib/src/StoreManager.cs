@@ -8,7 +8,6 @@ using prileno.vRDCommonLib.Interfaces;
 using prileno.vCCCommonLib.Security;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.ModuleAccess;
-using prileno.vRDCommonLib.Crypt;
 using System.Reflection;
 using prileno.vCCCommonLib;
 using System.Windows.Forms;
@@ -17,6 +16,7 @@ using prileno.vRDCommonLib.Providers;
 using prileno.vCCAPI;
 using prileno.vSIT2;
 using prileno.vCCCommonLib.Factory.Preferences;
+using Factory = prileno.vCCCommonLib.Factory;
 
 namespace prileno.vRDCommonLib
 {

@@ -3,16 +3,10 @@ using System.Collections.Generic;
 using System.Reflection;
 using System.Data;
 using prileno.vCCCommonLib.Configuration;
-using prileno.vRDCommonLib.Helpers;
 using prileno.vRDCommonLib.Interfaces;
-using prileno.vCCCommonLib.Logging;
-using prileno.vCCCommonLib.Debugging;
 using prileno.vCCCommonLib.Security;
-using prileno.vRDCommonLib.Model;
 using System.Windows.Forms;
 using prileno.vCCCommonLib;
-using prileno.DataCacheLib;
-using prileno.vSITCommonLib;
 
 namespace prileno.vRDCommonLib.Params
 {

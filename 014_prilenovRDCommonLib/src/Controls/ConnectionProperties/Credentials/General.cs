@@ -6,12 +6,12 @@ using prileno.vCCAPI;
 using prileno.vCCCommonLib;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.Helper;
-using prileno.vCCCommonLib.Logon;
 using prileno.vCCCommonLib.ModuleAccess;
 using prileno.vCCCommonLib.Security;
 using prileno.vRDCommonLib.Helper;
 using prileno.vRDCommonLib.Params;
 using prileno.vRDCommonLib.Properties;
+using Configuration = prileno.vCCCommonLib.Configuration;
 
 namespace prileno.vRDCommonLib.Controls.ConnectionProperties.Credentials
 {

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
-using prileno.vRDCommonLib.Factory;
 using System.Text.RegularExpressions;
 
 namespace prileno.vRDCommonLib.Controls.ConnectionProperties.General

@@ -8,7 +8,6 @@ using prileno.vRDCommonLib.Helper;
 using prileno.vRDCommonLib.Params;
 using DotNetBarTreeNodeHelper = prileno.vCCCommonLib.Helper.DotNetBarTreeNodeHelper;
 using prileno.vCCCommonLib.Factory;
-using prileno.vCCCommonLib.Extern;
 
 namespace prileno.vRDCommonLib.Controls.ConnectionProperties.VNC
 {

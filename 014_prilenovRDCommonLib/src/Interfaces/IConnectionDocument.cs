@@ -1,0 +1,13 @@
+using prileno.vRDCommonLib.Params;
+
+namespace prileno.vRDCommonLib.Interfaces
+{
+    /// <summary>
+    /// A window that shows one open connection.
+    /// </summary>
+    public interface IConnectionDocument
+    {
+        ConnectionParams ConnectionParams { get; }
+        void SelectDocument();
+    }
+}
