@@ -1,0 +1,173 @@
+-- Tables of the vRD store (MariaDB). InstallDb runs this file batch by batch; a line holding only
+-- GO ends a batch. Every item (connection, credentials, folder, external application) has its id
+-- and its place in the tree in vRDIndexTable; the root folders 0 (connections), -1 (credentials)
+-- and -2 (external applications) stand in vRDFolder alone and are their own parents.
+
+-- Type: Connection, Credential, CredentialPrivate, ExternalApp, Folder, CredFolder, AppFolder.
+CREATE TABLE IF NOT EXISTS vRDIndexTable (
+    Id INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+    ParentItemId INT NOT NULL,
+    Type VARCHAR(20) NOT NULL,
+    KEY (ParentItemId)
+)
+GO
+
+-- The order of a moved item (an item not moved has its id as order); the sorting of a folder, each
+-- user his own.
+CREATE TABLE IF NOT EXISTS vRDIndexTableOrder (
+    Id INT NOT NULL PRIMARY KEY,
+    OrderNum INT NOT NULL
+)
+GO
+
+CREATE TABLE IF NOT EXISTS vRDIndexTableSort (
+    Id INT NOT NULL,
+    UserName VARCHAR(255) NOT NULL,
+    SortAlpha BOOLEAN NOT NULL,
+    PRIMARY KEY (Id, UserName)
+)
+GO
+
+-- The default connection of a user has the id -1 and IsDefault set.
+CREATE TABLE IF NOT EXISTS vRDConnection (
+    Id INT NOT NULL,
+    OwnerName VARCHAR(255) NOT NULL DEFAULT '',
+    IsDefault BOOLEAN NOT NULL DEFAULT FALSE,
+    Private BOOLEAN NOT NULL DEFAULT FALSE,
+    LastUpdate DATETIME NOT NULL DEFAULT CURRENT_TIMESTAMP,
+    LastUpdateBy VARCHAR(100) NOT NULL DEFAULT '',
+    ConnectionName VARCHAR(255) NOT NULL DEFAULT '', ServerName VARCHAR(255) NOT NULL DEFAULT '',
+    ExternalIdent VARCHAR(100) NOT NULL DEFAULT '', MACAddress VARCHAR(255) NOT NULL DEFAULT '',
+    MgmtBoardUrl VARCHAR(255) NOT NULL DEFAULT '', Description LONGTEXT NOT NULL DEFAULT '',
+    ConnectionPlace INT NOT NULL DEFAULT 0, AutoSize BOOLEAN NOT NULL DEFAULT FALSE,
+    ResolutionX INT NOT NULL DEFAULT 0, ResolutionY INT NOT NULL DEFAULT 0, DefaultProtocol INT NOT NULL DEFAULT 0,
+    IconId VARCHAR(50) NOT NULL DEFAULT '', PreExtAppId INT NOT NULL DEFAULT 0, PostExtAppId INT NOT NULL DEFAULT 0,
+    Monitor INT NOT NULL DEFAULT 0, TabColorStyle INT NOT NULL DEFAULT 0, TabColor VARCHAR(20) NOT NULL DEFAULT '',
+    DefaultCredId INT NOT NULL DEFAULT 0,
+    Port VARCHAR(10) NOT NULL DEFAULT '', Console BOOLEAN NOT NULL DEFAULT FALSE, Compression BOOLEAN NOT NULL DEFAULT FALSE,
+    UseMultimon BOOLEAN NOT NULL DEFAULT FALSE, DisableCredSspSupport BOOLEAN NOT NULL DEFAULT FALSE,
+    DisplayConnBar BOOLEAN NOT NULL DEFAULT FALSE, ClipBoard BOOLEAN NOT NULL DEFAULT FALSE, Printer BOOLEAN NOT NULL DEFAULT FALSE,
+    Serial BOOLEAN NOT NULL DEFAULT FALSE, LocalDrives BOOLEAN NOT NULL DEFAULT FALSE, PlugAndPlayDevices BOOLEAN NOT NULL DEFAULT FALSE,
+    SmartCard BOOLEAN NOT NULL DEFAULT FALSE, DesktopBackground BOOLEAN NOT NULL DEFAULT FALSE, WindowDrag BOOLEAN NOT NULL DEFAULT FALSE,
+    Themes BOOLEAN NOT NULL DEFAULT FALSE, BitmapCaching BOOLEAN NOT NULL DEFAULT FALSE, ReconnectIfDropped BOOLEAN NOT NULL DEFAULT FALSE,
+    DirectX BOOLEAN NOT NULL DEFAULT FALSE, DesktopComposition BOOLEAN NOT NULL DEFAULT FALSE, SmartSizing BOOLEAN NOT NULL DEFAULT FALSE,
+    FontSmoothing BOOLEAN NOT NULL DEFAULT FALSE, RemoteAudio INT NOT NULL DEFAULT 0, RemoteAudioRecording INT NOT NULL DEFAULT 0,
+    KeyboardMode INT NOT NULL DEFAULT 0, RDPColorDepth INT NOT NULL DEFAULT 0,
+    TSGUsageMethod INT NOT NULL DEFAULT 0, TSGServerName VARCHAR(255) NOT NULL DEFAULT '', TSGBypass BOOLEAN NOT NULL DEFAULT FALSE,
+    TSGCredId INT NOT NULL DEFAULT 0, TSGCredMode INT NOT NULL DEFAULT 0, AuthenticationLevel INT NOT NULL DEFAULT 0,
+    UseStartProgram BOOLEAN NOT NULL DEFAULT FALSE, StartProgram VARCHAR(255) NOT NULL DEFAULT '', WorkDir VARCHAR(255) NOT NULL DEFAULT '',
+    ICAPort VARCHAR(10) NOT NULL DEFAULT '', ICAEncryption INT NOT NULL DEFAULT 0, ICALocalDrives BOOLEAN NOT NULL DEFAULT FALSE,
+    ICAPrinter BOOLEAN NOT NULL DEFAULT FALSE, ICALPTPort BOOLEAN NOT NULL DEFAULT FALSE, ICACOMPort BOOLEAN NOT NULL DEFAULT FALSE,
+    ICASmartSizing BOOLEAN NOT NULL DEFAULT FALSE, ICACompression BOOLEAN NOT NULL DEFAULT FALSE, ICABitmapCaching BOOLEAN NOT NULL DEFAULT FALSE,
+    ICAQueue BOOLEAN NOT NULL DEFAULT FALSE, ICASessionReliability BOOLEAN NOT NULL DEFAULT FALSE, ICARemoteAudio INT NOT NULL DEFAULT 0,
+    ICAColorDepth INT NOT NULL DEFAULT 0,
+    VNCPort VARCHAR(10) NOT NULL DEFAULT '', VNCAuthentication INT NOT NULL DEFAULT 0, VNCEncoding INT NOT NULL DEFAULT 0,
+    VNCCopyRect BOOLEAN NOT NULL DEFAULT FALSE, VNCSharedConnection BOOLEAN NOT NULL DEFAULT FALSE, VNCViewOnly BOOLEAN NOT NULL DEFAULT FALSE,
+    VNCCursor INT NOT NULL DEFAULT 0, VNCCursorShape INT NOT NULL DEFAULT 0, VNCAutoSizeMode INT NOT NULL DEFAULT 0,
+    VNCCustomCompression BOOLEAN NOT NULL DEFAULT FALSE, VNCCustomCompressionValue INT NOT NULL DEFAULT 0,
+    VNCJPEGCompression BOOLEAN NOT NULL DEFAULT FALSE, VNCJPEGCompressionValue INT NOT NULL DEFAULT 0,
+    VNCEnable8BitColor BOOLEAN NOT NULL DEFAULT FALSE, VNCEmulate3Button BOOLEAN NOT NULL DEFAULT FALSE,
+    VNCSwapButtons BOOLEAN NOT NULL DEFAULT FALSE, VNCClipboard BOOLEAN NOT NULL DEFAULT FALSE, VNCProxyType INT NOT NULL DEFAULT 0,
+    VNCProxyIP VARCHAR(100) NOT NULL DEFAULT '', VNCProxyPort INT NOT NULL DEFAULT 0, VNCProxyCredId INT NOT NULL DEFAULT 0,
+    VNCDSMKeyStorage INT NOT NULL DEFAULT 0, VNCDSMKeyPath VARCHAR(50) NOT NULL DEFAULT '', VNCDSMKeyHex VARCHAR(50) NOT NULL DEFAULT '',
+    SSHPuTTYSession VARCHAR(255) NOT NULL DEFAULT '', SSHPort VARCHAR(10) NOT NULL DEFAULT '', SSHCompression BOOLEAN NOT NULL DEFAULT FALSE,
+    TelnetPuTTYSession VARCHAR(255) NOT NULL DEFAULT '', TelnetPort VARCHAR(10) NOT NULL DEFAULT '',
+    ExtAppId INT NOT NULL DEFAULT 0, ExtAppPort INT NOT NULL DEFAULT 0,
+    PRIMARY KEY (Id, OwnerName)
+)
+GO
+
+-- Password: shared credentials encrypted, private ones as their owner's client encrypted them.
+CREATE TABLE IF NOT EXISTS vRDCredential (
+    Id INT NOT NULL PRIMARY KEY,
+    LastUpdate DATETIME NOT NULL DEFAULT CURRENT_TIMESTAMP,
+    LastUpdateBy VARCHAR(100) NOT NULL DEFAULT '',
+    Name VARCHAR(255) NOT NULL DEFAULT '',
+    Description LONGTEXT NOT NULL DEFAULT '',
+    UserName VARCHAR(255) NOT NULL DEFAULT '',
+    Domain VARCHAR(255) NOT NULL DEFAULT '',
+    PasswordPrompt BOOLEAN NOT NULL DEFAULT FALSE,
+    UseLocalComputer BOOLEAN NOT NULL DEFAULT FALSE,
+    Password LONGTEXT NOT NULL DEFAULT '',
+    Private BOOLEAN NOT NULL DEFAULT FALSE,
+    OwnerName VARCHAR(255) NOT NULL DEFAULT ''
+)
+GO
+
+-- FolderType: 0 connections, 1 credentials, 2 external applications.
+CREATE TABLE IF NOT EXISTS vRDFolder (
+    Id INT NOT NULL PRIMARY KEY,
+    LastUpdate DATETIME NOT NULL DEFAULT CURRENT_TIMESTAMP,
+    LastUpdateBy VARCHAR(100) NOT NULL DEFAULT '',
+    Name VARCHAR(255) NOT NULL DEFAULT '',
+    Description LONGTEXT NOT NULL DEFAULT '',
+    DefaultCredId INT NOT NULL DEFAULT 0,
+    FolderType INT NOT NULL DEFAULT 0,
+    ImageId VARCHAR(40) NOT NULL DEFAULT '0',
+    TabColorStyle INT NOT NULL DEFAULT 0,
+    TabColor VARCHAR(20) NOT NULL DEFAULT '',
+    SynchType INT NOT NULL DEFAULT 0,
+    SynchMethod INT NOT NULL DEFAULT 0,
+    SynchCredId INT NOT NULL DEFAULT 0,
+    SynchField VARCHAR(100) NOT NULL DEFAULT '',
+    SynchSource VARCHAR(500) NOT NULL DEFAULT '',
+    SynchExclude LONGTEXT NOT NULL DEFAULT '',
+    SynchDeleteOption INT NOT NULL DEFAULT 0,
+    SynchStructure BOOLEAN NOT NULL DEFAULT FALSE,
+    ExternalIdent VARCHAR(100) NOT NULL DEFAULT ''
+)
+GO
+
+-- The credentials a connection or folder uses (CredUsage: CredentialsUsage); a user's own row
+-- (private credentials, the default connection) stands before the shared one (UserName '').
+CREATE TABLE IF NOT EXISTS vRDCredPlace (
+    HostId INT NOT NULL,
+    UserName VARCHAR(255) NOT NULL DEFAULT '',
+    CredUsage INT NOT NULL,
+    CredId INT NOT NULL,
+    PRIMARY KEY (HostId, UserName)
+)
+GO
+
+CREATE TABLE IF NOT EXISTS vRDExternalApplication (
+    Id INT NOT NULL PRIMARY KEY,
+    DisplayName VARCHAR(255) NOT NULL DEFAULT '',
+    FileName VARCHAR(500) NOT NULL DEFAULT '',
+    Arguments VARCHAR(255) NOT NULL DEFAULT '',
+    ImageId VARCHAR(40) NOT NULL DEFAULT '0',
+    WaitForExit BOOLEAN NOT NULL DEFAULT FALSE,
+    TryToIntegrate BOOLEAN NOT NULL DEFAULT FALSE,
+    UseShellExecute BOOLEAN NOT NULL DEFAULT FALSE,
+    MinimumWaitIntegrate INT NOT NULL DEFAULT 0,
+    MaximumWaitIntegrate INT NOT NULL DEFAULT 0,
+    MaximumWaitExit INT NOT NULL DEFAULT 0,
+    WorkDir VARCHAR(255) NOT NULL DEFAULT ''
+)
+GO
+
+-- Id: the connection; Protocol: ConnectionProtocol.
+CREATE TABLE IF NOT EXISTS vRDHistory (
+    HistoryId INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+    Id INT NOT NULL,
+    ConnectionName VARCHAR(255) NOT NULL DEFAULT '',
+    ServerName VARCHAR(255) NOT NULL DEFAULT '',
+    UserName VARCHAR(255) NOT NULL DEFAULT '',
+    Protocol INT NOT NULL DEFAULT 0,
+    ClientName VARCHAR(255) NOT NULL DEFAULT '',
+    ConsoleUser VARCHAR(255) NOT NULL DEFAULT '',
+    Disconnect BOOLEAN NOT NULL DEFAULT FALSE,
+    ConnectionDate DATETIME NOT NULL,
+    KEY (ConnectionDate)
+)
+GO
+
+-- The log book of a server (ServerId: the connection).
+CREATE TABLE IF NOT EXISTS vRDLogbook (
+    LogId INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+    ServerId INT NOT NULL,
+    Username VARCHAR(100) NOT NULL DEFAULT '',
+    Details VARCHAR(500) NOT NULL DEFAULT '',
+    LogDateTime DATETIME NOT NULL,
+    KEY (ServerId)
+)
+GO
