@@ -132,7 +132,7 @@ namespace prileno.vCCCommonLib.Configuration
         LoginX = 83,
         LoginY = 84,
         OfflineModeLocked = 85,
-        ToolStripStringTableSize = 86,
+        ToolStripStringTableSize = IconSize,
         currentSettingsFileName = 87,
         guiLanguage = 88,
         offlineFileMode = 89,

@@ -3,6 +3,7 @@ using System.Diagnostics;
 using System.Windows.Forms;
 using prileno.CommonLib.ExceptionHandler;
 using prileno.vCCAPI.Helper;
+using prileno.vCCCommonLib.Database;
 
 namespace prileno.vCCCommonLib.ExceptionHandler
 {
@@ -94,6 +95,7 @@ namespace prileno.vCCCommonLib.ExceptionHandler
             {
                 TraceLogAccessor.TraceLog.LogTrace(text);
             }
+            LogsDb.InsertErrorLog(exceptionSource.ToString(), messageString, exception == null ? detail : detail + Environment.NewLine + exception);
             if (showMsgBox)
             {
                 string shown = string.IsNullOrEmpty(detail) ? messageString : messageString + Environment.NewLine + Environment.NewLine + detail;

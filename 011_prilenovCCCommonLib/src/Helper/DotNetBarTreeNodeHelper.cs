@@ -42,13 +42,17 @@ namespace prileno.vCCCommonLib.Helper
         }
 
         /// <summary>
-        /// Selects the node of the data item; clearSelection empties the selection when the item
-        /// is not in the tree.
+        /// Selects the node of the data item; when the item is not in the tree, selectFirst
+        /// selects the first node (the pages' "none" entry), else the selection stays.
         /// </summary>
-        public static void SelectItemInComboTree(int itemId, ComboTree comboTree, bool clearSelection)
+        public static void SelectItemInComboTree(int itemId, ComboTree comboTree, bool selectFirst)
         {
             Node node = FindNode(comboTree.Nodes, itemId);
-            if (node != null || clearSelection)
+            if (node == null && selectFirst && comboTree.Nodes.Count > 0)
+            {
+                node = comboTree.Nodes[0];
+            }
+            if (node != null)
             {
                 comboTree.SelectedNode = node;
             }

@@ -57,6 +57,7 @@ namespace prileno.vRDCommonLib.Controls.FolderProperties
                 tableLayoutPanel1.RowStyles[9].Height = 0;
             }
 
+            comboBoxTabColorStyle.SelectedIndexChanged += comboBoxTabColorStyle_SelectedIndexChanged;
             colorPickerButtonTabStyle.SelectedColorChanged += colorPickerButtonTabStyle_SelectedColorChanged;
             colorPickerButtonTabStyle.LocalizeString += colorPickerButtonTabStyle_LocalizeString;
             comboTreeDefaultCreds.SelectionChanging += comboTree_SelectionChanging;
