@@ -1,0 +1,2 @@
+-- vVE module (MariaDB), Content_DB2011: the module needs no rows of its own; the file stands because
+-- vVEModuleConstructor.InstallModule runs it.

@@ -1,0 +1,3 @@
+-- vVE module (MariaDB), StoredProc_DB2013: nothing to change. A MariaDB database is always installed new,
+-- and Schema_DB2008R2SP1.sql and StoredProc_DB2008R2SP1.sql hold the current tables and procedures;
+-- the file stands because vVEModuleConstructor.InstallModule runs it.
