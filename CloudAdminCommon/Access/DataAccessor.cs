@@ -42,6 +42,46 @@ namespace CloudAdminCommon.Access
         #region Environment
 
         /// <summary>
+        /// True when the session works on the offline copy of an environment; a file environment is
+        /// its own copy, so it has no other.
+        /// </summary>
+        public static bool Offline;
+
+        /// <summary>
+        /// True while the login runs for the first time in the session.
+        /// </summary>
+        public static bool TryFirstLogin;
+
+        /// <summary>
+        /// True when the password of a protected environment couldn't be read (never, in a file environment).
+        /// </summary>
+        public static bool PwdReadError;
+
+        /// <summary>
+        /// A file environment has no offline copy besides its file.
+        /// </summary>
+        public static bool ExistOfflineFile()
+        {
+            return false;
+        }
+
+        /// <summary>
+        /// A file environment reads its offline data with Initialize.
+        /// </summary>
+        public static void InitializeOfflineData()
+        {
+        }
+
+        /// <summary>
+        /// Opens a password-protected environment; false when the password is wrong.
+        /// </summary>
+        public static bool InitializeWithPassword(string password)
+        {
+            PwdReadError = false;
+            return Initialize() && EnvironmentAccessor.CurrentEnvironment.PasswordHash == CloudAdminConsole.Helper.EnvironmentLogin.GetPasswordHash(password);
+        }
+
+        /// <summary>
         /// Opens the environment named by StartEnvironment.
         /// </summary>
         public static bool Initialize()
@@ -197,6 +237,37 @@ namespace CloudAdminCommon.Access
 
         #endregion
 
+        #region Transactions
+
+        private static List<BaseItem> m_TransactionItems;
+        private static List<PropertiesItemData> m_TransactionProperties;
+
+        /// <summary>
+        /// Keeps the items and properties as they are, so that EndTransaction(false) can restore them.
+        /// </summary>
+        public static void StartTransaction()
+        {
+            m_TransactionItems = new List<BaseItem>(Items);
+            m_TransactionProperties = new List<PropertiesItemData>(EnvironmentAccessor.CurrentEnvironment.Properties);
+        }
+
+        /// <summary>
+        /// Keeps the changes since StartTransaction, or rolls them back.
+        /// </summary>
+        public static void EndTransaction(bool commit)
+        {
+            if (!commit && m_TransactionItems != null)
+            {
+                EnvironmentAccessor.CurrentEnvironment.Items = m_TransactionItems;
+                EnvironmentAccessor.CurrentEnvironment.Properties = m_TransactionProperties;
+                EnvironmentAccessor.Save();
+            }
+            m_TransactionItems = null;
+            m_TransactionProperties = null;
+        }
+
+        #endregion
+
         #region Users, security and logs
 
         public static List<ConsoleUser> ConsoleUserGetAll()
@@ -210,6 +281,96 @@ namespace CloudAdminCommon.Access
         public static bool SecurityItemIsAllowedForIdent(Guid itemId, string securityIdent)
         {
             return Find(itemId) != null;
+        }
+
+        /// <summary>
+        /// A file environment grants the global rights to the user logged in.
+        /// </summary>
+        public static bool SecurityItemIsAllowedForIdent(string securityIdent)
+        {
+            return true;
+        }
+
+        public static bool UserDelete(Guid userId)
+        {
+            return EnvironmentAccessor.CurrentEnvironment.Users.RemoveAll(u => u.Id == userId) > 0 && EnvironmentAccessor.Save();
+        }
+
+        /// <summary>
+        /// Clears the password of an internal user: the user can't log in until a new password is set.
+        /// </summary>
+        public static bool UserResetPwd(Guid userId)
+        {
+            ConsoleUser user = EnvironmentAccessor.CurrentEnvironment.Users.Find(u => u.Id == userId);
+            if (user == null)
+                return false;
+            user.PasswordHash = string.Empty;
+            return EnvironmentAccessor.Save();
+        }
+
+        public static List<CloudAdminAPI.Security.SecurityGroup> SecurityGroupGetAll()
+        {
+            return new List<CloudAdminAPI.Security.SecurityGroup>(EnvironmentAccessor.CurrentEnvironment.SecurityGroups);
+        }
+
+        /// <summary>
+        /// Creates the group, or updates its name and description; its members are kept.
+        /// </summary>
+        public static bool SecurityGroupSet(CloudAdminAPI.Security.SecurityGroup group)
+        {
+            var groups = EnvironmentAccessor.CurrentEnvironment.SecurityGroups;
+            var stored = groups.Find(g => g.GroupId == group.GroupId);
+            if (stored == null)
+                groups.Add(stored = new CloudAdminAPI.Security.SecurityGroup { GroupId = group.GroupId, BuiltInGroup = group.BuiltInGroup });
+            stored.Groupname = group.Groupname;
+            stored.Description = group.Description;
+            return Log(new LogItem { LogType = LogTypes.Security, Action = "Security group set", ItemName = group.Groupname, Status = "Success" });
+        }
+
+        /// <summary>
+        /// Removes the group with its members and rights.
+        /// </summary>
+        public static bool SecurityGroupRemove(Guid groupId)
+        {
+            EnvironmentAccessor.CurrentEnvironment.SecurityAssignments.RemoveAll(a => a.GroupId == groupId);
+            return EnvironmentAccessor.CurrentEnvironment.SecurityGroups.RemoveAll(g => g.GroupId == groupId) > 0
+                && Log(new LogItem { LogType = LogTypes.Security, Action = "Security group removed", Status = "Success" });
+        }
+
+        public static bool SecurityGroupUsersAdd(CloudAdminAPI.Security.SecurityGroupUsers user)
+        {
+            var group = EnvironmentAccessor.CurrentEnvironment.SecurityGroups.Find(g => g.GroupId == user.GroupId);
+            if (group == null || group.GroupUsers.Contains(user))
+                return false;
+            group.GroupUsers.Add(user);
+            return Log(new LogItem { LogType = LogTypes.Security, Action = "Security group user added", ItemName = group.Groupname, Details = user.Username, Status = "Success" });
+        }
+
+        public static bool SecurityGroupUsersRemove(CloudAdminAPI.Security.SecurityGroupUsers user)
+        {
+            var group = EnvironmentAccessor.CurrentEnvironment.SecurityGroups.Find(g => g.GroupId == user.GroupId);
+            return group != null && group.GroupUsers.Remove(user)
+                && Log(new LogItem { LogType = LogTypes.Security, Action = "Security group user removed", ItemName = group.Groupname, Details = user.Username, Status = "Success" });
+        }
+
+        /// <summary>
+        /// Replaces the rights of the group on the item.
+        /// </summary>
+        public static bool SecurityIdentsOfGroupSet(CloudAdminAPI.Security.SecurityGroupAssignments assignments)
+        {
+            var all = EnvironmentAccessor.CurrentEnvironment.SecurityAssignments;
+            all.RemoveAll(a => a.GroupId == assignments.GroupId && a.ItemId == assignments.ItemId);
+            all.Add(assignments);
+            return Log(new LogItem { LogType = LogTypes.Security, Action = "Security rights set", ItemName = assignments.GroupName, Status = "Success" });
+        }
+
+        /// <summary>
+        /// Returns the rights of the group on the item (Guid.Empty: global rights).
+        /// </summary>
+        public static List<string> SecurityAssignmentsGroupItemGet(Guid groupId, Guid itemId)
+        {
+            var found = EnvironmentAccessor.CurrentEnvironment.SecurityAssignments.Find(a => a.GroupId == groupId && a.ItemId == itemId);
+            return found == null ? new List<string>() : new List<string>(found.SecurityIdents);
         }
 
         /// <summary>

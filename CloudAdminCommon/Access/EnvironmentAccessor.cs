@@ -20,6 +20,11 @@ namespace CloudAdminCommon.Access
         public List<PropertiesItemData> Properties = new List<PropertiesItemData>();
         public List<ConsoleUser> Users = new List<ConsoleUser>();
         public List<LogItem> Logs = new List<LogItem>();
+        public EnvironmentProtectionTypes EnvironmentProtection = EnvironmentProtectionTypes.WINDOWS_ACCOUNT;
+        /// <summary>Hash of the password of a password-protected environment.</summary>
+        public string PasswordHash = string.Empty;
+        public List<CloudAdminAPI.Security.SecurityGroup> SecurityGroups = new List<CloudAdminAPI.Security.SecurityGroup>();
+        public List<CloudAdminAPI.Security.SecurityGroupAssignments> SecurityAssignments = new List<CloudAdminAPI.Security.SecurityGroupAssignments>();
     }
 
     /// <summary>

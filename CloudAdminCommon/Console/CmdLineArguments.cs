@@ -1,4 +1,4 @@
-namespace CloudAdminConsole.Helper
+namespace CloudAdminCommon.Helper
 {
     /// <summary>
     /// Login arguments; LoginMethod "1" logs in an internal user, anything else the Windows account.
@@ -9,5 +9,7 @@ namespace CloudAdminConsole.Helper
         public string LoginUsername = string.Empty;
         public string LoginPassword = string.Empty;
         public string LoginDomain = string.Empty;
+        public bool LoginIntegrated;
+        public bool LoginIntegratedSet;
     }
 }

@@ -4,6 +4,7 @@ using System.Text;
 using CloudAdminCommon.Access;
 using CloudAdminCommon.DataObjects;
 using CommonHelper.License;
+using CloudAdminCommon.Helper;
 
 namespace CloudAdminConsole.Helper
 {

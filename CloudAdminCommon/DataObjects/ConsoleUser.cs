@@ -12,5 +12,6 @@ namespace CloudAdminCommon.DataObjects
         public string Domain = string.Empty;
         public string Sid = string.Empty;
         public string PasswordHash = string.Empty;
+        public CloudAdminAPI.Security.SecurityUserTypes UserType;
     }
 }

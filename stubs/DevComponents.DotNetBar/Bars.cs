@@ -59,9 +59,15 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>Holds popup items that other controls show as their context menus.</summary>
-    public class ContextMenuBar : Bar
+    public class ContextMenuBar : Bar, System.ComponentModel.ISupportInitialize
     {
         public ContextMenuBar() { Visible = false; }
+
+        /// <summary>Designer bracket only.</summary>
+        public void BeginInit() { }
+
+        /// <summary>Designer bracket only.</summary>
+        public void EndInit() { }
 
         public bool AntiAlias { get; set; }
 

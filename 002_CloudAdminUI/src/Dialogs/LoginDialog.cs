@@ -10,7 +10,6 @@ using CloudAdminCommon.Config;
 using CloudAdminCommon.Helper;
 using CloudAdminCommon.User;
 using CloudAdminUI.Properties;
-using CommonHelper.Win32API;
 using CommonUIHelper.KeyValue;
 using DevComponents.DotNetBar;
 

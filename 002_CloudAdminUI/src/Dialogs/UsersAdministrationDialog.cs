@@ -7,6 +7,7 @@ using CloudAdminAPI.Security;
 using CloudAdminCommon.Access;
 using CloudAdminCommon.Helper;
 using CloudAdminCommon.Security;
+using CloudAdminCommon.DataObjects;
 using DevComponents.DotNetBar;
 
 namespace CloudAdminUI.Dialogs

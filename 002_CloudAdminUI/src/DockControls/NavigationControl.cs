@@ -3,7 +3,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 using DevComponents.AdvTree;
-using CloudAdminAPI.Access.DesktopAccessor;
+using static CloudAdminAPI.Access.DesktopAccessor;
 using CloudAdminCommon.Helper;
 using CloudAdminCommon.Access;
 

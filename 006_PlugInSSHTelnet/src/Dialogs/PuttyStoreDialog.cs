@@ -4,7 +4,7 @@ using System.Windows.Forms;
 using PlugInSSHTelnet.DataObjects;
 using PlugInSSHTelnet.Helper;
 using PlugInSSHTelnet.Properties;
-using CloudAdminAPI.BaseIds;
+using static CloudAdminAPI.BaseIds;
 using CloudAdminCommon.Access;
 using CloudAdminCommon.Helper;
 using CommonHelper.Helper;

@@ -8,6 +8,7 @@ using CloudAdminCommon.Dialogs.BrowseAD;
 using CloudAdminCommon.Helper;
 using CloudAdminCommon.Interfaces;
 using DevComponents.DotNetBar;
+using DevComponents.DotNetBar.Controls;
 using PlugInSync.DataObjects;
 using PlugInSync.Dialogs;
 using PlugInSync.Helper;

@@ -8,8 +8,6 @@ using CloudAdminResources;
 using CloudAdminCommon.Dialogs.BrowseAD;
 using CommonHelper;
 using CloudAdminCommon.Helper;
-using CloudAdminAPI.Helper;
-using CloudAdminCommon.SiteManager;
 using DevComponents.DotNetBar;
 using DevComponents.DotNetBar.Controls;
 using CloudAdminCommon.Dialogs;

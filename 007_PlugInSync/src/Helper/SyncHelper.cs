@@ -6,8 +6,7 @@ using System.Windows.Forms;
 using CloudAdminCommon.Helper;
 using CloudAdminAPI.Interfaces;
 using CloudAdminCommon.Access;
-using PlugAdminCommon.DataObjects;
-using CloudAdminAPI.BaseIds;
+using static CloudAdminAPI.BaseIds;
 using PlugInSync.Properties;
 using CloudAdminCommon.DataObjects;
 using CloudAdminAPI.DataObjects;
@@ -15,7 +14,6 @@ using CloudAdminCommon.Config;
 using System.Collections.Specialized;
 using CloudAdminAPI.Access;
 using CloudAdminCommon;
-using CloudAdminCommon.Directory;
 using CommonHelper.Helper;
 using System.ComponentModel;
 using CommonHelper.Directory;
@@ -990,7 +988,7 @@ namespace PlugInSync.Helper
                                     // The key follows CompareField, either the joined objectGuid
                                     // bytes or the name. A duplicate key makes Add throw, which
                                     // ends with an error message and false.
-                                    if (props.CompareField == ActiveDirectoryProperties.ADCompareFields.ExternalIdentifier)
+                                    if (props.CompareField == ActiveDirectoryProperties.SyncField.objectSid)
                                     {
                                         ouList.Add(strBinaryObjectGuid, props);
                                     }

@@ -1,0 +1,71 @@
+using System;
+using System.Linq;
+using System.Windows.Forms;
+using CloudAdminAPI.Security;
+using CloudAdminCommon.Access;
+using CloudAdminCommon.DataObjects;
+using CloudAdminCommon.Helper;
+using CloudAdminConsole.Helper;
+using CloudAdminUI.Dialogs;
+using DevComponents.AdvTree;
+using Xunit;
+
+namespace CloudAdminPlugIns.Tests
+{
+    /// <summary>
+    /// The login and security-group dialogs of CloudAdminUI (002).
+    /// </summary>
+    [Collection("Environment")]
+    public class LoginAndSecurityTests
+    {
+        [Fact]
+        public void LoginDialogTakesTheArgumentsAndStopsAtTheLicenceCheck()
+        {
+            TestEnvironment.Open();
+            EnvironmentAccessor.CurrentEnvironment.Users.Add(new ConsoleUser
+            {
+                Id = Guid.NewGuid(), Username = "carol", UserType = SecurityUserTypes.Internal, PasswordHash = EnvironmentLogin.GetPasswordHash("pw")
+            });
+            EnvironmentAccessor.Save();
+            using (var dialog = new LoginDialog(false, new CmdLineArguments { LoginMethod = "1", LoginUsername = "carol", LoginPassword = "pw" }))
+            {
+                dialog.Show();
+                Assert.Equal("carol", TestEnvironment.Field<TextBox>(dialog, "textBoxUser").Text);
+                Assert.Equal(EnvironmentAccessor.CurrentEnvironment.EnvironmentName, TestEnvironment.Field<TextBox>(dialog, "textBoxEnvironment").Text);
+
+                Assert.Equal(new[] { ProgramName.Fullname }, TestEnvironment.CloseModals(() => TestEnvironment.Click(dialog, "buttonXLogin")));
+                Assert.Equal(DialogResult.None, dialog.DialogResult);
+                Assert.Null(ConfigDataAccessor.License);
+                Assert.Equal("carol", ProfileAccessor.Profile.LastLoginUsername);
+                Assert.Equal(1, ProfileAccessor.Profile.LastLoginType);
+            }
+        }
+
+        [Fact]
+        public void SecurityGroupsAdministrationListsGroupsAndRemovesMembersAndGroups()
+        {
+            TestEnvironment.Open();
+            var ops = new SecurityGroup { GroupId = Guid.NewGuid(), Groupname = "Ops" };
+            DataAccessor.SecurityGroupSet(ops);
+            DataAccessor.SecurityGroupSet(new SecurityGroup { GroupId = SecurityGroup.AdminGroupId, Groupname = "Administrators", BuiltInGroup = true });
+            DataAccessor.SecurityGroupUsersAdd(new SecurityGroupUsers { GroupId = ops.GroupId, UserType = SecurityGroupUserTypes.AD, Username = "alice", Domain = "LAB" });
+            DataAccessor.SecurityGroupUsersAdd(new SecurityGroupUsers { GroupId = ops.GroupId, UserType = SecurityGroupUserTypes.Internal, Username = "carol" });
+            using (var dialog = new SecurityGroupsAdministration())
+            {
+                dialog.Show();
+                AdvTree tree = TestEnvironment.Field<AdvTree>(dialog, "advTree1");
+                Assert.Equal(new[] { "Administrators", "Ops" }, tree.Nodes.Cast<Node>().Select(n => n.Text));
+                Node opsNode = tree.Nodes[1];
+                Assert.Equal(new[] { "LAB\\alice", "carol" }, opsNode.Nodes.Cast<Node>().Select(n => n.Text));
+
+                tree.SelectedNode = opsNode.Nodes[0];
+                TestEnvironment.CloseModals(() => TestEnvironment.Click(dialog, "buttonXRemove"), DialogResult.Yes);
+                Assert.Equal("carol", DataAccessor.SecurityGroupGetAll().Single(g => g.Groupname == "Ops").GroupUsers.Single().Username);
+
+                tree.SelectedNode = opsNode;
+                TestEnvironment.CloseModals(() => TestEnvironment.Click(dialog, "buttonXRemove"), DialogResult.Yes);
+                Assert.Equal("Administrators", DataAccessor.SecurityGroupGetAll().Single().Groupname);
+            }
+        }
+    }
+}
