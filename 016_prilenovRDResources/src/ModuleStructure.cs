@@ -1,16 +1,9 @@
 namespace prileno.vRDResources
 {
     using CommonLib;
-    using CommonLib.Common;
-    using CommonLib.Exceptions;
-    using CommonLib.Resources;
-    using CommonLib.Services;
-    using CommonLib.Toolbar;
     using prileno.vCCAPI;
     using prileno.vCCAPI.Common;
-    using prileno.vCCAPI.Enums;
     using prileno.vCCAPI.Helper;
-    using prileno.vCCAPI.Interfaces;
     using prileno.vCCAPI.Modules;
     using prileno.vCCAPI.Resources;
     using prileno.vCCAPI.Security;
@@ -20,6 +13,7 @@ namespace prileno.vRDResources
     using prileno.vCCCommonLib.Database;
     using prileno.vCCCommonLib.Factory;
     using prileno.vCCCommonLib.Factory.Preferences;
+    using Preferences = prileno.vCCCommonLib.Factory.Preferences;
     using prileno.vCCCommonLib.Helper;
     using prileno.vCCCommonLib.Security;
     using prileno.vCCCommonLib.User;
@@ -27,11 +21,7 @@ namespace prileno.vRDResources
     using prileno.vRDCommonLib.Interfaces;
     using prileno.vRDCommonLib.Params;
     using prileno.vRDCommonLib.Providers;
-    using prileno.vRDControls.ConnectionTabs.RemoteView;
-    using prileno.vRDControls.Security;
     using prileno.vRDControls.TabPages;
-    using prileno.vRDControls.Toolbar;
-    using prileno.vRDControls.TreeNodes;
     using prileno.vSIT;
     using prileno.vSIT2;
     using System;
@@ -245,8 +235,8 @@ namespace prileno.vRDResources
                             item.Text = extAppParam.DisplayName;
                             item.Description = String.Empty;
                             item.Id = extAppParam.Id;
-                            // Only external apps set ParentId here, taken from the app's FolderId.
-                            item.ParentId = extAppParam.FolderId;
+                            // Only external apps set ParentId here, taken from the app's ParentId.
+                            item.ParentId = extAppParam.ParentId;
                             item.ExternalIdentifier = String.Empty;
                             item.LastUpdate = extAppParam.LastUpdate;
                             item.LastUpdateBy = extAppParam.LastUpdateBy;
@@ -478,9 +468,9 @@ namespace prileno.vRDResources
 
                 connParams.LastUpdate = DateTime.Now;
                 connParams.LastUpdateBy = vCCUser.GetUserIdentity().FullName;
-                // The app's FolderId is taken from the tree parent, so it matches the ParentId
+                // The app's ParentId is taken from the tree parent, so it matches the ParentId
                 // passed to the store.
-                connParams.FolderId = newItem.ParentId;
+                connParams.ParentId = newItem.ParentId;
 
                 ((TreeNodeItem)newItem).ExtendedImageString = connParams.ImageId;
 

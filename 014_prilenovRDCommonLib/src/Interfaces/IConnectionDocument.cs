@@ -8,6 +8,8 @@ namespace prileno.vRDCommonLib.Interfaces
     public interface IConnectionDocument
     {
         ConnectionParams ConnectionParams { get; }
+        IClientControl ClientControl { get; }
+        TD.SandDock.DockControl DockControl { get; }
         void SelectDocument();
     }
 }

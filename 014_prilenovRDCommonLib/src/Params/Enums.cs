@@ -60,7 +60,8 @@ namespace prileno.vRDCommonLib.Params
         HTTP = 5,
         Weblink = HTTP,
         ExtApp = 6,
-        ExternalApp = ExtApp
+        ExternalApp = ExtApp,
+        RDPConsole = 7
     }
 
     public enum ConnectionPlace

@@ -9,15 +9,13 @@ using prileno.vCCAPI;
 using prileno.vCCAPI.Modules;
 using prileno.vCCAPI.NewDialog;
 using prileno.vCCCommonLib.Factory;
-using prileno.vCCCommonLib.Factory.New;
 using prileno.vCCCommonLib.Helper;
-using prileno.vCCCommonLib.Localization;
 using prileno.vCCCommonLib.ModuleAccess;
 using prileno.vCCCommonLib.Security;
 using prileno.vRDCommonLib;
 using prileno.vRDCommonLib.Controls;
 using prileno.vRDCommonLib.Params;
-using prileno.vRDCommonLib.StoreManager;
+using static prileno.vRDCommonLib.StoreManager;
 using prileno.vRDControls.Properties;
 using prileno.vRDControls.TabPages;
 

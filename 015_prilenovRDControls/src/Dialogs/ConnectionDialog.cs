@@ -18,7 +18,7 @@ using prileno.vCCCommonLib.Security;
 using prileno.vRDCommonLib;
 using prileno.vRDCommonLib.Controls;
 using prileno.vRDCommonLib.Controls.ConnectionProperties.Credentials;
-using prileno.vRDCommonLib.Controls.ConnectionProperties.General.Connection;
+using static prileno.vRDCommonLib.Controls.ConnectionProperties.General.Connection;
 using prileno.vRDCommonLib.Params;
 using prileno.vRDCommonLib.Providers;
 using prileno.vRDControls.TabPages;

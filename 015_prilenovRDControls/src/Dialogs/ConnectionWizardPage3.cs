@@ -6,7 +6,7 @@ using System.Collections.Generic;
 using prileno.vCCCommonLib.Dialogs;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCAPI.Wizard;
-using prileno.vCCAPI.Common.DesktopAccessor;
+using static prileno.vCCAPI.Common.DesktopAccessor;
 using prileno.vCCAPI.Resources;
 
 using prileno.vRDCommonLib;

@@ -9,25 +9,20 @@ using System.Reflection;
 
 using prileno.vRDControls.TabPages;
 
-using prileno.vCCCommonLib.Localization;
 using prileno.vCCAPI;
 using prileno.vCCAPI.NewDialog;
 using prileno.vCCAPI.Modules;
 using prileno.vCCAPI.Helper;
 
-using prileno.vRDCommonLib.StoreManager;
+using static prileno.vRDCommonLib.StoreManager;
 using prileno.vRDCommonLib.Params;
 
-using prileno.vWinCommonLibC.PopupBlocker;
 using prileno.vCCAPI.Resources;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.ModuleAccess;
-using prileno.vCCAPI.Credentials;
-using prileno.vRDCommonLib.Credentials;
 using prileno.vCCCommonLib.Security;
 using prileno.vCCCommonLib;
 using prileno.vCCCommonLib.Helper;
-using prileno.vCCCommonLib.TopicSearch;
 
 namespace prileno.vRDControls.Dialogs
 {

@@ -13,7 +13,7 @@ using prileno.vCCCommonLib.Helper;
 using prileno.vRDCommonLib;
 using prileno.vRDCommonLib.Controls;
 using prileno.vRDCommonLib.Params;
-using prileno.vRDCommonLib.StoreManager;
+using static prileno.vRDCommonLib.StoreManager;
 using prileno.vCCAPI.Modules;
 using prileno.vCCAPI.Helper;
 using prileno.vCCCommonLib.Configuration;

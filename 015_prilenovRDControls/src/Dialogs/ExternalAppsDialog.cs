@@ -12,9 +12,9 @@ using prileno.vCCCommonLib.Helper;
 using prileno.vCCCommonLib.ModuleAccess;
 using prileno.vCCCommonLib.Security;
 using prileno.vRDCommonLib;
-using prileno.vRDCommonLib.Controls.ExtAppProperties.General;
+using static prileno.vRDCommonLib.Controls.ExtAppProperties.General;
 using prileno.vRDCommonLib.Params;
-using prileno.vRDCommonLib.StoreManager;
+using static prileno.vRDCommonLib.StoreManager;
 using prileno.vRDControls.TabPages;
 
 namespace prileno.vRDControls.Dialogs

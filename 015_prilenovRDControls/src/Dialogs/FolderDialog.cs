@@ -8,21 +8,18 @@ using prileno.vCCAPI;
 using prileno.vCCAPI.NewDialog;
 
 using prileno.vRDCommonLib;
-using prileno.vRDCommonLib.Config;
 using prileno.vRDCommonLib.Params;
 using prileno.vRDCommonLib.Controls;
 using prileno.vRDCommonLib.Controls.FolderProperties;
-using prileno.vRDCommonLib.Controls.FolderProperties.General;
+using static prileno.vRDCommonLib.Controls.FolderProperties.General;
 
 using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Helper;
-using prileno.vCCCommonLib.Service;
 using prileno.vCCCommonLib.Security;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.ModuleAccess;
 
 using prileno.vRDControls.TabPages;
-using prileno.vRDControls.TreeElements;
 
 using System.ComponentModel;
 using prileno.vRDCommonLib.Providers;

@@ -3,16 +3,16 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Resources;
 using prileno.vCCAPI;
-using prileno.vCCAPI.Common.DesktopAccessor;
+using static prileno.vCCAPI.Common.DesktopAccessor;
 using prileno.vCCAPI.Resources;
+using Modules = prileno.vCCAPI.Modules;
 using prileno.vCCCommonLib.ModuleAccess;
 using prileno.vCCCommonLib.Factory;
 using prileno.vRDControls.TabPages;
-using prileno.vRDControls.TabPages.MenuHandler;
+using static prileno.vRDControls.TabPages.MenuHandler;
 using prileno.vCCCommonLib.Helper;
 using System.Reflection;
 using prileno.CommonLib.Helper;
-using prileno.vCCAPI.Resources.ImageMappingAccessor;
 using System.Drawing;
 
 namespace prileno.vRDControls.DockControls

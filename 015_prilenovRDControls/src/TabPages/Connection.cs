@@ -26,9 +26,7 @@ using prileno.vCCCommonLib.Factory.Preferences;
 using prileno.vCCCommonLib.Helper;
 using prileno.vCCCommonLib.Security;
 using prileno.vCCCommonLib.Database;
-using prileno.vCCCommonLib.Common;
 using prileno.vCCCommonLib.Configuration;
-using prileno.vCCCommonLib.Preferences;
 
 using prileno.vRDControls.Properties;
 using prileno.vRDControls.TabPages;

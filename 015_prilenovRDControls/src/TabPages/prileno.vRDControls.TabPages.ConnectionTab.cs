@@ -15,7 +15,6 @@ using prileno.vCCAPI.Modules;
 using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Database;
 using prileno.vCCCommonLib.Factory;
-using prileno.vCCCommonLib.Factory.ObjectCollections;
 using prileno.vCCCommonLib.Factory.Preferences;
 using prileno.vCCCommonLib.ModuleAccess;
 using prileno.vCCCommonLib.Security;
@@ -26,9 +25,7 @@ using prileno.vRDCommonLib.Interfaces;
 using prileno.vRDCommonLib.Params;
 using prileno.vRDControls.DockControls;
 using prileno.vRDControls.Properties;
-using prileno.vRDSshLib;
 using prileno.WinCommonLibC.UserActivityMonitor;
-using prileno.vRDCommonLib.Common;
 
 namespace prileno.vRDControls.TabPages
 {
@@ -1195,7 +1192,7 @@ namespace prileno.vRDControls.TabPages
 		/// add a message and show message window
 		/// </summary>
 		/// <param name="newMessage"></param>
-		public void ShowMessages(vRDMessage newMessage)
+		public void ShowMessages(vRDMessage newMessage = null)
 		{
 			this.CreateDockWinMessages();
 			if (this.IsWindowInLayout(GUID_MESSAGES_WINDOW))
