@@ -529,6 +529,10 @@ Public Class PropertiesToCommit
 
     End Sub
 
+    Public Sub PropertiesInDataTable(ByRef Table As DataTable, ByVal ObjectID As Integer, ByVal VEType As VirtualEnvironmentType)
+        PropertiesInDataTable(Table, ObjectID, VEType, prileno.vCCAPI.User.vCCUser.GetUserIdentity.FullName)
+    End Sub
+
     ''' <summary>
     ''' Creates a DataTable of the current values stored in this instance
     ''' </summary>

@@ -107,7 +107,7 @@ Public Class VEStructureItem
     Me.Subnets = Nothing
     Me.SubnetVLans = Nothing
     Me.LogicalNetwork = Nothing
-    Me.NetworkIsolationType = os.VMM.NetworkIsolationTypes.Unspecified
+    Me.NetworkIsolationType = NetworkIsolationTypes.Unspecified
     Me.NetworkIsPrivateVLan = False
     Me.VMFolders = Nothing
     Me.VMsAndTemplates = Nothing

@@ -12,5 +12,9 @@ Public Enum VirtualHardwareVersion
 
     HyperVGeneration1 = 200
     HyperVGenertaion2 = 201
+
+    'other spellings of the same versions
+    Gen1 = HyperVGeneration1
+    Gen2 = HyperVGenertaion2
 End Enum
 #End Region

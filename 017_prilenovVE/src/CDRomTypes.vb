@@ -8,4 +8,8 @@ Public Enum CDRomTypes As Byte
   NoCDRomDVDDrive = 0
   IDE = 1
   SCSI = 2
+
+  'other spellings of the same types
+  None = NoCDRomDVDDrive
+  CDRom = IDE
 End Enum

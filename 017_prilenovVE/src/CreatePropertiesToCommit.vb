@@ -38,6 +38,7 @@ Public Class CreatePropertiesToCommit
     Public AddSCSIController As Boolean
 
     Public VirtualProcessors As Integer
+    Public CoresPerSocket As Integer
     Public EnvironmentID As Integer
     Public vQARouterIndex As Integer
 
@@ -106,6 +107,7 @@ Public Class CreatePropertiesToCommit
         Me.UseDefaultNetworkController = False
         Me.VirtualDiskOption = VirtualDiskOptions.None
         Me.VirtualProcessors = 1
+        Me.CoresPerSocket = -1
         Me.VMDescription = String.Empty
         Me.VMFolder = Nothing
         Me.VMName = String.Empty
@@ -170,6 +172,7 @@ Public Class CreatePropertiesToCommit
             .UseDefaultNetworkController = Me.UseDefaultNetworkController
             .VirtualDiskOption = Me.VirtualDiskOption
             .VirtualProcessors = Me.VirtualProcessors
+            .CoresPerSocket = Me.CoresPerSocket
             .VMDescription = Me.VMDescription
             If Not Me.VMFolder Is Nothing Then .VMFolder = Me.VMFolder.Copy()
             .VMName = Me.VMName
@@ -585,6 +588,16 @@ Public Class CreatePropertiesToCommit
         R("ID") = I
         R("VEType") = VEType
         R("ObjectID") = ObjectID
+        R("SettingID") = VESettings.CreateTemplateCoresPerSocket
+        R("SettingValue") = Me.CoresPerSocket.ToString
+        R("ModifiedFrom") = vCCUser.GetUserIdentity.FullName
+        Table.Rows.Add(R)
+
+        I = I + 1
+        R = Table.NewRow
+        R("ID") = I
+        R("VEType") = VEType
+        R("ObjectID") = ObjectID
         R("SettingID") = VESettings.CreateTemplateVMFolderIdentifier
         If Me.VMFolder Is Nothing Then
             R("SettingValue") = String.Empty
@@ -759,7 +772,7 @@ Public Class CreatePropertiesToCommit
                 Case VESettings.CreateTemplateConvertToTemplateAfterCreate
                     ' This setting is read with VEHelperClass.StringToBoolean, not the
                     ' DataHelper parser used for most other booleans.
-                    Me.ConvertToTemplateAfterCreate = VEHelperClass.StringToBoolean(R("SettingValue").ToString)
+                    Me.ConvertToTemplateAfterCreate = VELogicHelperClass.StringToBoolean(R("SettingValue").ToString)
                 Case VESettings.CreateTemplateDatacenterIdentifier
                     If Me.Datacenter Is Nothing Then Me.Datacenter = New VEStructureItem(String.Empty, String.Empty, VEStructureTypes.Datacenter)
                     Me.Datacenter.Identifier = R("SettingValue").ToString
@@ -819,6 +832,8 @@ Public Class CreatePropertiesToCommit
                     Me.VirtualDiskOption = CType(CByte(R("SettingValue")), VirtualDiskOptions)
                 Case VESettings.CreateTemplateVirtualProcessors
                     Me.VirtualProcessors = CInt(R("SettingValue"))
+                Case VESettings.CreateTemplateCoresPerSocket
+                    Me.CoresPerSocket = CInt(R("SettingValue"))
                 Case VESettings.CreateTemplateVMFolderIdentifier
                     If Me.VMFolder Is Nothing Then Me.VMFolder = New VEStructureItem(String.Empty, String.Empty, VEStructureTypes.VMFolder)
                     Me.VMFolder.Identifier = R("SettingValue").ToString
@@ -853,11 +868,11 @@ Public Class CreatePropertiesToCommit
                 ' PropertiesInDataTable writes no rows for these four settings. They are
                 ' applied only when the table already contains them.
                 Case VESettings.SCVMM_LibraryStore
-                    Me.SCVMMStoreInLibrary = VEHelperClass.StringToBoolean(R("SettingValue").ToString)
+                    Me.SCVMMStoreInLibrary = VELogicHelperClass.StringToBoolean(R("SettingValue").ToString)
                 Case VESettings.SCVMM_AddPath
-                    Me.SCVMMAddPathToList = VEHelperClass.StringToBoolean(R("SettingValue").ToString)
+                    Me.SCVMMAddPathToList = VELogicHelperClass.StringToBoolean(R("SettingValue").ToString)
                 Case VESettings.SCVMM_PinPathToHost
-                    Me.SCVMMPinToPath = VEHelperClass.StringToBoolean(R("SettingValue").ToString)
+                    Me.SCVMMPinToPath = VELogicHelperClass.StringToBoolean(R("SettingValue").ToString)
                 Case VESettings.SCVMM_LibraryPath
                     Me.SCVMMFilePath = R("SettingValue").ToString
             End Select

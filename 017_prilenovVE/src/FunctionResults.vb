@@ -17,4 +17,7 @@ Public Enum FunctionResults As Byte
   ''' </summary>
   ErrorOccurred = 250
   COMErrorOccurred = 251
+
+  'other spellings of the same results
+  Success = Complete
 End Enum

@@ -47,6 +47,11 @@ Public Interface IDataAccess
 
   Function CheckModuleInUse(ByVal VEType As VirtualEnvironmentType) As Boolean
 
+  ''' <summary>
+  ''' Returns, keyed by environment DBIndex, the identifiers of the machines assigned to vCC objects.
+  ''' </summary>
+  Function GetAssignedVirtualMachines(ByVal EnvironmentID As Integer) As SortedList(Of Integer, Dictionary(Of String, String))
+
   Function SetEnvironmentSessionAccount(ByVal EnvironmentID As Integer, ByVal Identity As String, ByVal Username As String, ByVal Password As String) As Boolean
   ''' <summary>
   ''' Takes the same EnvironmentID and Identity pair as SetEnvironmentSessionAccount and returns the

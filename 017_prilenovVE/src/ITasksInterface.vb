@@ -17,6 +17,33 @@ Public Enum TaskStatus
 
   '100-999 IDataAccess Errors
   TaskNotFound = 100
+  FinishedWithFollowUpTasks = 5
+  ErrorHandled = 6
+
+  'other spellings of the same states
+  None = Unknown
+  TaskUnknown = Unknown
+  Pending = Queued
+  Waiting = Queued
+  Idle = Queued
+  InProgress = Running
+  TaskRunning = Running
+  Complete = Success
+  Completed = Success
+  Finished = Success
+  TaskDone = Success
+  vtsCompleted = Success
+  [Error] = ErrorOccurred
+  Errors = ErrorOccurred
+  Failed = ErrorOccurred
+  FinishedWithError = ErrorOccurred
+  TaskError = ErrorOccurred
+  vtsError = ErrorOccurred
+  vtsWarning = ErrorOccurred
+  Canceled = Cancelled
+  TaskCanceled = Cancelled
+  vtsCanceled = Cancelled
+  Expired = TaskNotFound
 End Enum
 
 ''' <summary>
@@ -31,4 +58,18 @@ Public Enum TaskSuccessEvent As Byte
   SendVMPropertiesAfterCreate = 5
   StartFollowUp = 6
   NotifyDeleted = 7
+  CloneNICScriptCreated = 8
+  tseDestroyVM = 9
+  StartFollowUpFinished = 10
+  EnableDisableVMHA = 11
+  RemoveObjectFromStorage = 12
+
+  'other spellings of the same events
+  Clone = StartFollowUp
+  tseCloneVM = StartFollowUp
+  tseCloneVMComplete = SendVMPropertiesAfterClone
+  tseCreateVMComplete = SendVMPropertiesAfterCreate
+  tseDeleteVM = NotifyDeleted
+  tsePoweredon = PowerStateRefresh
+  tseFailoverComplete = RefreshVMProperties
 End Enum

@@ -13,4 +13,9 @@ Public Interface IVECreateViaCloneWizardPage
   ''' Set the properties from the wizard to the page.
   ''' </summary>
   Sub SetCloneProperties(ByVal PropertiesClass As PropertiesToCommit)
+
+  ''' <summary>
+  ''' True when the page is used to clone a template.
+  ''' </summary>
+  Property IsCloneTemplatePage() As Boolean
 End Interface

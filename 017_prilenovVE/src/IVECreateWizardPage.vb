@@ -17,4 +17,16 @@ Public Interface IVECreateWizardPage
   ''' Set the properties from the wizard to the page.
   ''' </summary>
   Sub SetProperties(ByVal PropertiesClass As CreatePropertiesToCommit)
+
+  ''' <summary>
+  ''' Position, key and visibility of the page within the wizard.
+  ''' </summary>
+  Property PageIndex() As Integer
+  Property PageKey() As String
+  Property PageIsVisible() As Boolean
+
+  ''' <summary>
+  ''' True for pages shown only for a custom configuration.
+  ''' </summary>
+  ReadOnly Property IsCustomPage() As Boolean
 End Interface

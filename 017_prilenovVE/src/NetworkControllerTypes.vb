@@ -14,4 +14,12 @@ Public Enum NetworkControllerTypes As Byte
   ''' VMXNET is 8, not next to VMXNET2 and VMXNET3; match by value.
   ''' </summary>
   VMXNET = 8
+
+  'other spellings of the same types
+  Generation1 = HyperVLegacy
+  Generation2 = HyperV
+  Synthetic = HyperV
+  vNIC_Synthetic = HyperV
+  VIRTIO = HyperV
+  vNIC_External = E1000
 End Enum

@@ -18,4 +18,23 @@ Public Enum PowerState As Byte
 
   'Errors
   Failed = 6
+  Missed = 7
+  vmDeleted = 8
+
+  'other spellings of the same states
+  [On] = PowerOn
+  PoweredOn = PowerOn
+  vmPoweredOn = PowerOn
+  Running = PowerOn
+  ACTIVE = PowerOn
+  Off = PowerOff
+  PoweredOff = PowerOff
+  vmPoweredOff = PowerOff
+  INACTIVE = PowerOff
+  vmSuspended = Suspended
+  vmPaused = Paused
+  Transitioning = Resuming
+  STARTING = Resuming
+  Error_ = Failed
+  Invalid = Failed
 End Enum

@@ -19,4 +19,25 @@ Public Enum ProgressValues
 
   Canceled = 200
   ItemChanged = 201
+  BackgroundworkerStarted = 2
+  LoadingMainStarted = 3
+  StartProcess = 4
+  Running = 12
+  StepPerformed = 13
+  ChangeValue = 14
+  IncreaseProgress = 15
+  IncreaseProgressMax = 16
+  IncreaseProgressAndAddItem = 53
+  LoadingComplete = 101
+  BackgroundworkerFinished = 102
+  LoadVeStructureException = 152
+  BackgroundworkerCancelled = 202
+  BackgroundworkerCancelledByButton = 203
+  BackgroundworkerCancelledByTree = 204
+
+  'other spellings of the same values
+  Finished = Finish
+  ExceptionAbort = ErrorOccurred
+  Cancel = Canceled
+  Cancelled = Canceled
 End Enum

@@ -32,4 +32,25 @@ Public Enum SearchOptions As Byte
   Numbers = 204
   ItemIdentifier = 205
   ItemType = 206
+  NumberInfinity = 23
+
+  'other spellings of the same options
+  NotDefined = Unknown
+  Tasks = View_Tasks
+  Events = View_Events
+  Alarms = View_Alarms
+  [True] = Entities_All
+  [False] = Entities_OnlyObject
+  Number20 = Number_20
+  Number50 = Number_50
+  Number200 = Number_200
+  DateStart = TimeRangeStart
+  ShowAfterDate = TimeRangeStart
+  DateEnd = TimeRangeEnd
+  Drilldown = Entities
+  Number = Numbers
+  Flags = Numbers
+  Identifier = ItemIdentifier
+  TaskEntityId = ItemIdentifier
+  Type = ItemType
 End Enum

@@ -8,4 +8,10 @@ Public Enum VEAccountUseCase As Byte
   TemporarySessionUser = 0
   SavedSessionUser = 1
   GlobalAccount = 2
+
+  'other spellings of the same use cases
+  UseCaseAdministratorToOthers = TemporarySessionUser
+  UseCaseLocalEnvironment = SavedSessionUser
+  SessionAccount = SavedSessionUser
+  UseCaseNone = GlobalAccount
 End Enum

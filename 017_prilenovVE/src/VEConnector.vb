@@ -45,7 +45,7 @@ Public MustInherit Class VEConnector
   Public Event StepReadObjectChilds()
   Public Shared Event ObjectChildCount(ByVal ChildCount As Integer)
   Public Shared Event ObjectChildDeleted(ByVal Identifier As String)
-  Public Shared Event TaskErrorOccurred(ByVal ErrorTitle As String, ByVal ErrorMessage As String, ByVal Identifier As String)
+  Public Shared Event TaskErrorOccurred(ByVal ErrorTitle As String, ByVal ErrorMessage As String, ByVal Identifier As String, ByVal TaskIdentifier As String, ByVal EnvironmentIdentifier As String)
 
 #End Region
 
@@ -121,7 +121,7 @@ Public MustInherit Class VEConnector
   ''' <summary>
   ''' Shared, so a change affects every connector instance.
   ''' </summary>
-  Protected Shared m_bSendEvents As Boolean = True
+  Protected Shared s_bSendEvents As Boolean = True
   Protected m_intVersion As VirtualEnvironmentVersion
   Protected m_disposedValue As Boolean = False
   Protected m_clsEnvironment As VirtualEnvironment
@@ -180,7 +180,7 @@ Public MustInherit Class VEConnector
   ''' empty list, or when none completed. Sources is reused and changed for every machine, so after
   ''' the call it holds the last machine's item.
   ''' </summary>
-  Public Function CloneVMsToTemplate(ByVal VMList As List(Of VirtualMachine), ByVal Sources As PropertiesToCommit) As Boolean
+  Public Function CloneVMsToTemplate(ByVal VMList As List(Of VirtualMachine), ByVal Sources As PropertiesToCommit, Optional ByVal NameSuffix As String = " Template") As Boolean
     If VMList Is Nothing Then Return False
     Dim blRes As Boolean
     For Each CurrentVM As VirtualMachine In VMList
@@ -194,7 +194,7 @@ Public MustInherit Class VEConnector
       Sources.VirtualMachineItem = New VEStructureItem(CurrentVM.Name, CurrentVM.Identifier, VEStructureTypes.VirtualMachine)
       ' The template name is the machine name plus a suffix, e.g. "Web01" becomes "Web01
       ' Template".
-      If CloneToTemplate(Sources, CurrentVM.Name & " Template") = CloneCreateResults.Complete Then
+      If CloneToTemplate(Sources, CurrentVM.Name & NameSuffix) = CloneCreateResults.Complete Then
         blRes = True
       End If
     Next
@@ -481,8 +481,8 @@ Public MustInherit Class VEConnector
   Protected Sub EventCancelTaskErrorOccurred(ByVal ErrorMessage As String, ByVal TaskIdentifier As String)
     RaiseEvent CancelTaskErrorOccurred(ErrorMessage, TaskIdentifier)
   End Sub
-  Protected Shared Sub EventTaskErrorOccurred(ByVal ErrorTitle As String, ByVal ErrorMessage As String, ByVal Identifier As String)
-    RaiseEvent TaskErrorOccurred(ErrorTitle, ErrorMessage, Identifier)
+  Protected Shared Sub EventTaskErrorOccurred(ByVal ErrorTitle As String, ByVal ErrorMessage As String, ByVal Identifier As String, ByVal TaskIdentifier As String, ByVal EnvironmentIdentifier As String)
+    RaiseEvent TaskErrorOccurred(ErrorTitle, ErrorMessage, Identifier, TaskIdentifier, EnvironmentIdentifier)
   End Sub
 
 #End Region
@@ -546,6 +546,11 @@ Public MustInherit Class VEConnector
   ''' <remarks>TaskIdentifier is not used in Microsoft environments</remarks>
   Public MustOverride Function CancelTask(ByVal TaskIdentifier As String, ByVal TaskOwnerObject As VEStructureItem) As VEFunctionsResult
 
+  ''' <summary>
+  ''' Tells whether the storage DRS recommendation of a datastore cluster can be used for the machines
+  ''' </summary>
+  Public MustOverride Function CanUseStorageDrsRecommendation(ByVal virtualMachines As List(Of VirtualMachine), ByVal datastoreCluster As VEStructureItem) As Boolean
+
   Public MustOverride Function CheckEnvironmentSettings(ByVal EnvironmentAddress As String, ByVal Username As String, ByVal Password As String, ByVal Port As Integer) As Boolean
   Protected MustOverride Function CheckEntityPermissions(ByVal PermissionName As String, ByVal Entity As VEStructureItem) As Boolean
   ''' <summary>
@@ -597,6 +602,12 @@ Public MustInherit Class VEConnector
   ''' <param name="CreateProperties">Contains the parameters for the creation process</param>
   ''' <returns>Return value indicates the success of the method call, if the creation is asynchronous the value is always true!</returns>
   Public MustOverride Function CreateVM(ByVal CreateProperties As CreatePropertiesToCommit) As Boolean
+  ''' <summary>
+  ''' Creates a new virtual machine and returns the identifier of the creation task
+  ''' </summary>
+  Public Overridable Function CreateVM(ByVal CreateProperties As CreatePropertiesToCommit, ByRef CreateTaskIdentifier As String) As Boolean
+    Return CreateVM(CreateProperties)
+  End Function
 
   Public MustOverride Function DeleteVM(ByVal VMObject As VirtualMachine) As Boolean
 
@@ -613,6 +624,14 @@ Public MustInherit Class VEConnector
   ''' </summary>
   ''' <param name="ParentIdentifier">The parent identifier to retrieve the child objects for (optional)</param>
   Public MustOverride Function GetDatastores(ByVal ParentIdentifier As String) As SortedList(Of String, VEStructureItem)
+  ''' <summary>
+  ''' Splits a folder path on a datastore of a host into its parts
+  ''' </summary>
+  Public MustOverride Function GetDatastoreFolderPathParts(ByVal hostItem As VEStructureItem, ByVal dataStoreItem As VEStructureItem, ByRef folderPath As String, ByRef errorMessage As String, ByRef ex As Exception) As VEFilePathPart
+  ''' <summary>
+  ''' Returns the sub folders of a folder path on a host
+  ''' </summary>
+  Public MustOverride Function GetDatastoreSubFolders(ByVal host As VEStructureItem, ByVal folderPath As String) As List(Of String)
   Public MustOverride Function GetEnvironmentInfrastructure() As SortedList(Of String, VEStructureItem)
   ''' <summary>
   ''' Returns the infrastructure within a start object
@@ -620,10 +639,22 @@ Public MustInherit Class VEConnector
   ''' <param name="StartObject">The object to retrieve child objects for (optional)</param>
   Public MustOverride Function GetInfrastructureChilds(ByVal StartObject As VEStructureItem) As VEStructureItem
   ''' <summary>
+  ''' Returns a host object
+  ''' </summary>
+  Public MustOverride Function GetHost(ByVal hostIdentifier As String, ByVal hostType As VEStructureTypes) As VEStructureItem
+  ''' <summary>
+  ''' Returns the structure items from the environment down to a host or a virtual machine
+  ''' </summary>
+  Public MustOverride Function GetInventoryPath(ByVal host As VEHost) As List(Of VEStructureItem)
+  Public MustOverride Function GetInventoryPath(ByVal virtualMachine As VirtualMachine) As List(Of VEStructureItem)
+  ''' <summary>
   ''' Returns all network objects within a environment or datacenter object
   ''' </summary>
   ''' <param name="ParentIdentifier">The parent identifier to retrieve the child objects for (optional)</param>
   Public MustOverride Function GetNetworks(ByVal ParentIdentifier As String) As SortedList(Of String, VEStructureItem)
+  Public Overridable Function GetNetworks(ByVal ParentIdentifier As String, ByVal ParentObjectType As VEStructureTypes) As SortedList(Of String, VEStructureItem)
+    Return GetNetworks(ParentIdentifier)
+  End Function
   ''' <summary>
   ''' Both overloads back the Get methods above. Each overload only calls the matching one, so the
   ''' overload without AllProperties chooses its own default.
@@ -661,15 +692,30 @@ Public MustInherit Class VEConnector
   ''' </summary>
   ''' <param name="ParentIdentifier">The parent identifier to retrieve the child objects for (optional)</param>
   Public MustOverride Function GetVMFolders(ByVal ParentIdentifier As String) As SortedList(Of String, VEStructureItem)
+  ''' <summary>
+  ''' Returns the tree of folders, virtual machines and templates within a start object
+  ''' </summary>
+  Public MustOverride Function GetVmAndTemplatesView(ByVal StartObject As VEStructureItem, ByVal AllProperties As Boolean) As VEStructureItem
 
   ''' <summary>
   ''' Reboots the guest system in cooperation with tools (ESX) or integration services (Microsoft)
   ''' </summary>
   Public MustOverride Function GuestSystemReboot(ByVal VMObject As VirtualMachine) As VEFunctionsResult
+  Public Overridable Function GuestSystemReboot(ByVal VMObject As VirtualMachine, ByVal Asynchron As Boolean) As VEFunctionsResult
+    Return GuestSystemReboot(VMObject)
+  End Function
   ''' <summary>
   ''' Shutdown the guest system in cooperation with tools (ESX) or integration services (Microsoft)
   ''' </summary>
   Public MustOverride Function GuestSystemShutdown(ByVal VMObject As VirtualMachine) As VEFunctionsResult
+  Public Overridable Function GuestSystemShutdown(ByVal VMObject As VirtualMachine, ByVal Asynchron As Boolean) As VEFunctionsResult
+    Return GuestSystemShutdown(VMObject)
+  End Function
+
+  ''' <summary>
+  ''' Checks if a structure item still exists in the environment
+  ''' </summary>
+  Public MustOverride Function IsExistingItem(ByVal item As VEStructureItem, ByRef message As String) As Boolean
 
   ''' <summary>
   ''' Checks if a specified virtual machine or template exists.
@@ -684,8 +730,14 @@ Public MustInherit Class VEConnector
   Public MustOverride Function MigrateVM(ByVal VMObject As VirtualMachine, ByVal Target As PropertiesToCommit) As Boolean
 
   Public MustOverride Function PauseVM(ByVal VMObject As VirtualMachine) As VEFunctionsResult
+  Public Overridable Function PauseVM(ByVal VMObject As VirtualMachine, ByVal Asynchron As Boolean) As VEFunctionsResult
+    Return PauseVM(VMObject)
+  End Function
 
   Public MustOverride Function ResetVM(ByVal VMObject As VirtualMachine) As VEFunctionsResult
+  Public Overridable Function ResetVM(ByVal VMObject As VirtualMachine, ByVal Asynchron As Boolean) As VEFunctionsResult
+    Return ResetVM(VMObject)
+  End Function
   ''' <summary>
   ''' Starts a virtual machine
   ''' </summary>
@@ -695,6 +747,9 @@ Public MustInherit Class VEConnector
   ''' Stops a virtual machine
   ''' </summary>
   Public MustOverride Function StopVM(ByVal VMObject As VirtualMachine) As VEFunctionsResult
+  Public Overridable Function StopVM(ByVal VMObject As VirtualMachine, ByVal Asynchron As Boolean) As VEFunctionsResult
+    Return StopVM(VMObject)
+  End Function
 
   ''' <summary>
   ''' MustOverride without a body here; Dispose does not call it, only DisconnectEnvironment.

@@ -18,4 +18,31 @@ Public Enum VEFunctionsResult As Byte
   ''' </summary>
   Complete = 100
   ErrorOccurred = 250
+  ObjectNotFound = 5
+  NotSupported = 6
+
+  'other spellings of the same results
+  Success = Complete
+  Successful = Complete
+  FunctionCompleted = Complete
+  Executed = Complete
+  vecReturnValueOK = Complete
+  Error_Connection = ConnectionFailed
+  Unable_To_Connect = ConnectionFailed
+  LackOfPermissions = PermissionFailed
+  Permission_Error = PermissionFailed
+  NoPowerState = PowerStateFailed
+  WrongPowerstate = PowerStateFailed
+  vecIllegalPowerStateChange = PowerStateFailed
+  VMToolsMissing = VMToolsFailed
+  VMToolsNeeded = VMToolsFailed
+  Error_ObjectNotFound = ObjectNotFound
+  Failed = ErrorOccurred
+  DidNotFinish = ErrorOccurred
+  IsDeployed_Error = ErrorOccurred
+  Error_SetSpecification = ErrorOccurred
+  vecFailed = ErrorOccurred
+  vecFunctionFailed = ErrorOccurred
+  vecCannotComplete = ErrorOccurred
+  vecUnexpectedError = ErrorOccurred
 End Enum

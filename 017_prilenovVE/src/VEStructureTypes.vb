@@ -8,10 +8,11 @@ Public Enum VEStructureTypes As Integer
   ''' with ResourcePool; the 2xx range starts with InfrastructureObject at 201.
   ''' </summary>
   [UnKnown] = 0
+  None = UnKnown
 
   '0xx = standard VMware Datacenter type objects
   '1 = Datacenter
-  Datacenter = 1
+  DataCenter = 1
   '2 = HostFolder is a folder of datacenter
   HostFolder = 2
   '3 = Root cluster / subcluster
@@ -23,6 +24,9 @@ Public Enum VEStructureTypes As Integer
 
   '6 = Virtual Environment / HostSystem (Standalone Host) / Undefined Pools, which should be shown to the user
   VirtualEnvironment = 6
+  RootFolder = 7
+  VMStandaloneServer = 8
+  SCVMMHyperV = 9
   'Multiple
   NoDisplayChilds = 100
 
@@ -49,5 +53,49 @@ Public Enum VEStructureTypes As Integer
 
   '201 = Special Structure type used for Infrastructure Objects (Client Server Mode)
   InfrastructureObject = 201
+
+  'SCVMM network and storage objects
+  LogicalNetwork = 109
+  SubNet = 110
+  Volume = 111
+  DatastoreCluster = 112
+  Document = 113
+
+  'vSIT structures
+  vSite = 202
+  vSiteCluster = 203
+  vServer = 204
+  vServerVirtual = 205
+  vManagementUnit = 206
+  vGroup = 207
+
+  'other spellings of the same types
+  Root = VirtualEnvironment
+  Environment = VirtualEnvironment
+  Infrastructure = InfrastructureObject
+  HostGroup = HostFolder
+  ESXCluster = Cluster
+  VMwareCluster = Cluster
+  Clusterchild = Cluster
+  Host = HostSystem
+  VMHost = HostSystem
+  ESXHost = HostSystem
+  EsxServer = HostSystem
+  HyperVServer = HostSystem
+  SCVMMHost = HostSystem
+  VMwareESXHost = HostSystem
+  ESXResourcePool = ResourcePool
+  vResourcePool = ResourcePool
+  VMNetwork = Network
+  VMSubnet = SubNet
+  Folder = VMFolder
+  VMTemplateFolder = VMFolder
+  VM = VirtualMachine
+  vVirtualMachine = VirtualMachine
+  vstVirtualMachine = VirtualMachine
+  VMorTemplate = VirtualMachine
+  Templates = Template
+  Templates_VirtualMachines = Template
+  SystemLibraryServer = LibraryServer
 
 End Enum

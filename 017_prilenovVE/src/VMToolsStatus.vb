@@ -10,4 +10,10 @@ Public Enum VMToolsStatus As Byte
   ''' A zeroed value reads as NotInstalled; Unknown sits at the Byte maximum 255.
   ''' </summary>
   Unknown = 255
+
+  'other spellings of the same states
+  invalid = Unknown
+  TOOLSSTATUS_GT = ToolsOk
+  vmToolsInstalled = ToolsOk
+  vmToolsNeedsUpgrade = ToolsOld
 End Enum

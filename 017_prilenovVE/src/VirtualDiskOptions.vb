@@ -8,4 +8,8 @@ Public Enum VirtualDiskOptions As Byte
   None = 0
   CreateNewVirtualDisk = 1
   DoNotCreateVirtualDisk = 2
+
+  'other spellings of the same options
+  CreateDisk = CreateNewVirtualDisk
+  CreateWithOutDisk = DoNotCreateVirtualDisk
 End Enum

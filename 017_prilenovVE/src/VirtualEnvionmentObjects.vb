@@ -6,109 +6,6 @@ Imports prileno.vVE.StringHelper
 #End Region
 
 
-#Region "VirtualEnvironment"
-''' <summary>
-''' Connection settings for one virtualization server. The password travels with every clone and
-''' copy.
-''' </summary>
-Public Class VirtualEnvironment
-  Implements IDisposable, ICloneable
-
-
-#Region "Properties"
-  Public DisplayName As String
-  Public DisplayName4Clone As String
-  Public ServerAddress As String
-  Public Username As String
-  Public Password As String
-  Public Index As Integer
-  Public Port As Integer
-  Public DBIndex As Integer
-  Public DBIndex4Clone As Integer
-  Public AccountType As VEAccountUseCase
-  Public ImportStructure As Boolean
-#End Region
-
-
-#Region "Constructors"
-  Public Sub New()
-    Clear()
-  End Sub
-#End Region
-
-
-#Region "Methods"
-  ''' <summary>
-  ''' DisplayName4Clone is not touched here, so it survives Clear and Dispose.
-  ''' </summary>
-  Public Sub Clear()
-    Me.Index = 0
-    Me.DBIndex = 0
-    Me.DBIndex4Clone = 0
-    Me.Port = 0
-    Me.DisplayName = String.Empty
-    Me.ServerAddress = String.Empty
-    Me.Username = String.Empty
-    Me.Password = String.Empty
-    Me.ImportStructure = False
-    Me.AccountType = VEAccountUseCase.TemporarySessionUser
-  End Sub
-  ''' <summary>
-  ''' Field-by-field copy. DisplayName4Clone is not copied and stays Nothing in the new instance.
-  ''' </summary>
-  Public Function Clone() As Object Implements System.ICloneable.Clone
-    Dim NewEnvironment As New VirtualEnvironment
-    With NewEnvironment
-      .DBIndex = Me.DBIndex
-      .DBIndex4Clone = Me.DBIndex4Clone
-      .Index = Me.Index
-      .Port = Me.Port
-      .Password = Me.Password
-      .ServerAddress = Me.ServerAddress
-      .DisplayName = Me.DisplayName
-      .Username = Me.Username
-      .ImportStructure = Me.ImportStructure
-      .AccountType = Me.AccountType
-    End With
-
-    Return NewEnvironment
-  End Function
-
-  Public Function Copy() As VirtualEnvironment
-    Return DirectCast(Clone, VirtualEnvironment)
-  End Function
-
-  ''' <summary>
-  ''' Windows Forms list controls show items through ToString, so this is the text the user sees.
-  ''' An environment without a name shows as blank.
-  ''' </summary>
-  Public Overrides Function ToString() As String
-    Return Me.DisplayName
-  End Function
-#End Region
-
-#Region "IDisposable Support"
-  Private disposedValue As Boolean = False
-  ''' <summary>
-  ''' Disposing only resets the fields, which also blanks the password. Once disposedValue is set,
-  ''' later calls do nothing.
-  ''' </summary>
-  Protected Overridable Sub Dispose(ByVal disposing As Boolean)
-    If Not Me.disposedValue Then
-      If disposing Then
-        Me.Clear()
-      End If
-    End If
-    Me.disposedValue = True
-  End Sub
-
-  Public Sub Dispose() Implements IDisposable.Dispose
-    Me.Dispose(True)
-    GC.SuppressFinalize(Me)
-  End Sub
-#End Region
-End Class
-#End Region
 #Region "VirtualMachine"
 ''' <summary>
 ''' Virtual machine with its hardware, storage and location. After Clear, NetworkAdapter,
@@ -166,6 +63,16 @@ Public Class VirtualMachine
   Public PowerStatus As PowerState
   Public NetworkAdapter As SortedList(Of Integer, NetworkAdapter)
   Public VEObject As Object
+  Public ToolsVersion As String
+  Public HardwareVersion As VirtualHardwareVersion
+  Public HardwareProfile As Object
+  Public GuestOSProfile As Object
+  Public IsCustomizable As Boolean
+  Public GuestCustomizationProperties As GuestCustomization.GuestCustomizationProperties
+  Public VirtualDisks As SortedList(Of String, VEVirtualDisk)
+  Public ClusterType As VEStructureTypes
+  Public DatastoreType As VEStructureTypes
+  Public ResourcePoolType As VEStructureTypes
 #End Region
 
 #End Region
@@ -295,6 +202,16 @@ Public Class VirtualMachine
       Else
         .VEObject = Me.VEObject
       End If
+      .ToolsVersion = Me.ToolsVersion
+      .HardwareVersion = Me.HardwareVersion
+      .HardwareProfile = Me.HardwareProfile
+      .GuestOSProfile = Me.GuestOSProfile
+      .IsCustomizable = Me.IsCustomizable
+      .GuestCustomizationProperties = Me.GuestCustomizationProperties
+      .VirtualDisks = Me.VirtualDisks
+      .ClusterType = Me.ClusterType
+      .DatastoreType = Me.DatastoreType
+      .ResourcePoolType = Me.ResourcePoolType
     End With
 
     Return newVM
@@ -355,6 +272,16 @@ Public Class VirtualMachine
       Me.ProvisionedStorage = .ProvisionedStorage
       Me.DatastoreName = .DatastoreName
       Me.VEObject = .VEObject
+      Me.ToolsVersion = .ToolsVersion
+      Me.HardwareVersion = .HardwareVersion
+      Me.HardwareProfile = .HardwareProfile
+      Me.GuestOSProfile = .GuestOSProfile
+      Me.IsCustomizable = .IsCustomizable
+      Me.GuestCustomizationProperties = .GuestCustomizationProperties
+      Me.VirtualDisks = .VirtualDisks
+      Me.ClusterType = .ClusterType
+      Me.DatastoreType = .DatastoreType
+      Me.ResourcePoolType = .ResourcePoolType
     End With
   End Sub
 #End Region

@@ -11,6 +11,7 @@ Public Enum VirtualEnvironmentVersion As Byte
 
   VMware_5_0_0 = 5
   VMware_5_1_0 = 6
+  VMWare_vSphere6 = 7
 
   ''' <summary>
   ''' Citrix 81 and Microsoft 161 carry no release; only VMware versions are told apart.

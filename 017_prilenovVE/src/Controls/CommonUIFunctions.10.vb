@@ -14,7 +14,7 @@ Namespace Controls
         ''' Replaces the cached entry for this machine with the incoming object, then either updates
         ''' or removes its grid row.
         ''' </summary>
-        Private Sub m_clsVMEnv_RefreshChildProperties(ByVal VM As prileno.vVE.BusinessLogic.VirtualMachine)
+        Private Sub m_clsVMEnv_RefreshChildProperties(ByVal VM As VirtualMachine)
             Dim removeRow As Boolean
             If VM Is Nothing OrElse FlexVMs Is Nothing Then
                 Return
@@ -68,7 +68,7 @@ Namespace Controls
             End Try
         End Sub
 
-        Private Sub m_clsVMEnv_RefreshVMPowerStatus(ByVal VM As prileno.vVE.BusinessLogic.VirtualMachine)
+        Private Sub m_clsVMEnv_RefreshVMPowerStatus(ByVal VM As VirtualMachine)
             If VM Is Nothing OrElse FlexVMs Is Nothing Then
                 Return
             End If

@@ -104,15 +104,15 @@ Partial Friend Class CommonUIFunctions
 						End If
 					Else
 						Select Case objVM.PowerStatus
-							Case prileno.vvConnector.Connector.PowerState.On, prileno.vvConnector.Connector.PowerState.Transitioning
+							Case PowerState.On, PowerState.Transitioning
 								objVMCellRange.Image = m_imgVMOn
-							Case prileno.vvConnector.Connector.PowerState.Paused
+							Case PowerState.Paused
 								objVMCellRange.Image = m_imgVMPause
-							Case prileno.vvConnector.Connector.PowerState.Suspended
+							Case PowerState.Suspended
 								objVMCellRange.Image = m_imgVMPause
-							Case prileno.vvConnector.Connector.PowerState.Off
+							Case PowerState.Off
 								objVMCellRange.Image = m_imgVMOff
-							Case prileno.vvConnector.Connector.PowerState.Unknown
+							Case PowerState.Unknown
 								objVMCellRange.Image = m_imgVMError
 							Case Else
 								objVMCellRange.Image = Nothing
@@ -141,7 +141,7 @@ Partial Friend Class CommonUIFunctions
 			FlexVMs(RowIndex, GridCols.Memory.ToString) = objVM.Memory.ToString
 			FlexVMs(RowIndex, GridCols.OSSystem.ToString) = objVM.OSSystemname
 
-			If objVM.ToolsStatus = VirtualMachineToolsStatus.invalid Then
+			If objVM.ToolsStatus = VMToolsStatus.invalid Then
 				FlexVMs(RowIndex, GridCols.ToolsStatus.ToString) = String.Empty
 			Else
 				' The resource key is "ToolsStatus" plus the enum name, so every status except
@@ -248,9 +248,9 @@ Partial Friend Class CommonUIFunctions
 						End If
 
 						Select Case objSelectedVM.PowerStatus
-							Case prileno.vvConnector.Connector.PowerState.On
+							Case PowerState.On
 								bVMPoweredOn = True
-							Case prileno.vvConnector.Connector.PowerState.Unknown
+							Case PowerState.Unknown
 								bVMHasErrors = True
 							' Paused, Suspended and Transitioning all count as powered off here. A
 							' selection mixing On and Paused machines therefore enables neither

@@ -31,10 +31,6 @@ Namespace Controls
         ''' data.
         ''' </summary>
         Public Event GetEnvironmentClass As GetEnvironmentClassEventHandler
-        ''' <summary>
-        ''' Row lookups search this grid's ID column by Identifier or DBIndex.
-        ''' </summary>
-        Private WithEvents FlexVMs As C1FlexGrid
 #End Region
 
 
@@ -154,10 +150,10 @@ Namespace Controls
                                 Case CloneCreateResults.Successfully
                                     ' Detail text has the form "source|server|host", logged
                                     ' against the source machine's DBIndex.
-                                    Helper.ChangeLogAccessor.ChangeLog.InsertChangeLog(tmpVM.DBIndex, _
+                                    vCCAPI.Helper.ChangeLogAccessor.ChangeLog.InsertChangeLog(tmpVM.DBIndex, _
                                                                                        TopicTypes.VirtualMachines, _
                                                                                        Me.GetModuleType, _
-                                                                                       Helper.ChangeLogActions.AddItem, _
+                                                                                       vCCAPI.Helper.ChangeLogActions.AddItem, _
                                                                                        "VMCloned", _
                                                                                        tmpVM.Name & "|" & vmsEnv.ServerAddress & "|" & prop2Commit.Host.Name)
                             End Select
@@ -248,10 +244,10 @@ Namespace Controls
                     For Each tmpVM As VirtualMachine In selVMs
                         ' Entries are filed under the current tree node and topic, not per
                         ' machine. The detail is "source|source-Template".
-                        Helper.ChangeLogAccessor.ChangeLog.InsertChangeLog(Me.CurrentTreeNodeItem.Id, _
+                        vCCAPI.Helper.ChangeLogAccessor.ChangeLog.InsertChangeLog(Me.CurrentTreeNodeItem.Id, _
                                                                            Me.m_intTopic, _
                                                                            Me.GetModuleType, _
-                                                                           Helper.ChangeLogActions.CancelCloneVM, _
+                                                                           vCCAPI.Helper.ChangeLogActions.CancelCloneVM, _
                                                                            "CloneVMToTemplate", _
                                                                            tmpVM.Name & "|" & tmpVM.Name & "-Template")
                     Next
@@ -317,10 +313,10 @@ Namespace Controls
                 If (Me.VMEnvironment.ConvertTemplatesInVMs(tmp2VMProps, selVMs) = True) Then
                     For Each tmpVM As VirtualMachine In selVMs
                         ' Logged only when the whole conversion call reports success.
-                        Helper.ChangeLogAccessor.ChangeLog.InsertChangeLog(Me.CurrentTreeNodeItem.Id, _
+                        vCCAPI.Helper.ChangeLogAccessor.ChangeLog.InsertChangeLog(Me.CurrentTreeNodeItem.Id, _
                                                                            Me.m_intTopic, _
                                                                            Me.GetModuleType, _
-                                                                           Helper.ChangeLogActions.CancelCloneVM, _
+                                                                           vCCAPI.Helper.ChangeLogActions.CancelCloneVM, _
                                                                            "TemplateConvertInVM", _
                                                                            tmpVM.Name)
                     Next
@@ -349,10 +345,10 @@ Namespace Controls
                 ' No settings dialog is shown. The conversion takes only the selected list.
                 If (Me.VMEnvironment.ConvertVMsInTemplates(selVMs) = True) Then
                     For Each tmpVM As VirtualMachine In selVMs
-                        Helper.ChangeLogAccessor.ChangeLog.InsertChangeLog(Me.CurrentTreeNodeItem.Id, _
+                        vCCAPI.Helper.ChangeLogAccessor.ChangeLog.InsertChangeLog(Me.CurrentTreeNodeItem.Id, _
                                                                            Me.m_intTopic, _
                                                                            Me.GetModuleType, _
-                                                                           Helper.ChangeLogActions.CancelCloneVM, _
+                                                                           vCCAPI.Helper.ChangeLogActions.CancelCloneVM, _
                                                                            "VMConvertInTemplate", _
                                                                            tmpVM.Name)
                     Next

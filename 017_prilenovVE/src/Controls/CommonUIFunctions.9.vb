@@ -35,7 +35,6 @@ Namespace Controls
         'on first loading cancel button was pushed, so this is first load after push cancel
         'Is infrastructurepage
 
-        Friend WithEvents CreateWizard As CreateVMWizard
 
         'FormGrid for host properties
 

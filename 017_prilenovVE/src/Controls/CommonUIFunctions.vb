@@ -320,7 +320,7 @@ Namespace Controls
 
 				' The parent columns are removed first, so the layout saved for this page ID never
 				' contains them.
-				Helper.FlexGridHelper.SaveFlexGridProperties(FlexVMs, m_intPageID)
+				FlexGridHelper.SaveFlexGridProperties(FlexVMs, m_intPageID)
 				m_First = True
 			End If
 		End Sub

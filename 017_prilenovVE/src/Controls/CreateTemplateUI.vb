@@ -120,12 +120,12 @@ Public Class CreateTemplateUI
                     cur_CreateVM.Properties4Clone = oSourcePropertiesToCommit
                 End If
             Else
-                oSourcePropertiesToCommit = cur_CreateVM.Properties4Create
-                If cur_CreateVM.EditTemplate(oSourcePropertiesToCommit.Copy) = True Then
+                Dim oSourceCreateProperties As CreatePropertiesToCommit = cur_CreateVM.Properties4Create
+                If cur_CreateVM.EditTemplate(oSourceCreateProperties.Copy) = True Then
                     m_conSummit.ShowSummitData(cur_CreateVM.GetCreateSummitStrings)
                     m_bChanged = True
                 Else
-                    cur_CreateVM.Properties4Create = CType(oSourcePropertiesToCommit, CreatePropertiesToCommit)
+                    cur_CreateVM.Properties4Create = oSourceCreateProperties
                 End If
             End If
             ' Runs after every edit, whether accepted or cancelled.

@@ -79,22 +79,22 @@ Namespace Controls
 			End Set
 		End Property
 
-		Public WriteOnly Property VirtualEnvironmentList() As System.Collections.Generic.Dictionary(Of Integer, vVE.Logic.VirtualEnvironment)
-			Set(ByVal Value As System.Collections.Generic.Dictionary(Of Integer, vVE.Logic.VirtualEnvironment))
+		Public WriteOnly Property VirtualEnvironmentList() As System.Collections.Generic.Dictionary(Of Integer, VirtualEnvironment)
+			Set(ByVal Value As System.Collections.Generic.Dictionary(Of Integer, VirtualEnvironment))
                 CommonClass.EnvironmentList = Value
 			End Set
 		End Property
 #End Region
 
 		Public Overloads Sub Clear()
-            ClearMe(True)
+            CommonClass.Clear(True)
         End Sub
 
 		Public Sub ExpertModusChanged()
             CommonClass.ExpertModusChanged()
 		End Sub
 
-		Public Sub LoadDatas(ByVal TreenodeItemObject As prileno.vCCAPI.ITreeNodeItem, ByVal Childs As System.Collections.Generic.Dictionary(Of String, vVE.Logic.VirtualMachine), ByVal CreateProperties As Dictionary(Of Integer, vVE.Logic.CreatePropertiesToCommit), ByVal CloneProperties As Dictionary(Of Integer, vVE.Logic.PropertiesToCommit), ByVal IsLocked As Boolean)
+		Public Sub LoadDatas(ByVal TreenodeItemObject As prileno.vCCAPI.ITreeNodeItem, ByVal Childs As System.Collections.Generic.Dictionary(Of String, VirtualMachine), ByVal CreateProperties As Dictionary(Of Integer, CreatePropertiesToCommit), ByVal CloneProperties As Dictionary(Of Integer, PropertiesToCommit), ByVal IsLocked As Boolean)
 			Dim UserSetting As UserSetting
 
 			Try
@@ -123,7 +123,7 @@ Namespace Controls
 		''' <summary>
 		''' These handlers pass their arguments on unchanged as this control's own events.
 		''' </summary>
-		Private Sub m_clsCommon_CloneTaskFinish(ByVal CreatedVM As vVE.Logic.VirtualMachine, ByVal ItemID As Integer, ByVal Reload As Boolean)
+		Private Sub m_clsCommon_CloneTaskFinish(ByVal CreatedVM As VirtualMachine, ByVal ItemID As Integer, ByVal Reload As Boolean)
 			RaiseEvent CloneTaskFinish(CreatedVM, ItemID, Reload)
 		End Sub
 
@@ -131,14 +131,14 @@ Namespace Controls
 		''' ByRef on both levels lets a host handler replace VE2Fill, and the caller sees the new
 		''' object.
 		''' </summary>
-		Private Sub m_clsCommon_GetEnvironmentClass(ByRef VE2Fill As vVE.Logic.VirtualEnvironment)
+		Private Sub m_clsCommon_GetEnvironmentClass(ByRef VE2Fill As VirtualEnvironment)
             RaiseEvent FillEnvironmentClass(VE2Fill)
 		End Sub
 
 		''' <summary>
 		''' The host receives the same list reference, not a copy.
 		''' </summary>
-		Private Sub m_clsCommon_SetAssignments(ByRef ListOfItems As System.Collections.Generic.List(Of vVE.Logic.VirtualMachine))
+		Private Sub m_clsCommon_SetAssignments(ByRef ListOfItems As System.Collections.Generic.List(Of VirtualMachine))
 			RaiseEvent SaveAssignments(ListOfItems)
 		End Sub
 
@@ -153,7 +153,7 @@ Namespace Controls
 		Private Sub m_clsCommon_AddEnvironmentHandler()
 			' The Shared event is wired on the class, and the step event on the current
 			' m_clsEnvironment instance.
-			AddHandler vVE.Logic.VEConnector.ObjectChildCount, AddressOf m_clsEnvironment_HostChildCount
+			AddHandler VEConnector.ObjectChildCount, AddressOf m_clsEnvironment_HostChildCount
 			AddHandler m_clsEnvironment.StepReadObjectChilds, AddressOf m_clsEnvironment_ReadChildProperties
 		End Sub
 
@@ -170,7 +170,7 @@ Namespace Controls
             RaiseEvent ReloadTabPage()
         End Sub
 
-        Private Sub m_clsCommon_VmNetworkAdaptersRefreshed(ByVal virtualMachine As Logic.VirtualMachine)
+        Private Sub m_clsCommon_VmNetworkAdaptersRefreshed(ByVal virtualMachine As VirtualMachine)
             RaiseEvent VmNetworkAdaptersRefreshed(virtualMachine)
         End Sub
 

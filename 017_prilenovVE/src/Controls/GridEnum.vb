@@ -28,6 +28,7 @@ Namespace Controls
     UsedStorage
     ProvisionedStorage
     NotSharedStorage
+    ShowDetails
   End Enum
 
   Friend Enum GridStyles As Byte

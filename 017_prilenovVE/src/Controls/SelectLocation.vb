@@ -61,7 +61,7 @@ Public Class SelectLocation
 
     'Contains the Properties (PVS -> Def -> Cluster, or Site -> Container)
     Private WithEvents m_conProps As VEProperties = New VEProperties( _
-        vVECommonLib.VirtualEnvironmentType.ESXServer)
+        VirtualEnvironmentType.ESXServer)
 
     Private m_resMain As Resources.ResourceManager
 
@@ -123,11 +123,11 @@ Public Class SelectLocation
     Private ReadOnly Property GetExceptionSource() As vCCCommonLib.ExceptionHandler.vCCExceptionSource
         Get
             Select Case VMEnvironment.MyType
-                Case vVECommonLib.VirtualEnvironmentType.ESXServer
+                Case VirtualEnvironmentType.ESXServer
                     Return vCCCommonLib.ExceptionHandler.vCCExceptionSource.vCentralESX
-                Case vVECommonLib.VirtualEnvironmentType.VirtualCenter
+                Case VirtualEnvironmentType.VirtualCenter
                     Return vCCCommonLib.ExceptionHandler.vCCExceptionSource.vCentralVCenter
-                Case vVECommonLib.VirtualEnvironmentType.vVEnvironment
+                Case VirtualEnvironmentType.vVEnvironment
                     Return vCCCommonLib.ExceptionHandler.vCCExceptionSource.vCentralPVS
                 Case Else
                     ' Any connector type not listed above falls back to the general source.
@@ -212,13 +212,13 @@ Public Class SelectLocation
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property TemplateSettings() As Dictionary(Of vVECommonLib.VESettings, String)
+    Public Property TemplateSettings() As Dictionary(Of VESettings, String)
         Get
             ' Returns the dictionary itself, not a copy; SetPropertiesAsSaved writes into it, so
             ' the dictionary passed to LoadDatas is changed in place.
             Return m_lstSettings
         End Get
-        Set(ByVal value As Dictionary(Of vVECommonLib.VESettings, String))
+        Set(ByVal value As Dictionary(Of VESettings, String))
             m_lstSettings = value
         End Set
     End Property
@@ -475,7 +475,7 @@ Public Class SelectLocation
             ' A Nothing argument becomes an empty dictionary, so later key checks find nothing
             ' saved instead of throwing.
             If Settings Is Nothing Then
-                Me.TemplateSettings = New Dictionary(Of vVECommonLib.VESettings, String)
+                Me.TemplateSettings = New Dictionary(Of VESettings, String)
             Else
                 Me.TemplateSettings = Settings
             End If
@@ -491,7 +491,7 @@ Public Class SelectLocation
             ' throws KeyNotFoundException.
             If Me.TemplateSettings.ContainsKey(VESettings.VMTemplateID) Then
                 VMTemplateStruct = New VEStructureItem( _
-                    Me.TemplateSettings.Item(VESettings.KEY_VM_LABEL), Me.TemplateSettings.Item(VESettings.VMTemplateID), vVECommonLib.VEStructureTypes.vmTemplateFolder)
+                    Me.TemplateSettings.Item(VESettings.KEY_VM_LABEL), Me.TemplateSettings.Item(VESettings.VMTemplateID), VEStructureTypes.vmTemplateFolder)
             End If
             'Load the environments and VM templates
             Me.m_conEnvVMs.LoadData(Environments, StrEnv, VMTemplateStruct, Me.IsSubControl)

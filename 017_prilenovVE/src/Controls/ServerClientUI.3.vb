@@ -312,11 +312,11 @@ Namespace Controls
             CreateDirectly()
             ' Refresh machine tasks
             Try
-                Reporting.ReportingAccessor.Report.UpdateHistoryValue(m_clsTreenodeItem.Text)
-                Reporting.ReportingAccessor.Report.InsertPreviewCommand(m_clsTreenodeItem.Id, m_CreateWizard.Properties4Clone.VirtualMachineItem.Name, 16000, m_CreateWizard.Properties4Clone.VirtualMachineItem.Name, Date.Now.ToUniversalTime())
-                Reporting.ReportingAccessor.Report.UpdateCommand(m_clsTreenodeItem.Text, m_CreateWizard.Properties4Clone.VirtualMachineItem.Name, 1, 16000, 0, "", Date.Now.ToUniversalTime(), 1, 5)
-                Reporting.ReportingAccessor.Report.DeleteAlert(m_clsTreenodeItem.Id)
-                Reporting.ReportingAccessor.Report.InsertAlert(m_clsTreenodeItem.Id)
+                ReportingAccessor.Report.UpdateHistoryValue(m_clsTreenodeItem.Text)
+                ReportingAccessor.Report.InsertPreviewCommand(m_clsTreenodeItem.Id, m_CreateWizard.Properties4Clone.VirtualMachineItem.Name, 16000, m_CreateWizard.Properties4Clone.VirtualMachineItem.Name, Date.Now.ToUniversalTime())
+                ReportingAccessor.Report.UpdateCommand(m_clsTreenodeItem.Text, m_CreateWizard.Properties4Clone.VirtualMachineItem.Name, 1, 16000, 0, "", Date.Now.ToUniversalTime(), 1, 5)
+                ReportingAccessor.Report.DeleteAlert(m_clsTreenodeItem.Id)
+                ReportingAccessor.Report.InsertAlert(m_clsTreenodeItem.Id)
             Catch ex As Exception
                 RaiseEvent CloningStarted(m_clsTreenodeItem.Id, m_CreateWizard.Properties4Clone.VirtualMachineItem.Name)
             End Try
@@ -376,11 +376,11 @@ Namespace Controls
 
                         m_clsVEConnector.CreateVM(.Properties4Create)
 
-                        Reporting.ReportingAccessor.Report.UpdateHistoryValue(m_clsTreenodeItem.Text)
-                        Reporting.ReportingAccessor.Report.InsertPreviewCommand(m_clsTreenodeItem.Id, "NEW VM CREATED", 16000, "NEW VM CREATED", Date.Now.ToUniversalTime())
-                        Reporting.ReportingAccessor.Report.UpdateCommand(m_clsTreenodeItem.Text, "NEW VM CREATED", 1, 16000, 0, "", Date.Now.ToUniversalTime(), 1, 5)
-                        Reporting.ReportingAccessor.Report.DeleteAlert(m_clsTreenodeItem.Id)
-                        Reporting.ReportingAccessor.Report.InsertAlert(m_clsTreenodeItem.Id)
+                        ReportingAccessor.Report.UpdateHistoryValue(m_clsTreenodeItem.Text)
+                        ReportingAccessor.Report.InsertPreviewCommand(m_clsTreenodeItem.Id, "NEW VM CREATED", 16000, "NEW VM CREATED", Date.Now.ToUniversalTime())
+                        ReportingAccessor.Report.UpdateCommand(m_clsTreenodeItem.Text, "NEW VM CREATED", 1, 16000, 0, "", Date.Now.ToUniversalTime(), 1, 5)
+                        ReportingAccessor.Report.DeleteAlert(m_clsTreenodeItem.Id)
+                        ReportingAccessor.Report.InsertAlert(m_clsTreenodeItem.Id)
                     End If
                 End With
             Catch ex As Exception
@@ -448,11 +448,11 @@ Namespace Controls
 
                             ' This five-call reporting sequence also appears in the direct and
                             ' new-config create paths. Keep them in the same order.
-                            Reporting.ReportingAccessor.Report.UpdateHistoryValue(m_clsTreenodeItem.Text)
-                            Reporting.ReportingAccessor.Report.InsertPreviewCommand(m_clsTreenodeItem.Id, .Properties4Clone.VirtualMachineItem.DisplayName, 16000, .Properties4Clone.VirtualMachineItem.DisplayName, Date.Now.ToUniversalTime())
-                            Reporting.ReportingAccessor.Report.UpdateCommand(m_clsTreenodeItem.Text, .Properties4Clone.VirtualMachineItem.DisplayName, 1, 16000, 0, "", Date.Now.ToUniversalTime(), 1, 5)
-                            Reporting.ReportingAccessor.Report.DeleteAlert(m_clsTreenodeItem.Id)
-                            Reporting.ReportingAccessor.Report.InsertAlert(m_clsTreenodeItem.Id)
+                            ReportingAccessor.Report.UpdateHistoryValue(m_clsTreenodeItem.Text)
+                            ReportingAccessor.Report.InsertPreviewCommand(m_clsTreenodeItem.Id, .Properties4Clone.VirtualMachineItem.DisplayName, 16000, .Properties4Clone.VirtualMachineItem.DisplayName, Date.Now.ToUniversalTime())
+                            ReportingAccessor.Report.UpdateCommand(m_clsTreenodeItem.Text, .Properties4Clone.VirtualMachineItem.DisplayName, 1, 16000, 0, "", Date.Now.ToUniversalTime(), 1, 5)
+                            ReportingAccessor.Report.DeleteAlert(m_clsTreenodeItem.Id)
+                            ReportingAccessor.Report.InsertAlert(m_clsTreenodeItem.Id)
 
                             ' VMOnCreate is raised before the create worker starts, so handlers
                             ' see the new task id first.

@@ -103,7 +103,7 @@ Partial Public Class StructureObjectUI
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub Clear()
-        Me.ClearMe()
+        CommonClass.Clear(True)
     End Sub
 
 #End Region

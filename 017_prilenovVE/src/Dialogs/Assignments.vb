@@ -565,15 +565,15 @@ Namespace Dialogs
                                 String.Compare(.Item(row.Index, GridCols.Name.ToString()).ToString(), _
                                                vm.Name, True) = 0) Then
                                 'Wenn die VM nicht in der Liste der verfügbaren VMs vorhanden ist, Eintrag leer lassen
-                                If (Not m_lstAvailable.ContainsKey(vm.Identifier())) Then
+                                If (Not m_lstAvailable.ContainsKey(vm.Identifier)) Then
                                     ' This leaves only the row loop. A machine that is not
                                     ' available is then skipped for every row, and those rows stay
                                     ' empty.
                                     Exit For
                                 End If
 
-                                .Item(row.Index, GridCols.Computername.ToString()) = vm.Name()
-                                .Item(row.Index, GridCols.Identifier.ToString()) = vm.Identifier()
+                                .Item(row.Index, GridCols.Computername.ToString()) = vm.Name
+                                .Item(row.Index, GridCols.Identifier.ToString()) = vm.Identifier
                                 .Rows(row.Index).UserData = vm.Copy()
 
                                 cellVMICon = .GetCellRange(row.Index, .Cols(GridCols.IconCol.ToString()).Index)

@@ -28,7 +28,7 @@ Namespace Dialogs
         Protected WizardPages As New Queue(Of IVECreateWizardPage)
         Protected CloneWizardPages As New Queue(Of IVECreateViaCloneWizardPage)
         Private m_Environment As VirtualEnvironment
-        Private m_resMain As Resources.ResourceManager
+        Private m_resMain As System.Resources.ResourceManager
         Private m_resVE As ResourceManager
         Private m_Props4Create As CreatePropertiesToCommit
         Private m_Props4Clone As PropertiesToCommit
@@ -137,15 +137,15 @@ Namespace Dialogs
             End Set
         End Property
 
-        Protected Property MainStrings() As Resources.ResourceManager
+        Protected Property MainStrings() As System.Resources.ResourceManager
             Get
                 If m_resMain Is Nothing Then
                     ' Loaded from the vVEResources assembly on first use, then reused.
-                    m_resMain = New Resources.ResourceManager("prileno.vVEResources.MainStringResources", System.Reflection.Assembly.Load("vVEResources"))
+                    m_resMain = New System.Resources.ResourceManager("prileno.vVEResources.MainStringResources", System.Reflection.Assembly.Load("vVEResources"))
                 End If
                 Return m_resMain
             End Get
-            Set(value As Resources.ResourceManager)
+            Set(value As System.Resources.ResourceManager)
                 m_resMain = value
             End Set
         End Property
@@ -221,9 +221,9 @@ Namespace Dialogs
                 If m_resVE Is Nothing Then
                     Select Case m_Type
                         Case VirtualEnvironmentType.ESX
-                            m_resVE = New Resources.ResourceManager("prileno.vVEResources.ESXStringResources", System.Reflection.Assembly.Load("vVEResources"))
+                            m_resVE = New System.Resources.ResourceManager("prileno.vVEResources.ESXStringResources", System.Reflection.Assembly.Load("vVEResources"))
                         Case VirtualEnvironmentType.Hyper_V
-                            m_resVE = New Resources.ResourceManager("prileno.vVEResources.MSHStringResources", System.Reflection.Assembly.Load("vVEResources"))
+                            m_resVE = New System.Resources.ResourceManager("prileno.vVEResources.MSHStringResources", System.Reflection.Assembly.Load("vVEResources"))
                         Case VirtualEnvironmentType.Xen
                     End Select
                 End If

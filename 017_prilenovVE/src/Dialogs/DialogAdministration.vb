@@ -62,7 +62,7 @@ Public MustInherit Class DialogAdministration
         End Set
     End Property
 
-    Public Property CurrentTreeNodeItem() As ITreeNodeItem Implements ICustomNewDialogList.CurrentTreeNodeItem
+    Public Property CurrentTreeNodeItem() As ITreeNodeItem Implements ICustomNewDialogList.CurrentTreeNodeItem, ICustomNewDialog.CurrentTreeNodeItem
         Get
             ' Always Nothing, and the setter ignores its value.
             Return Nothing
@@ -198,7 +198,7 @@ Public MustInherit Class DialogAdministration
     ''' Returns the wizard result. If an exception is logged, the function ends without a Return and
     ''' so yields DialogResult.None.
     ''' </summary>
-    Public Function StartDialog() As DialogResult
+    Public Function StartDialog() As DialogResult Implements ICustomNewDialog.StartDialog
         Dim StrServer As String = String.Empty
         Dim StrUser As String = String.Empty
         Dim objType As ObjectTypes

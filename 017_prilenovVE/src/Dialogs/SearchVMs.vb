@@ -44,7 +44,7 @@ Friend Class SearchVMs
     Private m_lstVMs As Generic.Dictionary(Of String, VirtualMachine)
     Private m_imgTemplate As Image
     Private m_imgProcessStarted As Image
-    Private m_resMain As Resources.ResourceManager
+    Private m_resMain As System.Resources.ResourceManager
 
     'this group is needed if the search is ran directly in the task configuration
     Private m_Directly As Boolean
@@ -71,16 +71,16 @@ Friend Class SearchVMs
 
     'Private Properties
 #Region "Pivate Properties"
-    Private Property MainResources() As Resources.ResourceManager
+    Private Property MainResources() As System.Resources.ResourceManager
         Get
             If m_resMain Is Nothing Then
                 ' This default is loaded only when no caller has set the manager, for example
                 ' before LoadVMs or LoadVMsAsync supplies one.
-                m_resMain = New Resources.ResourceManager("prileno.vVEResources.MainStringResources", System.Reflection.Assembly.Load("vVEResources"))
+                m_resMain = New System.Resources.ResourceManager("prileno.vVEResources.MainStringResources", System.Reflection.Assembly.Load("vVEResources"))
             End If
             Return m_resMain
         End Get
-        Set(ByVal Value As Resources.ResourceManager)
+        Set(ByVal Value As System.Resources.ResourceManager)
             m_resMain = Value
         End Set
     End Property
@@ -443,7 +443,7 @@ Friend Class SearchVMs
 
     'Public functions and methods
 #Region "Public Functions and Methods"
-    Friend Sub LoadVMsAsync(ByVal Connector As VEConnector, ByVal CurrentEnvironment As VirtualEnvironment, ByVal DefaultText As String, ByVal StringResources As Resources.ResourceManager, ByVal SearchDirectly As Boolean)
+    Friend Sub LoadVMsAsync(ByVal Connector As VEConnector, ByVal CurrentEnvironment As VirtualEnvironment, ByVal DefaultText As String, ByVal StringResources As System.Resources.ResourceManager, ByVal SearchDirectly As Boolean)
         ' This must be set before Initialize, which reads column captions and labels through
         ' MainResources.
         MainResources = StringResources
@@ -459,12 +459,12 @@ Friend Class SearchVMs
         LoadVMsThread()
     End Sub
 
-    Friend Sub LoadVMs(ByVal Connector As VEConnector, ByVal DefaultText As String, ByVal StringResources As Resources.ResourceManager, ByVal VMList As Generic.Dictionary(Of String, VirtualMachine))
+    Friend Sub LoadVMs(ByVal Connector As VEConnector, ByVal DefaultText As String, ByVal StringResources As System.Resources.ResourceManager, ByVal VMList As Generic.Dictionary(Of String, VirtualMachine))
         ' Defaults SearchDirectly to False.
         LoadVMs(Connector, DefaultText, StringResources, VMList, False)
     End Sub
 
-    Friend Sub LoadVMs(ByVal Connector As VEConnector, ByVal DefaultText As String, ByVal StringResources As Resources.ResourceManager, ByVal VMList As Generic.Dictionary(Of String, VirtualMachine), ByVal SearchDirectly As Boolean)
+    Friend Sub LoadVMs(ByVal Connector As VEConnector, ByVal DefaultText As String, ByVal StringResources As System.Resources.ResourceManager, ByVal VMList As Generic.Dictionary(Of String, VirtualMachine), ByVal SearchDirectly As Boolean)
         ' Turns Nothing into an empty string so the text box and the search get an empty string.
         If String.IsNullOrEmpty(DefaultText) Then DefaultText = String.Empty
         MainResources = StringResources

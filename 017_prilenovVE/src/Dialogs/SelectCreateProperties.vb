@@ -30,7 +30,7 @@ Friend Class SelectCreateProperties
     Private Property MainResources() As ResourceManager
         Get
             If m_resMain Is Nothing Then
-                m_resMain = New Resources.ResourceManager("prileno.vVEResources.MainStringResources", _
+                m_resMain = New System.Resources.ResourceManager("prileno.vVEResources.MainStringResources", _
                                                           System.Reflection.Assembly.Load("vVEResources"))
             End If
             Return m_resMain

@@ -91,20 +91,20 @@ Public Class SelectStorageAndDatastore
     ''' <summary>
     ''' Nothing when the short Initialize overload is used; it is passed to the event args as it is.
     ''' </summary>
-    Private m_SelectedVirtualMachines As List(Of DataClasses.VirtualMachine)
+    Private m_SelectedVirtualMachines As List(Of VirtualMachine)
 
     ''' <summary>
     ''' Returns Nothing if no storage row is selected.
     ''' </summary>
-    Friend ReadOnly Property GetSelectedItem() As DataClasses.VEStructureItem
+    Friend ReadOnly Property GetSelectedItem() As VEStructureItem
         Get
-            Dim selectedItem As DataClasses.VEStructureItem = Nothing
-            If Me.m_SelectStorageListView.SelectedItems.Count > 0 AndAlso TypeOf Me.m_SelectStorageListView.SelectedItems(0).Tag Is DataClasses.VEStructureItem Then
-                Dim selectedStorage As DataClasses.VEStructureItem = DirectCast(Me.m_SelectStorageListView.SelectedItems(0).Tag, DataClasses.VEStructureItem)
+            Dim selectedItem As VEStructureItem = Nothing
+            If Me.m_SelectStorageListView.SelectedItems.Count > 0 AndAlso TypeOf Me.m_SelectStorageListView.SelectedItems(0).Tag Is VEStructureItem Then
+                Dim selectedStorage As VEStructureItem = DirectCast(Me.m_SelectStorageListView.SelectedItems(0).Tag, VEStructureItem)
                 ' A datastore is returned only for a cluster with the box checked and a datastore
                 ' row selected. In every other case the storage row itself is returned.
-                If selectedStorage.MyType = DataClasses.VEStructureTypes.DatastoreCluster AndAlso Me.m_DisableStorageDRSCheckBox.Checked AndAlso Me.m_SelectDatastoreListView.SelectedItems.Count > 0 AndAlso TypeOf Me.m_SelectDatastoreListView.SelectedItems(0).Tag Is DataClasses.VEStructureItem Then
-                    selectedItem = DirectCast(Me.m_SelectDatastoreListView.SelectedItems(0).Tag, DataClasses.VEStructureItem)
+                If selectedStorage.MyType = VEStructureTypes.DatastoreCluster AndAlso Me.m_DisableStorageDRSCheckBox.Checked AndAlso Me.m_SelectDatastoreListView.SelectedItems.Count > 0 AndAlso TypeOf Me.m_SelectDatastoreListView.SelectedItems(0).Tag Is VEStructureItem Then
+                    selectedItem = DirectCast(Me.m_SelectDatastoreListView.SelectedItems(0).Tag, VEStructureItem)
                 Else
                     selectedItem = selectedStorage
                 End If
@@ -126,24 +126,24 @@ Public Class SelectStorageAndDatastore
         End Set
     End Property
 
-    Public Sub Initialize(ByVal ValueLabel As String, ByVal VEType As DataClasses.VirtualEnvironmentType, ByVal SelectObjects As SortedList(Of String, DataClasses.VEStructureItem))
+    Public Sub Initialize(ByVal ValueLabel As String, ByVal VEType As VirtualEnvironmentType, ByVal SelectObjects As SortedList(Of String, VEStructureItem))
         Me.Initialize(ValueLabel, VEType, SelectObjects, Nothing)
     End Sub
 
     ''' <summary>
     ''' Call once before showing the dialog. Columns and rows are appended, not replaced.
     ''' </summary>
-    Public Sub Initialize(ByVal ValueLabel As String, ByVal VEType As DataClasses.VirtualEnvironmentType, ByVal SelectObjects As SortedList(Of String, DataClasses.VEStructureItem), ByVal selectedVirtualMachines As List(Of DataClasses.VirtualMachine))
+    Public Sub Initialize(ByVal ValueLabel As String, ByVal VEType As VirtualEnvironmentType, ByVal SelectObjects As SortedList(Of String, VEStructureItem), ByVal selectedVirtualMachines As List(Of VirtualMachine))
         m_SelectedVirtualMachines = selectedVirtualMachines
 
         'set icon
         Select Case VEType
             ' Other environment types keep the default form icon.
-            Case vVE.DataClasses.VirtualEnvironmentType.vvm
+            Case VirtualEnvironmentType.vvm
                 Me.Icon = New Icon(System.Reflection.Assembly.Load("vVEResources").GetManifestResourceStream("prileno.vVEResources.vvmcategorie.ico"))
-            Case vVE.DataClasses.VirtualEnvironmentType.vcxs
+            Case VirtualEnvironmentType.vcxs
                 Me.Icon = New Icon(System.Reflection.Assembly.Load("vVEResources").GetManifestResourceStream("prileno.vVEResources.vcxscategorie.ico"))
-            Case vVE.DataClasses.VirtualEnvironmentType.vvap
+            Case VirtualEnvironmentType.vvap
                 Me.Icon = New Icon(System.Reflection.Assembly.Load("vVEResources").GetManifestResourceStream("prileno.vVEResources.vmshcategorie.ico"))
         End Select
 
@@ -211,12 +211,12 @@ Public Class SelectStorageAndDatastore
         Me.m_SelectDatastoreListView.HeaderStyle = ColumnHeaderStyle.Clickable
 
         'Datastores in clusters
-        Dim storageiestofdatastores As New SortedList(Of String, DataClasses.VEStructureItem)
+        Dim storageiestofdatastores As New SortedList(Of String, VEStructureItem)
         ' Maps each cluster member's Identifier to its cluster. If a datastore sits in two
         ' clusters, the first cluster wins.
-        For Each storage As DataClasses.VEStructureItem In SelectObjects.Values
-            If storage.MyType = DataClasses.VEStructureTypes.DatastoreCluster Then
-                For Each datastore As DataClasses.VEStructureItem In storage.Datastores.Values
+        For Each storage As VEStructureItem In SelectObjects.Values
+            If storage.MyType = VEStructureTypes.DatastoreCluster Then
+                For Each datastore As VEStructureItem In storage.Datastores.Values
                     If Not storageiestofdatastores.ContainsKey(datastore.Identifier) Then
                         storageiestofdatastores.Add(datastore.Identifier, storage)
                     End If
@@ -227,10 +227,10 @@ Public Class SelectStorageAndDatastore
         ' Datastores that belong to a listed cluster are left out of the top list and can only be
         ' reached through their cluster. Membership is matched by Identifier, not by the
         ' SelectObjects key.
-        For Each storage As DataClasses.VEStructureItem In SelectObjects.Values
+        For Each storage As VEStructureItem In SelectObjects.Values
             If Not storageiestofdatastores.ContainsKey(storage.Identifier) Then
                 Dim storageLvI As ListViewItem
-                If storage.MyType = DataClasses.VEStructureTypes.DatastoreCluster Then
+                If storage.MyType = VEStructureTypes.DatastoreCluster Then
                     storageLvI = New ListViewItem(storage.Name, 1)
                 Else
                     storageLvI = New ListViewItem(storage.Name, 0)
@@ -241,7 +241,7 @@ Public Class SelectStorageAndDatastore
                 storageLvI.SubItems.Add(storage.CapacityTotal.ToString("F") & Me.m_CapacityUnit)
                 storageLvI.SubItems.Add(storage.CapacityFree.ToString("F") & Me.m_CapacityUnit)
                 storageLvI.SubItems.Add(storage.PhysicalStorageType)
-                If storage.MyType = DataClasses.VEStructureTypes.DatastoreCluster Then
+                If storage.MyType = VEStructureTypes.DatastoreCluster Then
                     If storage.IsDRSEnabled Then
                         storageLvI.SubItems.Add(Me.MainResources.GetString("ValueStorageDRSEnabled"))
                     Else
@@ -273,15 +273,15 @@ Public Class SelectStorageAndDatastore
     Private Sub m_SelectStorageListView_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_SelectStorageListView.SelectedIndexChanged
         If TypeOf sender Is ListView Then
             Dim listView As ListView = DirectCast(sender, ListView)
-            If listView.SelectedItems.Count > 0 AndAlso TypeOf listView.SelectedItems(0).Tag Is DataClasses.VEStructureItem Then
-                Dim selectedStorage As DataClasses.VEStructureItem = DirectCast(listView.SelectedItems(0).Tag, DataClasses.VEStructureItem)
-                If selectedStorage.MyType = DataClasses.VEStructureTypes.DatastoreCluster Then
+            If listView.SelectedItems.Count > 0 AndAlso TypeOf listView.SelectedItems(0).Tag Is VEStructureItem Then
+                Dim selectedStorage As VEStructureItem = DirectCast(listView.SelectedItems(0).Tag, VEStructureItem)
+                If selectedStorage.MyType = VEStructureTypes.DatastoreCluster Then
                     'fill select datastore list view with datastores of the selected datastore cluster
                     If selectedStorage.Datastores IsNot Nothing Then
                         ' This appends without clearing. When the selection moves, the ListView
                         ' first reports a state with nothing selected, and the last branch of this
                         ' handler empties the list then.
-                        For Each datastore As DataClasses.VEStructureItem In selectedStorage.Datastores.Values
+                        For Each datastore As VEStructureItem In selectedStorage.Datastores.Values
                             Dim datastoreLvI As New ListViewItem(datastore.Name)
                             datastoreLvI.Tag = datastore
                             datastoreLvI.SubItems.Add(datastore.CapacityTotal.ToString("F") & Me.m_CapacityUnit)
@@ -348,7 +348,7 @@ Public Class SelectStorageAndDatastore
     ''' Raises the event synchronously. With several handlers, the value left in the args by the
     ''' last handler decides.
     ''' </summary>
-    Private Function CanUseRecommendation(ByVal datastoreCluster As DataClasses.VEStructureItem) As Boolean
+    Private Function CanUseRecommendation(ByVal datastoreCluster As VEStructureItem) As Boolean
         Dim e As New CanUseStorageDrsRecommendationEventArgs(datastoreCluster, Me.m_SelectedVirtualMachines)
         RaiseEvent CanUseDrsRecommendation(Me, e)
         Return e.CanUseStorageDrsRecommendation

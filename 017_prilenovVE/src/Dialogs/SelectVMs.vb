@@ -287,13 +287,13 @@ Public Class SelectVMs
             vmImageIndex = 5
         Else
             Select Case vm.PowerStatus
-                Case vCCAPI.PowerState.PoweredOn, vCCAPI.PowerState.Missed
+                Case PowerState.PoweredOn, PowerState.Missed
                     vmImageIndex = 0
-                Case vCCAPI.PowerState.PoweredOff
+                Case PowerState.PoweredOff
                     vmImageIndex = 1
-                Case vCCAPI.PowerState.Paused, vCCAPI.PowerState.Suspended
+                Case PowerState.Paused, PowerState.Suspended
                     vmImageIndex = 2
-                Case vCCAPI.PowerState.Invalid
+                Case PowerState.Invalid
                     vmImageIndex = 3
                 Case Else
                     vmImageIndex = 4

@@ -20,13 +20,13 @@ Namespace Dialogs
         ''' Only the three listed platform types get their own icon. Any other type keeps the form's
         ''' default icon.
         ''' </summary>
-        Friend Sub Initialze(ByVal VEType As prileno.vSIT.VirtualEnvironmentType)
+        Friend Sub Initialze(ByVal VEType As VirtualEnvironmentType)
             Select Case VEType
-                Case vSIT.VirtualEnvironmentType.VirtualMachineXen
+                Case VirtualEnvironmentType.VirtualMachineXen
                     Me.Icon = New System.Drawing.Icon(System.Reflection.Assembly.Load("vVEResources").GetManifestResourceStream("prileno.vVEResources.vcxscategorie.ico"))
-                Case vSIT.VirtualEnvironmentType.VirtualMachineVMware
+                Case VirtualEnvironmentType.VirtualMachineVMware
                     Me.Icon = New System.Drawing.Icon(System.Reflection.Assembly.Load("vVEResources").GetManifestResourceStream("prileno.vVEResources.vvmcategorie.ico"))
-                Case vSIT.VirtualEnvironmentType.VirtualMachineMicrosoft
+                Case VirtualEnvironmentType.VirtualMachineMicrosoft
                     Me.Icon = New System.Drawing.Icon(System.Reflection.Assembly.Load("vVEResources").GetManifestResourceStream("prileno.vVEResources.vmshcategorie.ico"))
             End Select
 
@@ -40,7 +40,7 @@ Namespace Dialogs
         End Sub
 
         Friend Sub SetParameter(ByVal VEClass As VEConnector, ByVal CurrentEnvironment As VirtualEnvironment, ByVal ObjectItem As VEStructureItem, ByVal UIIsLocked As Boolean)
-            If VEClass.MyType = vSIT.VirtualEnvironmentType.VirtualMachineMicrosoft Then
+            If VEClass.MyType = VirtualEnvironmentType.VirtualMachineMicrosoft Then
                 ' Every colon and ampersand is removed from the resource text, so a label-style
                 ' text such as "&Alarms:" becomes "Alarms" before the item name is appended.
                 Me.Text = m_conProps.MainResources.GetString("TasksEventsAlarmsMSH").Replace(":", String.Empty).Replace("&", String.Empty) & " - " & ObjectItem.Name

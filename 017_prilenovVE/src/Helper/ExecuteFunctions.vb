@@ -28,10 +28,10 @@ Namespace Helper
         ''' <summary>
         ''' Returns the right exceptionsource for the type
         ''' </summary>
-        Private Default ReadOnly Property GetExceptionSource(EnvironmentConnector As VEConnector) As vCCExceptionSource
+        Private ReadOnly Property GetExceptionSource(EnvironmentConnector As VEConnector) As vCCExceptionSource
             Get
-                ' Default property of the class. Types without their own source fall back to the
-                ' generic vVE source, so logging still gets a valid value.
+                ' Types without their own source fall back to the generic vVE source, so logging
+                ' still gets a valid value.
                 Select Case EnvironmentConnector.MyType
                     Case VirtualEnvironmentType.VirtualCenter
                         Return vCCExceptionSource.vVE_VirtualCenter

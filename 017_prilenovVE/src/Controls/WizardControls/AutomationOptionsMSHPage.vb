@@ -49,7 +49,7 @@ Public Class AutomationOptionsMSHPage
             Return m_strTitle
         End Get
     End Property
-    Public ReadOnly Property IsCustomPage() As Boolean Implements IWizardUserControl.IsCustomPage
+    Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return m_bCustom
         End Get
@@ -57,7 +57,7 @@ Public Class AutomationOptionsMSHPage
     ''' <summary>
     ''' This is not part of any implemented interface; the value is only stored and returned here.
     ''' </summary>
-    Public Property IsCloneTemplatePage() As Boolean
+    Public Property IsCloneTemplatePage() As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
         Get
             Return m_bCloneTempPage
         End Get
@@ -65,7 +65,7 @@ Public Class AutomationOptionsMSHPage
             m_bCloneTempPage = value
         End Set
     End Property
-    Public Property PageIndex() As Integer Implements IWizardUserControl.PageIndex
+    Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return m_intIndex
         End Get
@@ -73,7 +73,7 @@ Public Class AutomationOptionsMSHPage
             m_intIndex = value
         End Set
     End Property
-    Public Property PageIsVisible() As Boolean Implements IWizardUserControl.PageIsVisible
+    Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return m_bVisible
         End Get
@@ -81,7 +81,7 @@ Public Class AutomationOptionsMSHPage
             m_bVisible = value
         End Set
     End Property
-    Public Property PageKey() As String Implements IWizardUserControl.PageKey
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return m_strKey
         End Get

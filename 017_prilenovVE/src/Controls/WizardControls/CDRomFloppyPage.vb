@@ -45,12 +45,12 @@ Public Class CDRomFloppyPage
             Return m_strTitle
         End Get
     End Property
-    Public ReadOnly Property IsCustomPage() As Boolean Implements IWizardUserControl.IsCustomPage
+    Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return m_bCustom
         End Get
     End Property
-    Public Property PageIndex() As Integer Implements IWizardUserControl.PageIndex
+    Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return m_intIndex
         End Get
@@ -58,7 +58,7 @@ Public Class CDRomFloppyPage
             m_intIndex = value
         End Set
     End Property
-    Public Property PageKey() As String Implements IWizardUserControl.PageKey
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return m_strKey
         End Get
@@ -66,7 +66,7 @@ Public Class CDRomFloppyPage
             m_strKey = value
         End Set
     End Property
-    Public Property PageIsVisible() As Boolean Implements IWizardUserControl.PageIsVisible
+    Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return m_bVisible
         End Get

@@ -58,13 +58,13 @@ Public Class CloneOptionsPage
         End Get
     End Property
 
-    Public ReadOnly Property IsCustomPage() As Boolean Implements prileno.vCCAPI.Wizard.IWizardUserControl.IsCustomPage
+    Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return m_bCustom
         End Get
     End Property
 
-    Public Property IsCloneTemplatePage() As Boolean Implements prileno.vCCAPI.Wizard.IWizardUserControl.IsCloneTemplatePage
+    Public Property IsCloneTemplatePage() As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
         Get
             Return m_bCloneTempPage
         End Get
@@ -73,7 +73,7 @@ Public Class CloneOptionsPage
         End Set
     End Property
 
-    Public Property PageIndex() As Integer Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageIndex
+    Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return m_intIndex
         End Get
@@ -82,7 +82,7 @@ Public Class CloneOptionsPage
         End Set
     End Property
 
-    Public Property PageIsVisible() As Boolean Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageIsVisible
+    Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return m_bVisible
         End Get
@@ -91,7 +91,7 @@ Public Class CloneOptionsPage
         End Set
     End Property
 
-    Public Property PageKey() As String Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageKey
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return m_strKey
         End Get

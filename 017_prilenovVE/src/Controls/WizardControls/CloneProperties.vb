@@ -104,14 +104,14 @@ Friend Class CloneProperties
 #End Region
 
 
-    Private Sub m_objTemplate_FillEnvironmentClass(ByRef VE2Fill As prileno.vCCAPI.VirtualEnvironment) Handles m_objTemplate.FillEnvironmentClass
+    Private Sub m_objTemplate_FillEnvironmentClass(ByRef VE2Fill As VirtualEnvironment) Handles m_objTemplate.FillEnvironmentClass
         ' VE2Fill is passed ByRef through both events, so a handler that assigns it changes the
         ' variable the SelectLocation raised.
         RaiseEvent FillEnvironmentClass(VE2Fill)
 
     End Sub
 
-    Private Sub m_objTemplate_EnvironmentChanged(ByVal SelectedVE As prileno.vCCAPI.VirtualEnvironment) Handles m_objTemplate.EnvironmentChanged
+    Private Sub m_objTemplate_EnvironmentChanged(ByVal SelectedVE As VirtualEnvironment) Handles m_objTemplate.EnvironmentChanged
         If SelectedVE IsNot Nothing Then
             If String.IsNullOrEmpty(SelectedVE.ServerAddress) Then
             End If

@@ -31,7 +31,7 @@ Public Class ConfigurationTypePage
     ''' Tells whether this page itself is shown only for custom setups, not which option the user
     ''' chose.
     ''' </summary>
-    Public ReadOnly Property IsCustomPage() As Boolean
+    Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return Me.m_bCustom
         End Get
@@ -43,7 +43,7 @@ Public Class ConfigurationTypePage
         End Get
     End Property
 
-    Public Property PageIndex() As Integer
+    Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return Me.m_intIndex
         End Get
@@ -52,7 +52,7 @@ Public Class ConfigurationTypePage
         End Set
     End Property
 
-    Public Property PageKey() As String
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return Me.m_strKey
         End Get
@@ -61,7 +61,7 @@ Public Class ConfigurationTypePage
         End Set
     End Property
 
-    Public Property PageIsVisible() As Boolean
+    Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return Me.m_bVisible
         End Get
@@ -116,7 +116,7 @@ Public Class ConfigurationTypePage
         End Get
     End Property
 
-    Public Function ValidateDetails() As Boolean
+    Public Function ValidateDetails() As Boolean Implements IWizardUserControl.ValidateDetails
         ' Until the page is hosted, no wizard form is found and this returns False without
         ' touching other pages, so CheckedChanged raised by SetProperties beforehand does nothing.
         If Not (Me.Parent Is Nothing) AndAlso Me.m_WizardForm Is Nothing Then
@@ -164,15 +164,15 @@ Public Class ConfigurationTypePage
         End If
     End Sub
 
-    Public Sub GetProperties(ByRef PropertiesClass As vVE.Controls.WizardControls.CreatePropertiesToCommit) Implements vVE.Controls.WizardControls.IVECreateWizardPage.GetProperties
+    Public Sub GetProperties(ByRef PropertiesClass As CreatePropertiesToCommit) Implements IVECreateWizardPage.GetProperties
         PropertiesClass.IsCustomConfiguration = Me.optCustom.Checked
     End Sub
 
-    Public Sub GetSummitInfos(ByRef Infos As System.Collections.Generic.Queue(Of String)) Implements vVE.Controls.WizardControls.IVECreateWizardPage.GetSummitInfos
+    Public Sub GetSummitInfos(ByRef Infos As System.Collections.Generic.Queue(Of String)) Implements IVECreateWizardPage.GetSummitInfos
 
     End Sub
 
-    Public Sub SetProperties(ByVal PropertiesClass As vVE.Controls.WizardControls.CreatePropertiesToCommit) Implements vVE.Controls.WizardControls.IVECreateWizardPage.SetProperties
+    Public Sub SetProperties(ByVal PropertiesClass As CreatePropertiesToCommit) Implements IVECreateWizardPage.SetProperties
         ' No saved settings means Typical.
         If PropertiesClass Is Nothing Then
             Me.optTypical.Checked = True

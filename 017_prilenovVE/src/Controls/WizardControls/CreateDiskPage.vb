@@ -41,7 +41,7 @@ Public Class CreateDiskPage
 
 #Region "IWizardUserControl Properties"
 
-    Public ReadOnly Property IsCustomPage() As Boolean Implements IWizardUserControl.IsCustomPage
+    Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return m_bCustom
         End Get
@@ -59,7 +59,7 @@ Public Class CreateDiskPage
         End Get
     End Property
 
-    Public Property PageIndex() As Integer Implements IWizardUserControl.PageIndex
+    Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return m_intIndex
         End Get
@@ -68,7 +68,7 @@ Public Class CreateDiskPage
         End Set
     End Property
 
-    Public Property PageKey() As String Implements IWizardUserControl.PageKey
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return m_strKey
         End Get
@@ -77,7 +77,7 @@ Public Class CreateDiskPage
         End Set
     End Property
 
-    Public Property PageIsVisible() As Boolean Implements IWizardUserControl.PageIsVisible
+    Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return m_bVisible
         End Get
@@ -113,7 +113,7 @@ Public Class CreateDiskPage
 
 #End Region
 
-    Public Sub New(ByVal Index As Integer, ByVal Strings As Resources.ResourceManager, ByVal IsCustom As Boolean)
+    Public Sub New(ByVal Index As Integer, ByVal Strings As System.Resources.ResourceManager, ByVal IsCustom As Boolean)
         MyBase.New()
 
         'This call is required by the Windows Form Designer.
@@ -123,7 +123,7 @@ Public Class CreateDiskPage
         Initialize(Index, Index.ToString, Strings, IsCustom)
     End Sub
 
-    Public Sub New(ByVal Index As Integer, ByVal Key As String, ByVal Strings As Resources.ResourceManager, ByVal IsCustom As Boolean)
+    Public Sub New(ByVal Index As Integer, ByVal Key As String, ByVal Strings As System.Resources.ResourceManager, ByVal IsCustom As Boolean)
         MyBase.New()
 
         'This call is required by the Windows Form Designer.
@@ -137,7 +137,7 @@ Public Class CreateDiskPage
     ''' Both constructors use this. Setting SelectedIndex on the combos here already raises their
     ''' change handlers, before the page has a parent or CDRomOptions.
     ''' </summary>
-    Private Sub Initialize(ByVal Index As Integer, ByVal Key As String, ByVal Strings As Resources.ResourceManager, ByVal IsCustom As Boolean)
+    Private Sub Initialize(ByVal Index As Integer, ByVal Key As String, ByVal Strings As System.Resources.ResourceManager, ByVal IsCustom As Boolean)
         m_bCustom = IsCustom
         Me.PageIndex = Index
         Me.PageIsVisible = True
@@ -231,7 +231,7 @@ Public Class CreateDiskPage
     ''' datastore. It also clamps each counted size control to its unit's cap, through
     ''' GetCapacityInKB.
     ''' </summary>
-    Public Function ValidateDetails() As Boolean
+    Public Function ValidateDetails() As Boolean Implements IWizardUserControl.ValidateDetails
         Dim iNumber As Integer = DirectCast(cboDiskCount.Items(cboDiskCount.SelectedIndex), Generic.KeyValuePair(Of Integer, String)).Key
         Dim CapacityInKB As Long
         ' Only the first iNumber disks count. Disabled tabs keep their values but add nothing.

@@ -74,12 +74,12 @@ Public Class EnvironmentSourcePage
         End Get
     End Property
 
-    Public ReadOnly Property IsCustomPage() As Boolean Implements IWizardUserControl.IsCustomPage
+    Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return m_bCustom
         End Get
     End Property
-    Public Property IsCloneTemplatePage() As Boolean Implements IWizardUserControl.IsCloneTemplatePage
+    Public Property IsCloneTemplatePage() As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
         Get
             Return m_bCloneTempPage
         End Get
@@ -87,7 +87,7 @@ Public Class EnvironmentSourcePage
             m_bCloneTempPage = value
         End Set
     End Property
-    Public Property PageIndex() As Integer Implements IWizardUserControl.PageIndex
+    Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return m_intIndex
         End Get
@@ -96,7 +96,7 @@ Public Class EnvironmentSourcePage
         End Set
     End Property
 
-    Public Property PageIsVisible() As Boolean Implements IWizardUserControl.PageIsVisible
+    Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return m_bVisible
         End Get
@@ -105,7 +105,7 @@ Public Class EnvironmentSourcePage
         End Set
     End Property
 
-    Public Property PageKey() As String Implements IWizardUserControl.PageKey
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return m_strKey
         End Get
@@ -181,7 +181,7 @@ Public Class EnvironmentSourcePage
 
     End Sub
 
-    Public Function ValidateDetails() As Boolean
+    Public Function ValidateDetails() As Boolean Implements IWizardUserControl.ValidateDetails
         ValidateDetails = m_conEnvVMs.IsValid
     End Function
 #Region "IWizardUserControlActivated Implementation"

@@ -33,13 +33,13 @@ Public Class GuestSystemPage
     ''' </summary>
     Private m_Versions As Generic.Dictionary(Of String, Generic.List(Of KeyValuePair(Of String, String)))
 
-    Public ReadOnly Property IsCustomPage() As Boolean Implements IWizardUserControl.IsCustomPage
+    Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return m_bCustom
         End Get
     End Property
 
-    Public Property PageIndex() As Integer Implements IWizardUserControl.PageIndex
+    Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return m_intIndex
         End Get
@@ -48,7 +48,7 @@ Public Class GuestSystemPage
         End Set
     End Property
 
-    Public Property PageKey() As String Implements IWizardUserControl.PageKey
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return m_strKey
         End Get
@@ -57,7 +57,7 @@ Public Class GuestSystemPage
         End Set
     End Property
 
-    Public Property PageIsVisible() As Boolean Implements IWizardUserControl.PageIsVisible
+    Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return m_bVisible
         End Get
@@ -124,7 +124,7 @@ Public Class GuestSystemPage
         End Get
     End Property
 
-    Public Function ValidateDetails() As Boolean
+    Public Function ValidateDetails() As Boolean Implements IWizardUserControl.ValidateDetails
         Return cboOSSystems.SelectedIndex >= 0 And cboVersions.SelectedIndex >= 0
     End Function
 

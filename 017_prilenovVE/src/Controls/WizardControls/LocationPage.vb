@@ -19,18 +19,18 @@ Namespace Controls.WizardControls
         ''' FillEnvironmentClass passes ByRef, a handler that assigns a new environment sends it
         ''' back to VEProperties.
         ''' </summary>
-        Public Event FillEnvironmentClass(ByRef VE2Fill As prileno.vCCCommonLib.VirtualEnvironment)
-        Public Event GuestOsDefaultsListChanged(ByRef guestOsDefaultsList As List(Of prileno.vVE.Controls.GuestOsDefaultConfiguration))
-        Public Event SelectedEnvironmentChanged(selectedEnvironment As prileno.vCCCommonLib.VirtualEnvironment)
-        Public Event SelectedHostTypeChanged(hostType As prileno.vCCCommonLib.VEStructureTypes)
+        Public Event FillEnvironmentClass(ByRef VE2Fill As VirtualEnvironment)
+        Public Event GuestOsDefaultsListChanged(ByRef guestOsDefaultsList As List(Of GuestOsDefaultConfiguration))
+        Public Event SelectedEnvironmentChanged(selectedEnvironment As VirtualEnvironment)
+        Public Event SelectedHostTypeChanged(hostType As VEStructureTypes)
 #End Region
 
 #Region "Fields"
         ' Environment
-        Private m_Env As prileno.vCCCommonLib.VirtualEnvironment
+        Private m_Env As VirtualEnvironment
 
         ' evironment type
-        Private m_VEType As prileno.vCCCommonLib.VirtualEnvironmentType = vCCCommonLib.VirtualEnvironmentType.VMware
+        Private m_VEType As VirtualEnvironmentType = VirtualEnvironmentType.VMware
 
         ' Default properties
         Private m_DefProps As PropertiesToCommit
@@ -92,7 +92,7 @@ Namespace Controls.WizardControls
             End Get
         End Property
 
-        Public Property IsCloneTemplatePage() As Boolean Implements prileno.vCCAPI.Wizard.IWizardUserControl.IsCloneTemplatePage
+        Public Property IsCloneTemplatePage() As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
             Get
                 Return m_bCloneTempPage
             End Get
@@ -101,7 +101,7 @@ Namespace Controls.WizardControls
             End Set
         End Property
 
-        Public ReadOnly Property IsCustomPage() As Boolean Implements prileno.vCCAPI.Wizard.IWizardUserControl.IsCustomPage
+        Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
             Get
                 Return m_bCustom
             End Get
@@ -117,7 +117,7 @@ Namespace Controls.WizardControls
             End Get
         End Property
 
-        Public Property PageIndex() As Int32 Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageIndex
+        Public Property PageIndex() As Int32 Implements IVECreateWizardPage.PageIndex
             Get
                 Return m_intIndex
             End Get
@@ -126,7 +126,7 @@ Namespace Controls.WizardControls
             End Set
         End Property
 
-        Public Property PageKey() As System.String Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageKey
+        Public Property PageKey() As System.String Implements IVECreateWizardPage.PageKey
             Get
                 Return m_strKey
             End Get
@@ -135,7 +135,7 @@ Namespace Controls.WizardControls
             End Set
         End Property
 
-        Public Property PageIsVisible() As Boolean Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageIsVisible
+        Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
             Get
                 Return m_bVisible
             End Get
@@ -215,7 +215,7 @@ Namespace Controls.WizardControls
                 .SCVMMStoreInLibrary = Me.m_objProps.SelectedProperties.SCVMMStoreInLibrary
                 ' For other environment types the target keeps whatever HardDiskFormat it already
                 ' had.
-                If Me.m_VEType = vCCCommonLib.VirtualEnvironmentType.VMware Then
+                If Me.m_VEType = VirtualEnvironmentType.VMware Then
                     .HardDiskFormat = Me.m_objProps.SelectedProperties.HardDiskFormat
                 End If
             End With
@@ -249,19 +249,19 @@ Namespace Controls.WizardControls
                 Infos.Enqueue(String.Format(m_Strings.GetString("EnvironmentLabel"), Me.m_Connector.MyType.ToString) & "|" & Me.m_objProps.SelectedEnvironment.DisplayName)
             End If
             With Me.m_objProps.SelectedProperties
-                If Not Me.m_VEType = vCCCommonLib.VirtualEnvironmentType.SCVMM Then
+                If Not Me.m_VEType = VirtualEnvironmentType.SCVMM Then
                     Infos.Enqueue(m_Strings.GetString("DatacenterLabel") & "|" & .Datacenter.DisplayName)
                     Infos.Enqueue(m_Strings.GetString("FolderLabel") & "|" & .VMFolder.DisplayName)
                     Infos.Enqueue(m_Strings.GetString("ClusterComputeResourceLabel") & "|" & .Cluster.DisplayName)
                 End If
                 ' For SCVMM, storing in the library relabels the host as the library and the
                 ' datastore as the library share.
-                If Me.m_VEType = prileno.vCCCommonLib.VirtualEnvironmentType.SCVMM AndAlso .SCVMMStoreInLibrary Then
+                If Me.m_VEType = VirtualEnvironmentType.SCVMM AndAlso .SCVMMStoreInLibrary Then
                     Infos.Enqueue(m_Strings.GetString("LibraryLabel") & "|" & .Host.DisplayName)
                 Else
                     Infos.Enqueue(m_Strings.GetString("HostLabel") & "|" & .Host.DisplayName)
                 End If
-                If Me.m_VEType = vCCCommonLib.VirtualEnvironmentType.SCVMM Then
+                If Me.m_VEType = VirtualEnvironmentType.SCVMM Then
                     If .SCVMMStoreInLibrary Then
                         Infos.Enqueue(m_Strings.GetString("LibraryShareLabel") & "|" & .Datastore.Name)
                     Else
@@ -269,18 +269,18 @@ Namespace Controls.WizardControls
                     End If
                 Else
                     ' A datastore cluster gets its own summary label.
-                    If .Datastore.MyType = prileno.vCCCommonLib.VEStructureTypes.DatastoreCluster Then
+                    If .Datastore.MyType = VEStructureTypes.DatastoreCluster Then
                         Infos.Enqueue(m_Strings.GetString("SummitDatastoreCluster") & "|" & .Datastore.Name)
                     Else
                         Infos.Enqueue(m_Strings.GetString("SummitDatastore") & "|" & .Datastore.Name)
                     End If
                 End If
-                If Me.m_VEType = vCCCommonLib.VirtualEnvironmentType.SCVMM Then
+                If Me.m_VEType = VirtualEnvironmentType.SCVMM Then
                     Infos.Enqueue(m_Strings.GetString("FilePathLabel") & "|" & .SCVMMFilePath)
                 Else
                     Infos.Enqueue(m_Strings.GetString("ResourcePoolLabel") & "|" & .ResourcePool.DisplayName)
                 End If
-                If Me.m_VEType = vCCCommonLib.VirtualEnvironmentType.VMware AndAlso Me.m_Cloning Then
+                If Me.m_VEType = VirtualEnvironmentType.VMware AndAlso Me.m_Cloning Then
                     Infos.Enqueue(m_Strings.GetString("HardDiskFormatLabel") & "|" & Me.m_objProps.GetHardDiskFormatString)
                 End If
             End With
@@ -338,7 +338,7 @@ Namespace Controls.WizardControls
         End Sub
 
         Public Sub SetEnvironments(ByVal Connector As VEConnector, _
-                                                    ByVal Environments As System.Collections.Generic.IDictionary(Of Int32, prileno.vCCCommonLib.VirtualEnvironment))
+                                                    ByVal Environments As System.Collections.Generic.IDictionary(Of Int32, VirtualEnvironment))
             Me.m_Connector = Connector
 
             With Me.m_objProps
@@ -383,7 +383,7 @@ Namespace Controls.WizardControls
             Me.m_WizardForm.buttonNext.Enabled = Me.ValidateDetails()
         End Sub
 
-        Public Function ValidateDetails() As Boolean
+        Public Function ValidateDetails() As Boolean Implements IWizardUserControl.ValidateDetails
             ' Outside clone mode, a selected datastore with zero total capacity is fetched again
             ' for the current host. It is then replaced by the entry with the same Identifier. If
             ' none matches, the old datastore stays selected.
@@ -395,7 +395,7 @@ Namespace Controls.WizardControls
                 ' The refill may leave the host without a datastore list, in which case nothing is
                 ' replaced.
                 If Me.m_objProps.SelectedProperties.Host.Datastores IsNot Nothing Then
-                    For Each kvp As Generic.KeyValuePair(Of String, prileno.vCCCommonLib.VEStructureItem) In Me.m_objProps.SelectedProperties.Host.Datastores
+                    For Each kvp As Generic.KeyValuePair(Of String, VEStructureItem) In Me.m_objProps.SelectedProperties.Host.Datastores
                         If String.Compare(kvp.Value.Identifier, Me.m_objProps.SelectedProperties.Datastore.Identifier) = 0 Then
                             Me.m_objProps.SelectedProperties.Datastore = kvp.Value
                             Exit For
@@ -407,7 +407,7 @@ Namespace Controls.WizardControls
             Return Me.m_objProps.IsValid()
         End Function
 
-        Private Sub m_objProps_FillSelectedEnvironmentClass(ByRef VE2Fill As vCCCommonLib.VirtualEnvironment) Handles m_objProps.FillSelectedEnvironmentClass
+        Private Sub m_objProps_FillSelectedEnvironmentClass(ByRef VE2Fill As VirtualEnvironment) Handles m_objProps.FillSelectedEnvironmentClass
             RaiseEvent FillEnvironmentClass(VE2Fill)
         End Sub
 
@@ -423,11 +423,11 @@ Namespace Controls.WizardControls
             RaiseEvent GuestOsDefaultsListChanged(guestOsDefaults)
         End Sub
 
-        Private Sub m_objProps_EnvironmentSelectionChanged(selectedEnvironment As prileno.vCCCommonLib.VirtualEnvironment) Handles m_objProps.EnvironmentSelectionChanged
+        Private Sub m_objProps_EnvironmentSelectionChanged(selectedEnvironment As VirtualEnvironment) Handles m_objProps.EnvironmentSelectionChanged
             RaiseEvent SelectedEnvironmentChanged(selectedEnvironment)
         End Sub
 
-        Private Sub m_objProps_HostTypeChanged(hostType As prileno.vCCCommonLib.VEStructureTypes) Handles m_objProps.HostTypeChanged
+        Private Sub m_objProps_HostTypeChanged(hostType As VEStructureTypes) Handles m_objProps.HostTypeChanged
             RaiseEvent SelectedHostTypeChanged(hostType)
         End Sub
 

@@ -58,7 +58,7 @@ Public Class MemoryCPUPage
 
     '''<summary>Returns True if the page is a custom page.</summary>
     Public ReadOnly Property IsCustomPage() As Boolean _
-        Implements IWizardUserControl.IsCustomPage
+        Implements IVECreateWizardPage.IsCustomPage
         Get
             Return m_bCustom
         End Get
@@ -66,7 +66,7 @@ Public Class MemoryCPUPage
 
     '''<summary>Gets or sets the page index.</summary>
     Public Property PageIndex() As Integer _
-        Implements IWizardUserControl.PageIndex
+        Implements IVECreateWizardPage.PageIndex
         Get
             Return m_intIndex
         End Get
@@ -76,7 +76,7 @@ Public Class MemoryCPUPage
     End Property
 
     '''<summary>Gets or sets the page key.</summary>
-    Public Property PageKey() As String Implements IWizardUserControl.PageKey
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return m_strKey
         End Get
@@ -88,7 +88,7 @@ Public Class MemoryCPUPage
     '''<summary>Gets or sets a flag indicating whether
     '''the page is visible or not.</summary>
     Public Property PageIsVisible() As Boolean _
-        Implements IWizardUserControl.PageIsVisible
+        Implements IVECreateWizardPage.PageIsVisible
         Get
             Return m_bVisible
         End Get

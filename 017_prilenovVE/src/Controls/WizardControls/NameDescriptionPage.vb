@@ -16,7 +16,7 @@ Public Class NameDescriptionPage
     Implements IVECreateViaCloneWizardPage
 
     Private m_Strings As ResourceManager
-    Public ReadOnly Property IsCustomPage() As Boolean Implements IWizardUserControl.IsCustomPage
+    Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return m_bCustom
         End Get
@@ -60,7 +60,7 @@ Public Class NameDescriptionPage
     End Property
 
 
-    Property IsCloneTemplatePage() As Boolean Implements IWizardUserControl.IsCloneTemplatePage
+    Property IsCloneTemplatePage() As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
         Get
             Return m_bCloneTempPage
         End Get
@@ -69,7 +69,7 @@ Public Class NameDescriptionPage
         End Set
     End Property
 
-    Public Property PageIndex() As Integer Implements IWizardUserControl.PageIndex
+    Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return m_intIndex
         End Get
@@ -78,7 +78,7 @@ Public Class NameDescriptionPage
         End Set
     End Property
 
-    Public Property PageKey() As String Implements IWizardUserControl.PageKey
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return m_strKey
         End Get
@@ -88,7 +88,7 @@ Public Class NameDescriptionPage
     End Property
 
 
-    Property PageIsVisible() As Boolean Implements IWizardUserControl.PageIsVisible
+    Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return m_bVisible
         End Get
@@ -159,7 +159,7 @@ Public Class NameDescriptionPage
 
     End Sub
 
-    Sub GetSummitInfos(ByRef Infos As Queue(Of String)) Implements IWizardUserControl.GetSummitInfos, IVECreateWizardPage.GetSummitInfos
+    Sub GetSummitInfos(ByRef Infos As Queue(Of String)) Implements IVECreateWizardPage.GetSummitInfos
         'Get Info
         If PageIsVisible = False Then Exit Sub
         ' Each summary entry is the label text and the value joined by "|". Nothing is added while
@@ -202,7 +202,7 @@ Public Class NameDescriptionPage
         Share_TextChanged(Nothing, Nothing)
     End Sub
 
-    Function ValidateDetails() As Boolean
+    Function ValidateDetails() As Boolean Implements IWizardUserControl.ValidateDetails
         Return (String.IsNullOrEmpty(txtName.Text.Trim()) = False)
     End Function
 

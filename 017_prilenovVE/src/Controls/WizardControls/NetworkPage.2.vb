@@ -14,7 +14,7 @@ Partial Public Class NetworkPage
     ''' This is read-only, so the header text can only come from whatever assigns m_strHeader. It is
     ''' returned unchanged.
     ''' </summary>
-    Public ReadOnly Property HeaderDescription() As String
+    Public ReadOnly Property HeaderDescription() As String Implements IWizardUserControl.HeaderDescription
         Get
             Return Me.m_strHeader
         End Get
@@ -24,13 +24,13 @@ Partial Public Class NetworkPage
     ''' This is read-only and returns m_strTitle unchanged. No default is supplied here if the field
     ''' was never set.
     ''' </summary>
-    Public ReadOnly Property HeaderTitle() As String
+    Public ReadOnly Property HeaderTitle() As String Implements IWizardUserControl.HeaderTitle
         Get
             Return Me.m_strTitle
         End Get
     End Property
 
-    Public Property IsCloneTemplatePage() As Boolean
+    Public Property IsCloneTemplatePage() As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
         Get
             Return Me.m_bCloneTempPage
         End Get
@@ -45,7 +45,7 @@ Partial Public Class NetworkPage
     ''' There is no setter, so callers cannot switch the page into custom mode through this
     ''' property. The value comes only from m_bCustom.
     ''' </summary>
-    Public ReadOnly Property IsCustomPage() As Boolean
+    Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return Me.m_bCustom
         End Get

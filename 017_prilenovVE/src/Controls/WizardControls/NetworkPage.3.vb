@@ -39,7 +39,7 @@ Partial Public Class NetworkPage
         End Set
     End Property
 
-    Public Property PageIndex() As Integer Implements Wizard.IWizardUserControl.PageIndex
+    Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return m_intIndex
         End Get
@@ -47,7 +47,7 @@ Partial Public Class NetworkPage
             m_intIndex = value
         End Set
     End Property
-    Public Property PageKey() As String Implements Wizard.IWizardUserControl.PageKey
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return m_strKey
         End Get
@@ -55,7 +55,7 @@ Partial Public Class NetworkPage
             m_strKey = value
         End Set
     End Property
-    Public Property PageIsVisible() As Boolean Implements Wizard.IWizardUserControl.PageIsVisible
+    Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return m_bVisible
         End Get
@@ -349,7 +349,7 @@ Partial Public Class NetworkPage
     ''' Returns False at the first adapter whose manual MAC fails, after showing a message and
     ''' focusing its box. Boxes that pass have their dashes replaced by colons.
     ''' </summary>
-    Public Function ValidateDetails() As Boolean
+    Public Function ValidateDetails() As Boolean Implements IWizardUserControl.ValidateDetails
         'mac address validation
         If Me.chkMACAddress1.Checked AndAlso (Not String.IsNullOrEmpty(Me.txtMacAddress1.Text)) Then
             If Not CValidate.IsMacAddress(Me.txtMacAddress1.Text) Then

@@ -63,7 +63,7 @@ Public Class SelectCloneTemplatePage
         m_strTitle = Strings.GetString("TitleSelectCloneTemplatePage")
     End Sub
 
-    Public Function ValidateDetails() As Boolean Implements IWizardControl.ValidateDetails
+    Public Function ValidateDetails() As Boolean Implements IWizardUserControl.ValidateDetails
         If optNew.Checked Then
             If Not m_VmToCloneProperties Is Nothing Then
                 m_EnvSource.SetCloneProperties(m_VmToCloneProperties.Copy())
@@ -153,7 +153,7 @@ Public Class SelectCloneTemplatePage
         End Set
     End Property
 
-    Public Property IsCloneTemplatePage() As Boolean Implements IWizardControl.IsCloneTemplatePage
+    Public Property IsCloneTemplatePage() As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
         Get
             Return m_bCloneTempPage
         End Get
@@ -162,7 +162,7 @@ Public Class SelectCloneTemplatePage
         End Set
     End Property
 
-    Public ReadOnly Property IsCustomPage() As Boolean Implements IWizardControl.IsCustomPage
+    Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return m_bCustom
         End Get
@@ -180,7 +180,7 @@ Public Class SelectCloneTemplatePage
         End Set
     End Property
 
-    Public Property PageIndex() As Integer Implements IWizardControl.PageIndex
+    Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return m_intIndex
         End Get
@@ -189,7 +189,7 @@ Public Class SelectCloneTemplatePage
         End Set
     End Property
 
-    Public Property PageKey() As String Implements IWizardControl.PageKey
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return m_strKey
         End Get
@@ -198,7 +198,7 @@ Public Class SelectCloneTemplatePage
         End Set
     End Property
 
-    Public Property PageIsVisible() As Boolean Implements IWizardControl.PageIsVisible
+    Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return m_bVisible
         End Get
@@ -251,7 +251,7 @@ Public Class SelectCloneTemplatePage
         End Set
     End Property
 
-    Public ReadOnly Property WelcomePage() As Boolean Implements IWizardControl.WelcomePage
+    Public ReadOnly Property WelcomePage() As Boolean Implements IWizardUserControl.WelcomePage
         Get
             Return False
         End Get
@@ -285,7 +285,7 @@ Public Class SelectCloneTemplatePage
 
     End Sub
 
-    Public Sub GetSummitInfos(ByRef Infos As System.Collections.Generic.Queue(Of String)) Implements IWizardControl.GetSummitInfos, IVECreateWizardPage.GetSummitInfos
+    Public Sub GetSummitInfos(ByRef Infos As System.Collections.Generic.Queue(Of String)) Implements IVECreateWizardPage.GetSummitInfos
 
     End Sub
 

@@ -125,13 +125,13 @@ Public Class SelectCreateTemplatePage
         End Get
     End Property
 
-    Public ReadOnly Property IsCustomPage() As Boolean Implements IWizardUserControl.IsCustomPage
+    Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return m_bCustom
         End Get
     End Property
 
-    Public Property PageIndex() As Integer Implements IWizardUserControl.PageIndex
+    Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return m_intIndex
         End Get
@@ -140,7 +140,7 @@ Public Class SelectCreateTemplatePage
         End Set
     End Property
 
-    Public Property PageKey() As String Implements IWizardUserControl.PageKey
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return m_strKey
         End Get
@@ -149,7 +149,7 @@ Public Class SelectCreateTemplatePage
         End Set
     End Property
 
-    Public Property PageIsVisible() As Boolean Implements IWizardUserControl.PageIsVisible
+    Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return m_bVisible
         End Get

@@ -74,7 +74,7 @@ Public Class SelectTemplatePage
         End Set
     End Property
 
-    Public ReadOnly Property IsCustomPage() As Boolean Implements prileno.vCCAPI.Wizard.IWizardUserControl.IsCustomPage
+    Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return Me.m_IsCustomPage
         End Get
@@ -94,7 +94,7 @@ Public Class SelectTemplatePage
     ''' <summary>
     '''     This property is used by DialogWizardTemplate to verify the order in which pages are displayed
     ''' </summary>
-    Public Property PageIndex() As Integer Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageIndex
+    Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return Me.m_PageIndex
         End Get
@@ -105,7 +105,7 @@ Public Class SelectTemplatePage
     ''' <summary>
     '''   This defines the Key to be used in page manipulation using DialogWizardTemplate.
     ''' </summary>
-    Public Property PageKey() As String Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageKey
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return Me.m_strKey
         End Get
@@ -117,7 +117,7 @@ Public Class SelectTemplatePage
     ''' <summary>
     '''  This property controls if a page is to be displayed to the user or not  in the wizard path.
     ''' </summary>
-    Public Property PageIsVisible() As Boolean Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageIsVisible
+    Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return Me.m_PageIsVisible
         End Get
@@ -126,7 +126,7 @@ Public Class SelectTemplatePage
         End Set
     End Property
 
-    Public Property IsCloneTemplatePage() As Boolean Implements prileno.vCCAPI.Wizard.IWizardUserControl.IsCloneTemplatePage
+    Public Property IsCloneTemplatePage() As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
         Get
             Return m_IsCloneTempPage
         End Get
@@ -320,7 +320,7 @@ Public Class SelectTemplatePage
     '''   Provide a control if all required fields have been filled by the user. 
     ''' </summary>
     ''' <returns>True if required fields have been filled and the page is valid.</returns>
-    Public Function ValidateDetails() As Boolean
+    Public Function ValidateDetails() As Boolean Implements IWizardUserControl.ValidateDetails
         'Find the wizard form hosting this page
         If Me.Parent IsNot Nothing AndAlso m_WizardForm Is Nothing Then
             ' Assumes the page sits exactly three parent levels below the wizard form. CType

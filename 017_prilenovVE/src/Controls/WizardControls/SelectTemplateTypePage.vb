@@ -218,7 +218,7 @@ Namespace Controls.WizardControls
         ''' <summary>
         ''' Adds no summary lines, so listing this page in a summary queue contributes nothing.
         ''' </summary>
-        Public Sub GetSummitInfos(ByRef Infos As System.Collections.Generic.Queue(Of System.String)) Implements prileno.vVE.Controls.WizardControls.IVECreateWizardPage.GetSummitInfos
+        Public Sub GetSummitInfos(ByRef Infos As System.Collections.Generic.Queue(Of System.String)) Implements IVECreateWizardPage.GetSummitInfos
 
         End Sub
 

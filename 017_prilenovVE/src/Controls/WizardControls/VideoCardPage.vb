@@ -40,13 +40,13 @@ Namespace Controls.WizardControls
             End Get
         End Property
 
-        Public ReadOnly Property IsCustomPage() As Boolean Implements prileno.vCCAPI.Wizard.IWizardUserControl.IsCustomPage
+        Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
             Get
                 Return m_bCustom
             End Get
         End Property
 
-        Public Property PageIndex() As Integer Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageIndex
+        Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
             Get
                 Return m_intIndex
             End Get
@@ -55,7 +55,7 @@ Namespace Controls.WizardControls
             End Set
         End Property
 
-        Public Property PageKey() As String Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageKey
+        Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
             Get
                 Return m_strKey
             End Get
@@ -64,7 +64,7 @@ Namespace Controls.WizardControls
             End Set
         End Property
 
-        Public Property PageIsVisible() As Boolean Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageIsVisible
+        Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
             Get
                 Return m_bVisible
             End Get
@@ -73,7 +73,7 @@ Namespace Controls.WizardControls
             End Set
         End Property
 
-        Public ReadOnly Property WelcomePage() As Boolean
+        Public ReadOnly Property WelcomePage() As Boolean Implements IWizardUserControl.WelcomePage
             Get
                 Return False
             End Get

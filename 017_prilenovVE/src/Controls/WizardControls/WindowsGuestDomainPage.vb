@@ -133,7 +133,7 @@ Public Class WindowsGuestDomainPage
 
 #Region "Reported by: IVECreateViaCloneWizardPage"
 
-    Public Property IsCloneTemplatePage() As Boolean Implements prileno.vVE.Controls.WizardControls.IVECreateViaCloneWizardPage.IsCloneTemplatePage
+    Public Property IsCloneTemplatePage() As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
         Get
             Return m_IsCloneTemplatePage
         End Get
@@ -146,7 +146,7 @@ Public Class WindowsGuestDomainPage
     ''' A Nothing argument is ignored. Creates GuestCustomizationProperties if it is missing, so
     ''' callers may pass a fresh PropertiesToCommit.
     ''' </summary>
-    Public Sub GetCloneProperties(ByRef PropertiesClass As prileno.vVE.Controls.WizardControls.PropertiesToCommit) Implements prileno.vVE.Controls.WizardControls.IVECreateViaCloneWizardPage.GetCloneProperties
+    Public Sub GetCloneProperties(ByRef PropertiesClass As PropertiesToCommit) Implements IVECreateViaCloneWizardPage.GetCloneProperties
         If Not PropertiesClass Is Nothing Then
             If PropertiesClass.GuestCustomizationProperties Is Nothing Then
                 PropertiesClass.GuestCustomizationProperties = New GuestCustomizationProperties
@@ -172,7 +172,7 @@ Public Class WindowsGuestDomainPage
         End If
     End Sub
 
-    Public Sub SetCloneProperties(ByVal PropertiesClass As prileno.vVE.Controls.WizardControls.PropertiesToCommit) Implements prileno.vVE.Controls.WizardControls.IVECreateViaCloneWizardPage.SetCloneProperties
+    Public Sub SetCloneProperties(ByVal PropertiesClass As PropertiesToCommit) Implements IVECreateViaCloneWizardPage.SetCloneProperties
         ' If either object is Nothing, the controls keep their current values.
         If Not PropertiesClass Is Nothing AndAlso Not PropertiesClass.GuestCustomizationProperties Is Nothing Then
             With PropertiesClass.GuestCustomizationProperties
@@ -214,11 +214,11 @@ Public Class WindowsGuestDomainPage
 
 #Region "Reported by: IVECreateWizardPage"
 
-    Public Sub GetProperties(ByRef PropertiesClass As prileno.vVE.Controls.WizardControls.CreatePropertiesToCommit) Implements prileno.vVE.Controls.WizardControls.IVECreateWizardPage.GetProperties
+    Public Sub GetProperties(ByRef PropertiesClass As CreatePropertiesToCommit) Implements IVECreateWizardPage.GetProperties
         'do nothing
     End Sub
 
-    Public Sub GetSummitInfos(ByRef Infos As System.Collections.Generic.Queue(Of String)) Implements prileno.vVE.Controls.WizardControls.IVECreateWizardPage.GetSummitInfos
+    Public Sub GetSummitInfos(ByRef Infos As System.Collections.Generic.Queue(Of String)) Implements IVECreateWizardPage.GetSummitInfos
         ' A hidden page adds nothing to the summary.
         If Not PageIsVisible Then Exit Sub
         If m_WorkgroupRadioButton.Checked Then
@@ -234,13 +234,13 @@ Public Class WindowsGuestDomainPage
         Infos.Enqueue(String.Concat(m_Strings.GetString("SummitGenerateNewSID"), "|", m_GenerateNewSIDCheckBox.Checked.ToString))
     End Sub
 
-    ReadOnly Property IsCustomPage() As Boolean Implements prileno.vVE.Controls.WizardControls.IVECreateWizardPage.IsCustomPage
+    ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return m_IsCustomPage
         End Get
     End Property
 
-    Property PageIndex() As Integer Implements prileno.vVE.Controls.WizardControls.IVECreateWizardPage.PageIndex
+    Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return m_PageIndex
         End Get
@@ -249,7 +249,7 @@ Public Class WindowsGuestDomainPage
         End Set
     End Property
 
-    Property PageIsVisible() As Boolean Implements prileno.vVE.Controls.WizardControls.IVECreateWizardPage.PageIsVisible
+    Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return m_PageIsVisible
         End Get
@@ -258,7 +258,7 @@ Public Class WindowsGuestDomainPage
         End Set
     End Property
 
-    Property PageKey() As String Implements prileno.vVE.Controls.WizardControls.IVECreateWizardPage.PageKey
+    Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return m_PageKey
         End Get
@@ -267,7 +267,7 @@ Public Class WindowsGuestDomainPage
         End Set
     End Property
 
-    Public Sub SetProperties(ByVal PropertiesClass As prileno.vVE.Controls.WizardControls.CreatePropertiesToCommit) Implements prileno.vVE.Controls.WizardControls.IVECreateWizardPage.SetProperties
+    Public Sub SetProperties(ByVal PropertiesClass As CreatePropertiesToCommit) Implements IVECreateWizardPage.SetProperties
         'do nothing
     End Sub
 

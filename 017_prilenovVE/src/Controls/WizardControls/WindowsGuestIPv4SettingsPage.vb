@@ -40,7 +40,7 @@ Namespace Controls.WizardControls
             End Get
         End Property
 
-        Public Function ValidateDetails() As Boolean
+        Public Function ValidateDetails() As Boolean Implements IWizardUserControl.ValidateDetails
             Dim ret As Boolean = True
 
             If (m_WizardForm Is Nothing) AndAlso (Not Me.Parent Is Nothing) Then
@@ -125,7 +125,7 @@ Namespace Controls.WizardControls
             End If
         End Sub
 
-        Public Property IsCloneTemplatePage() As Boolean Implements vVE.GuestCustomization.IVECustomizeGuestOsWizardPage.IsCloneTemplatePage
+        Public Property IsCloneTemplatePage() As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
             Get
                 Return m_IsCloneTemplatePage
             End Get
@@ -206,13 +206,13 @@ Namespace Controls.WizardControls
 
         End Sub
 
-        ReadOnly Property IsCustomPage() As Boolean Implements IWizardUserControl.IsCustomPage
+        ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
             Get
                 Return m_IsCustomPage
             End Get
         End Property
 
-        Property PageIndex() As Integer Implements IWizardUserControl.PageIndex
+        Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
             Get
                 Return m_PageIndex
             End Get
@@ -221,7 +221,7 @@ Namespace Controls.WizardControls
             End Set
         End Property
 
-        Property PageIsVisible() As Boolean Implements IWizardUserControl.PageIsVisible
+        Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
             Get
                 Return m_PageIsVisible
             End Get
@@ -230,7 +230,7 @@ Namespace Controls.WizardControls
             End Set
         End Property
 
-        Property PageKey() As String Implements IWizardUserControl.PageKey
+        Property PageKey() As String Implements IVECreateWizardPage.PageKey
             Get
                 Return m_PageKey
             End Get

@@ -97,7 +97,7 @@ Public Class WindowsGuestMSHAdminAutologonPage
         End Get
     End Property
 
-    Public Function ValidateDetails() As Boolean
+    Public Function ValidateDetails() As Boolean Implements IWizardUserControl.ValidateDetails
 
 #Region " Variables "
 
@@ -179,7 +179,7 @@ Public Class WindowsGuestMSHAdminAutologonPage
     ''' selected guest template.
     ''' </summary>
     ''' <param name="PropertiesClass" />
-    Public Sub GetCloneProperties(ByRef PropertiesClass As VVE.COMMON.PropertiesToCommit) Implements IVECreateViaCloneWizardPage.GetCloneProperties
+    Public Sub GetCloneProperties(ByRef PropertiesClass As PropertiesToCommit) Implements IVECreateViaCloneWizardPage.GetCloneProperties
         'save properties
         If PropertiesClass IsNot Nothing Then
             If PropertiesClass.GuestCustomizationProperties Is Nothing Then
@@ -243,7 +243,7 @@ Public Class WindowsGuestMSHAdminAutologonPage
         End If
     End Sub
 
-    Public Property IsCloneTemplatePage() As Boolean Implements IWizardUserControl.IsCloneTemplatePage
+    Public Property IsCloneTemplatePage() As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
         Get
             Return m_IsCloneTemplatePage
         End Get
@@ -276,7 +276,7 @@ Public Class WindowsGuestMSHAdminAutologonPage
     ''' Populates this page with those properties of a guest template.
     ''' </summary>
     ''' <param name="PropertiesClass" />
-    Public Sub SetCloneProperties(ByVal PropertiesClass As VVE.COMMON.PropertiesToCommit) Implements IVECreateViaCloneWizardPage.SetCloneProperties
+    Public Sub SetCloneProperties(ByVal PropertiesClass As PropertiesToCommit) Implements IVECreateViaCloneWizardPage.SetCloneProperties
         'copy settings to page controls
         If PropertiesClass IsNot Nothing Then
             If PropertiesClass.GuestCustomizationProperties IsNot Nothing Then
@@ -382,7 +382,7 @@ Public Class WindowsGuestMSHAdminAutologonPage
     ''' Denotes that this page is a Custom page
     ''' </summary>
     ''' <value>Returns true/false based on it being displayed</value>
-    Public ReadOnly Property IsCustomPage() As Boolean Implements IWizardUserControl.IsCustomPage
+    Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return m_IsCustomPage
         End Get
@@ -392,7 +392,7 @@ Public Class WindowsGuestMSHAdminAutologonPage
     ''' Gets or sets the index of this page relative to the order in which the page was added to the main form.
     ''' </summary>
     ''' <value>The index of the page</value>
-    Public Property PageIndex() As Integer Implements IWizardUserControl.PageIndex
+    Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return m_PageIndex
         End Get
@@ -411,7 +411,7 @@ Public Class WindowsGuestMSHAdminAutologonPage
     ''' page.  This can be usfull to show and hide pages on selection of values 
     ''' on earlier pages.
     ''' </remarks>
-    Public Property PageIsVisible() As Boolean Implements IWizardUserControl.PageIsVisible
+    Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return m_PageIsVisible
         End Get
@@ -424,7 +424,7 @@ Public Class WindowsGuestMSHAdminAutologonPage
     ''' Gets or sets a key to use when identifying this page.  
     ''' </summary>
     ''' <value>The key Propertyof the page</value>
-    Public Property PageKey() As String Implements IWizardUserControl.PageKey
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Set(ByVal value As String)
             m_PageKey = value
         End Set
@@ -437,7 +437,7 @@ Public Class WindowsGuestMSHAdminAutologonPage
     ''' Use this method to copy the properties from the page to the commit classes.
     ''' </summary>
     ''' <param name="PropertiesClass">Class containing the Virtual Machine Provosinon Time(VMPT) Templates properties that can be set</param>
-    Public Sub SetProperties(ByVal PropertiesClass As VVE.COMMON.CreatePropertiesToCommit) Implements IVECreateWizardPage.SetProperties
+    Public Sub SetProperties(ByVal PropertiesClass As CreatePropertiesToCommit) Implements IVECreateWizardPage.SetProperties
         'currently not used on this page
     End Sub
 

@@ -258,7 +258,7 @@ Public Class WindowsGuestMSHDomainPage
 		End If
 	End Sub
 
-    Public Property IsCloneTemplatePage As Boolean
+    Public Property IsCloneTemplatePage As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
         Get
             Return m_IsCloneTemplatePage
         End Get
@@ -366,13 +366,13 @@ Public Class WindowsGuestMSHDomainPage
         End If
 	End Sub
 
-	Public ReadOnly Property IsCustomPage As Boolean Implements IWizardUserControl.IsCustomPage
+	Public ReadOnly Property IsCustomPage As Boolean Implements IVECreateWizardPage.IsCustomPage
 		Get
 			Return m_IsCustomPage
 		End Get
 	End Property
 
-	Public Property PageIndex As Integer Implements IWizardUserControl.PageIndex
+	Public Property PageIndex As Integer Implements IVECreateWizardPage.PageIndex
 		Get
 			Return m_PageIndex
 		End Get
@@ -381,7 +381,7 @@ Public Class WindowsGuestMSHDomainPage
 		End Set
 	End Property
 
-	Public Property PageIsVisible As Boolean Implements IWizardUserControl.PageIsVisible
+	Public Property PageIsVisible As Boolean Implements IVECreateWizardPage.PageIsVisible
 		Get
 			Return m_PageIsVisible
 		End Get
@@ -390,7 +390,7 @@ Public Class WindowsGuestMSHDomainPage
 		End Set
 	End Property
 
-	Public Property PageKey As String Implements IWizardUserControl.PageKey
+	Public Property PageKey As String Implements IVECreateWizardPage.PageKey
 		Get
 			Return m_PageKey
 		End Get

@@ -148,7 +148,7 @@ Namespace Controls.WizardControls
 
         End Sub
 
-        Public Property IsCloneTemplatePage() As Boolean
+        Public Property IsCloneTemplatePage() As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
             Get
                 Return m_IsCloneTemplatePage
             End Get
@@ -209,13 +209,13 @@ Namespace Controls.WizardControls
         Public Sub GetProperties(ByRef PropertiesClass As CreatePropertiesToCommit) Implements IVECreateWizardPage.GetProperties
         End Sub
 
-        Public ReadOnly Property IsCustomPage() As Boolean Implements IWizardUserControl.IsCustomPage
+        Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
             Get
                 Return m_IsCustomPage
             End Get
         End Property
 
-        Public Property PageIndex() As Integer Implements IWizardUserControl.PageIndex
+        Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
             Get
                 Return m_PageIndex
             End Get
@@ -224,7 +224,7 @@ Namespace Controls.WizardControls
             End Set
         End Property
 
-        Public Property PageIsVisible() As Boolean Implements IWizardUserControl.PageIsVisible
+        Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
             Get
                 Return m_PageIsVisible
             End Get
@@ -233,7 +233,7 @@ Namespace Controls.WizardControls
             End Set
         End Property
 
-        Public Property PageKey() As String Implements IWizardUserControl.PageKey
+        Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
             Get
                 Return m_PageKey
             End Get
@@ -261,7 +261,7 @@ Namespace Controls.WizardControls
         ''' the random-name label passes. Length is not checked here; the text box's MaxLength of 15
         ''' limits only what is typed or pasted.
         ''' </summary>
-        Public Function ValidateDetails() As Boolean Implements IWizardUserControl.ValidateDetails, IWizardUserControlActivated.ValidateDetails
+        Public Function ValidateDetails() As Boolean Implements IWizardUserControl.ValidateDetails
             Dim valid As Boolean = True
             If m_EnterNameRadioButton.Checked Then
                 If String.IsNullOrEmpty(m_EnterNameTextBox.Text.Trim) Then
@@ -301,7 +301,7 @@ Namespace Controls.WizardControls
             Return valid
         End Function
 
-        Public ReadOnly Property WelcomePage() As Boolean Implements IWizardUserControl.WelcomePage, IWizardUserControlActivated.WelcomePage
+        Public ReadOnly Property WelcomePage() As Boolean Implements IWizardUserControl.WelcomePage
             Get
                 ' Return Value
                 Return False

@@ -56,7 +56,7 @@ Public Class WindowsGuestNamePage
 #End Region
 
 
-    Public Function ValidateDetails() As Boolean
+    Public Function ValidateDetails() As Boolean Implements IWizardUserControl.ValidateDetails
         Dim bIsValid As Boolean = True
 
         'check to see whether we need to pre-validate here before finish.
@@ -174,7 +174,7 @@ Public Class WindowsGuestNamePage
         End With
     End Sub
 
-    Public Property IsCloneTemplatePage() As Boolean Implements IWizardUserControl.IsCloneTemplatePage
+    Public Property IsCloneTemplatePage() As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
         Get
             Return m_IsCloneTemplatePage
         End Get
@@ -253,13 +253,13 @@ Public Class WindowsGuestNamePage
         End If
     End Sub
 
-    Public ReadOnly Property IsCustomPage() As Boolean Implements IWizardUserControl.IsCustomPage
+    Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
         Get
             Return m_IsCustomPage
         End Get
     End Property
 
-    Public Property PageIndex() As Integer Implements IWizardUserControl.PageIndex
+    Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
         Get
             Return m_PageIndex
         End Get
@@ -268,7 +268,7 @@ Public Class WindowsGuestNamePage
         End Set
     End Property
 
-    Public Property PageIsVisible() As Boolean Implements IWizardUserControl.PageIsVisible
+    Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
         Get
             Return m_PageIsVisible
         End Get
@@ -277,7 +277,7 @@ Public Class WindowsGuestNamePage
         End Set
     End Property
 
-    Public Property PageKey() As String Implements IWizardUserControl.PageKey
+    Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
         Get
             Return m_PageKey
         End Get

@@ -26,7 +26,7 @@ Public Class WindowsGuestRunOncePage
 
 #End Region
 
-  Public ReadOnly Property GuestOsFamily() As GuestOsFamily
+  Public ReadOnly Property GuestOsFamily() As GuestOsFamily Implements IVECustomizeGuestOsWizardPage.GuestOsFamily
     Get
       Return GuestCustomization.GuestOsFamily.Windows
     End Get
@@ -96,7 +96,7 @@ Public Class WindowsGuestRunOncePage
 
   End Sub
 
-  Public Property IsCloneTemplatePage() As Boolean Implements prileno.vCCAPI.Wizard.IWizardUserControl.IsCloneTemplatePage
+  Public Property IsCloneTemplatePage() As Boolean Implements IVECreateViaCloneWizardPage.IsCloneTemplatePage
     Get
       Return m_IsCloneTemplatePage
     End Get
@@ -154,13 +154,13 @@ Public Class WindowsGuestRunOncePage
 
   End Sub
 
-  Public ReadOnly Property IsCustomPage() As Boolean Implements prileno.vCCAPI.Wizard.IWizardUserControl.IsCustomPage
+  Public ReadOnly Property IsCustomPage() As Boolean Implements IVECreateWizardPage.IsCustomPage
     Get
       Return m_IsCustomPage
     End Get
   End Property
 
-  Public Property PageIndex() As Integer Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageIndex
+  Public Property PageIndex() As Integer Implements IVECreateWizardPage.PageIndex
     Get
       Return m_PageIndex
     End Get
@@ -169,7 +169,7 @@ Public Class WindowsGuestRunOncePage
     End Set
   End Property
 
-  Public Property PageIsVisible() As Boolean Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageIsVisible
+  Public Property PageIsVisible() As Boolean Implements IVECreateWizardPage.PageIsVisible
     Get
       Return m_PageIsVisible
     End Get
@@ -178,7 +178,7 @@ Public Class WindowsGuestRunOncePage
     End Set
   End Property
 
-  Public Property PageKey() As String Implements prileno.vCCAPI.Wizard.IWizardUserControl.PageKey
+  Public Property PageKey() As String Implements IVECreateWizardPage.PageKey
     Get
       Return m_PageKey
     End Get
