@@ -11,7 +11,7 @@ using System.Windows.Forms;
 using DevComponents.DotNetBar;
 using prileno.vCCAPI;
 using prileno.vCCAPI.Common;
-using prileno.vCCAPI.Helper.TraceLogAccessor;
+using static prileno.vCCAPI.Helper.TraceLogAccessor;
 using prileno.vCCAPI.Modules;
 using prileno.vCCAPI.Resources;
 using prileno.vCCAPI.User;
@@ -276,7 +276,7 @@ namespace prileno.vCCDesktop
             {
                 // On any failure the result reports no update and keeps the old id, so the
                 // completion handler leaves LastNewsId unchanged.
-                vCCException.LogError(vCCExceptionType.error, exc, vCCExceptionSource.CheckForUpdates, "Update check failed", false);
+                vCCException.LogError(vCCExceptionType.Error, exc, vCCExceptionSource.CheckForUpdates, "Update check failed", false);
                 oldInfo.UpdateAvailable = false;
                 oldInfo.NewNewsId = oldInfo.OldNewsId;
                 e.Result = oldInfo;
@@ -442,7 +442,7 @@ namespace prileno.vCCDesktop
             }
             catch (Exception exc)
             {
-                vCCException.LogError(vCCExceptionType.error, exc, vCCExceptionSource.Desktop,
+                vCCException.LogError(vCCExceptionType.Error, exc, vCCExceptionSource.Desktop,
                                       GetResources.Res("ErrorRestoringLayoutData"), false);
             }
 
@@ -533,7 +533,7 @@ namespace prileno.vCCDesktop
             catch (Exception exc)
             {
                 navigationPane1.NavigationBarHeight = 240;
-                vCCException.LogError(vCCExceptionType.error, exc, vCCExceptionSource.Desktop,
+                vCCException.LogError(vCCExceptionType.Error, exc, vCCExceptionSource.Desktop,
                                       GetResources.Res("ErrorRestoringLayoutData"), false);
             }
         }

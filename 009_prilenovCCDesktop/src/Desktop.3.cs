@@ -10,54 +10,29 @@ using TD.SandDock;
 
 using prileno.vCCAPI;
 using prileno.vCCAPI.Common;
-using prileno.vCCAPI.DataElementsV2;
 using prileno.vCCAPI.Resources;
-using prileno.vCCAPI.Topics;
-using prileno.vCCAPI.VariousTypes;
 
 using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Database;
-using prileno.vCCCommonLib.DocumentationAdapter;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.Factory.Preferences;
 using prileno.vCCCommonLib.Helper;
 using prileno.vCCCommonLib.ModuleAccess;
-using prileno.vCCCommonLib.TopicCacheHandling;
 
 using prileno.vCCDesktopFrontend.Controls;
 using prileno.vCCDesktopFrontend.Dialogs;
 
-using prileno.vCCModulAuthorization.DataElements;
 
-using prileno.vCCModulChangeLog.TopicCacheHandling;
-using prileno.vCCModulChangeLog.VisualElements.DetailForm;
-using prileno.vCCModulChangeLog.VisualElements.VirtualTreeNode;
 
-using prileno.vCCModulDeviceManager.DataElements;
 
-using prileno.vCCModulErrorLog.TopicCacheHandling;
-using prileno.vCCModulErrorLog.VisualElements.DetailForm;
-using prileno.vCCModulErrorLog.VisualElements.VirtualTreeNode;
 
-using prileno.vCCModulInterfaceEditor.VisualElements.VirtualTreeNode;
 
-using prileno.vCCModulLocation.DataElements;
-using prileno.vCCModulLocation.VisualElements.DetailForm;
-using prileno.vCCModulLocation.VisualElements.VirtualTreeNode;
 
-using prileno.vCCModulLockAdministration.TopicCacheHandling;
 
-using prileno.vCCModulPort.DataElements;
 
-using prileno.vCCModulScript.DataElements;
 
-using prileno.vCCModulSecurityAdministration.DataElements;
 
-using prileno.vCCModulSecurityLog.TopicCacheHandling;
-using prileno.vCCModulSecurityLog.VisualElements.DetailForm;
-using prileno.vCCModulSecurityLog.VisualElements.VirtualTreeNode;
 
-using prileno.vCCVersaAdapter.DataElements;
 
 namespace prileno.vCCDesktop
 {

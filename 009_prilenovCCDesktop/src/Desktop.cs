@@ -31,11 +31,8 @@ using prileno.vCCCommonLib.Factory.Preferences;
 using prileno.vCCCommonLib.User;
 using prileno.vCCCommonLib.Helper;
 using DevComponents.DotNetBar;
-using prileno.CommonLib.UserInterface.Controls;
 using prileno.Win32APICommonLib;
 using prileno.vCCDesktopFrontend;
-using prileno.vCCDesktopFrontend.Permission;
-using prileno.vCCAPI.Actions;
 using prileno.vCCAPI;
 
 namespace prileno.vCCDesktop
@@ -545,10 +542,10 @@ namespace prileno.vCCDesktop
             if (GetXmlConfiguration.BetaBuild)
                 return;
 
-            if (ProfileData.GetValueAsBoolean(ProfileKeys.upgradeConfigFiles, false))
+            if (ProfileData.GetValueAsBoolean(ProfileKeys.UpgradeConfigFiles, false))
                 return;
 
-            ProfileData.SetValue(ProfileKeys.upgradeConfigFiles, true);
+            ProfileData.SetValue(ProfileKeys.UpgradeConfigFiles, true);
 
             try
             {

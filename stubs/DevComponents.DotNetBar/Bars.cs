@@ -40,9 +40,15 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>A tool bar, menu bar or status bar.</summary>
-    public class Bar : ItemContainerControl
+    public class Bar : ItemContainerControl, System.ComponentModel.ISupportInitialize
     {
         public Bar() : base(new ToolStrip()) { }
+
+        /// <summary>Designer bracket only.</summary>
+        public void BeginInit() { }
+
+        /// <summary>Designer bracket only.</summary>
+        public void EndInit() { }
 
         public bool Stretch { get; set; }
         protected override Size DefaultSize { get { return new Size(200, 25); } }
@@ -59,15 +65,9 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>Holds popup items that other controls show as their context menus.</summary>
-    public class ContextMenuBar : Bar, System.ComponentModel.ISupportInitialize
+    public class ContextMenuBar : Bar
     {
         public ContextMenuBar() { Visible = false; }
-
-        /// <summary>Designer bracket only.</summary>
-        public void BeginInit() { }
-
-        /// <summary>Designer bracket only.</summary>
-        public void EndInit() { }
 
         public bool AntiAlias { get; set; }
 

@@ -76,7 +76,7 @@ namespace prileno.vCCCommonLib.Factory
         /// <summary>Ids of the single items the role may see when the type has single permissions.</summary>
         public System.Collections.ArrayList SecurityForDataItems { get; set; } = new System.Collections.ArrayList();
         /// <summary>Every single item of the type with its permission (SecurityDataItem).</summary>
-        public System.Collections.ArrayList SecurityForDataItemsAll { get; set; } = new System.Collections.ArrayList();
+        public System.Collections.Generic.List<prileno.vCCCommonLib.Security.SecurityDataItem> SecurityForDataItemsAll { get; set; } = new System.Collections.Generic.List<prileno.vCCCommonLib.Security.SecurityDataItem>();
     }
 
     public enum logonMethodTypes

@@ -63,7 +63,7 @@ namespace prileno.vCCCommonLib.Factory
         public int ExtendedImageId { get; set; }
         public string ExtendedImageString { get; set; } = string.Empty;
         public TreeNodeItem ParentTreeNodeItem { get; set; }
-        public List<TreeNodeItem> ChildTreeNodeItems { get; set; }
+        public List<TreeNodeItem> ChildTreeNodeItems { get; set; } = new List<TreeNodeItem>();
         [NonSerialized]
         private TreeNode m_TreeNode;
         public TreeNode TreeNode

@@ -1,13 +1,6 @@
 using System.Collections.Generic;
 
 using prileno.vCCAPI;
-using prileno.VisionDB;
-using prileno.VisionDBPropertyNames;
-using prileno.VisionExceptionClasses;
-using prileno.VisionGlobalClasses;
-using prileno.vCCGlobals;
-using prileno.vCCDesktopFrontendGlobals;
-using prileno.vCCRulesBase;
 
 namespace prileno.vCCDesktopFrontend.Controls
 {

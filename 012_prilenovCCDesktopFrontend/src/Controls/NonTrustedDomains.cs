@@ -4,15 +4,11 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 
-using prileno.vCCAPI.ControlCenter;
-using prileno.vCCAPI.DesktopFrontend;
 using prileno.vCCAPI.Preferences;
 using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Database;
-using prileno.vCCCommonLib.Domain;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.Factory.Preferences;
-using prileno.vCCCommonLib.Logging;
 using prileno.vCCDesktopFrontend.Dialogs;
 
 
@@ -84,7 +80,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 
         public int HelpTopicId
         {
-            get { return (int)HelpTopicIds.HelpId_ClientConnections_NonTrustedDomains; }
+            get { return (int)prileno.vCCCommonLib.Helper.HelpTopics.VCC_PREFERENCES_TABPAGE_NONTRUSTEDDOMAINS; }
         }
 
         #endregion

@@ -1,7 +1,5 @@
 using System.Resources;
 using System.Windows.Forms;
-using prileno.vCCDesktopFrontend.Events;
-using prileno.vCCDesktopFrontend.Localization;
 
 namespace prileno.vCCDesktopFrontend.Controls
 {

@@ -11,8 +11,6 @@ using prileno.vCCCommonLib.Dialogs;
 using prileno.vCCAPI.NewDialog;
 using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.ExceptionHandler;
-using prileno.vCCCommonLib.SecurityManagement;
-using prileno.vCCCommonLib.WS;
 
 namespace prileno.vCCDesktopFrontend.Controls
 {

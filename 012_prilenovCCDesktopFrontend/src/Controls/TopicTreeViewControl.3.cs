@@ -12,12 +12,13 @@ using prileno.vCCAPI.TabPage;
 using prileno.vCCCommonLib;
 using prileno.vCCCommonLib.Database;
 using prileno.vCCCommonLib.Dialogs;
+using prileno.vCCCommonLib.Controls.ImportExport;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.Helper;
-using prileno.vCCCommonLib.Controls.ImportExport;
 using prileno.vCCCommonLib.ExceptionHandler;
+using Configuration = prileno.vCCCommonLib.Configuration;
+using User = prileno.vCCAPI.User;
 
-using prileno.vCCDesktopFrontend.Controls.ImportExport;
 using prileno.vCCDesktopFrontend.Dialogs;
 
 #endregion

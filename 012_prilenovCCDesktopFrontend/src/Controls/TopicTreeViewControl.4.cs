@@ -8,6 +8,7 @@ using System.Data.SqlClient;
 using System.Text;
 using System.Windows.Forms;
 using prileno.vCCCommonLib.Configuration;
+using Configuration = prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Database;
 using prileno.vCCCommonLib.Dialogs;
 using prileno.vCCCommonLib.ExceptionHandler;
@@ -15,9 +16,7 @@ using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.Helper;
 using prileno.vCCCommonLib.ModuleAccess;
 using prileno.vCCCommonLib.Security;
-using prileno.vCCCommonLib.Telegram;
 using vCCMessages = prileno.vCCAPI.Helper;
-using prileno.vCCCommonLib.General;
 using System.Threading;
 using prileno.vCCAPI;
 using prileno.vCCAPI.NewDialog;
@@ -27,11 +26,7 @@ using prileno.vCCAPI.Resources;
 using prileno.vCCAPI.Modules;
 using System.Reflection;
 using System.IO;
-using prileno.vCCAPI.Datasources;
 using System.Security.Principal;
-using WC = prileno.vWinCommonLibC.Helper.WindowsContainer;
-using vCCCore = prileno.vCCCommonLib.Core;
-using prileno.vCCCommonLib.Core;
 
 namespace prileno.vCCDesktopFrontend.Controls
 {

@@ -8,23 +8,18 @@ using DevComponents.DotNetBar;
 
 using prileno.vCCCommonLib;
 using prileno.vCCAPI;
-using prileno.vCCAPI.TreeNode;
 using prileno.vCCAPI.TabPage;
 using prileno.vCCAPI.Helper;
 using prileno.vCCAPI.Modules;
 using prileno.vCCAPI.NewDialog;
-using prileno.vCCAPI.Templates;
 using prileno.vCCAPI.Resources;
 
 using prileno.vCCCommonLib.Database;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.Helper;
-using prileno.vCCCommonLib.Guids;
-using prileno.vCCCommonLib.Queries;
 using prileno.vCCCommonLib.Dialogs;
 using prileno.vCCCommonLib.ExceptionHandler;
 using prileno.vCCCommonLib.ModuleAccess;
-using prileno.ApplicationCommon;
 
 using Configuration = prileno.vCCCommonLib.Configuration;
 

@@ -1,6 +1,5 @@
 using prileno.vCCAPI;
 using prileno.vCCAPI.TabPage;
-using prileno.vCCAPI.Forms;
 using prileno.vCCAPI.User;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.ExceptionHandler;
@@ -237,7 +236,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 				// rights.
 				if (item.ExtraTag.ToUpper().IndexOf("NOEDIT") > -1)
 				{
-					m_CurrentMenuData.LockInfoData.DisplayType = LockDisplayType.Nothing;
+					m_CurrentMenuData.LockInfoData.DisplayType = MenuDisplayType.Nothing;
 					m_CurrentMenuData.LockInfoData.ButtonEnabled = false;
 					if (m_CurrentMenuData.LockInfoData.LockItem != null)
 					{
@@ -250,7 +249,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 				}
 				else if (parentNode.LockObjectType != ObjectTypes.None)
 				{
-					m_CurrentMenuData.LockInfoData.DisplayType = LockDisplayType.Lock;
+					m_CurrentMenuData.LockInfoData.DisplayType = MenuDisplayType.Lock;
 
 					// Check for a lock on the item itselfed (if the lockObjectType = nodeObjecttype)
 					LockedByType = m_NodeObjectTypes.GetItem(m_CurrentMenuData.LockInfoData.LockItem.ObjectType);
@@ -339,7 +338,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 						{
 							m_CurrentMenuData.LockInfoData.LockItem.LockedByCurrentUser = true;
 							m_CurrentMenuData.LockInfoData.TextToDisplay = GetResources.Res("Statusbar.Lock.Status.Text");
-							m_CurrentMenuData.LockInfoData.DisplayType = LockDisplayType.Unlock;
+							m_CurrentMenuData.LockInfoData.DisplayType = MenuDisplayType.Unlock;
 							// Update the lock for the current user
 							m_CurrentMenuData.LockInfoData.ButtonEnabled = true;
 							item.LockedByCurrentUser = true;
@@ -625,7 +624,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 							// And somebody else has the lock
 							m_CurrentMenuData.LockInfoData.ButtonEnabled = false;
 							m_CurrentMenuData.LockInfoData.TextToDisplay = String.Empty;
-							m_CurrentMenuData.LockInfoData.DisplayType = LockDisplayType.Nothing;
+							m_CurrentMenuData.LockInfoData.DisplayType = MenuDisplayType.Nothing;
 						}
 					}
 				}
@@ -713,7 +712,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 			}
 			// A Lock display shows the Lock button. Every other display type, including Nothing,
 			// goes to the Unlock button.
-			if (m_CurrentMenuData.LockInfoData.DisplayType == LockDisplayType.Lock)
+			if (m_CurrentMenuData.LockInfoData.DisplayType == MenuDisplayType.Lock)
 			{
 				m_ToolbarCaller.CustomizeToolbar(ToolbarItems.Lock, m_CurrentMenuData.LockInfoData.ButtonEnabled, m_CurrentMenuData.LockInfoData);
 			}

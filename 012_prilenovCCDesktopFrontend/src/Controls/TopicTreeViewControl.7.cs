@@ -13,20 +13,14 @@ using prileno.vCCAPI.Helper;
 using prileno.vCCAPI.Modules;
 using prileno.vCCAPI.Security;
 using prileno.vCCAPI.Resources;
-using prileno.vCCAPI.Services;
 using prileno.vCCAPI.TabPage;
-using prileno.vWinCommonLibC;
 using prileno.vCCCommonLib;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.Helper;
-using prileno.vCCCommonLib.Filter;
-using prileno.vCCCommonLib.TabPage;
 using prileno.vCCCommonLib.ExceptionHandler;
 using prileno.vCCCommonLib.Database;
 using prileno.vCCCommonLib.Security;
-using prileno.vCCCommonLib.Resources;
 using prileno.vCCCommonLib.Configuration;
-using prileno.vCCAPI.Common.WinComSrvCWrapper;
 
 namespace prileno.vCCDesktopFrontend.Controls
 {

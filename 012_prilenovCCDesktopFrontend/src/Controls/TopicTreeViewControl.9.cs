@@ -8,17 +8,12 @@ using System.Windows.Forms;
 using System.Collections;
 using prileno.CommonLib.Helper;
 using prileno.vCCCommonLib.Configuration;
-using prileno.vCCCommonLib.DataTypes;
-using prileno.vCCCommonLib.DataSets;
 using prileno.vCCCommonLib.Database;
-using prileno.vCCCommonLib.Config;
 using prileno.vCCCommonLib.ModuleAccess;
 using prileno.vCCCommonLib.ExceptionHandler;
-using prileno.vCCCommonLib.Priviliges.Menus;
 using prileno.vCCCommonLib.Helper;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCAPI;
-using prileno.vCCDesktopFrontend.Controls.FirstAssistant;
 using prileno.vCCAPI.TabPage;
 using prileno.vCCAPI.Helper;
 using prileno.vCCAPI.Resources;
@@ -972,7 +967,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 			{
 				bool isLockDisplay = true;
 
-				if (m_CurrentMenuData.LockInfoData.DisplayType == LockDisplayType.Unlock)
+				if (m_CurrentMenuData.LockInfoData.DisplayType == MenuDisplayType.Unlock)
 					isLockDisplay = false;
 
 				toolStripMenuItemLock.Visible = isLockDisplay;

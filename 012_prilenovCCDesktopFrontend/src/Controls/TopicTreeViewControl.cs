@@ -17,21 +17,16 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.Runtime.InteropServices;
 using prileno.vCCCommonLib.Dialogs;
-using CommonLib;
-using CommonLib.Structures;
 
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.Factory.Security;
-using prileno.vCCCommonLib.Exceptions;
 using prileno.vCCCommonLib.Helper;
 using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Database;
-using prileno.vCCCommonLib.Misc;
 using prileno.vCCCommonLib.ModuleAccess;
 using prileno.vCCAPI;
 using prileno.vCCAPI.NewDialog;
 using prileno.vCCAPI.TabPage;
-using prileno.vCCAPI.Licensing;
 
 
 
@@ -40,7 +35,7 @@ using prileno.vCCAPI.Licensing;
 
 
 
-using prileno.vCCCommonLib.ExceptionHandler;using prileno.vCCCommonLib.Wrappers;
+using prileno.vCCCommonLib.ExceptionHandler;
 
 
 
@@ -570,7 +565,7 @@ namespace prileno.vCCDesktopFrontend.Controls
                 }
                 catch (Exception ex)
                 {
-                    vCCException.LogError(vCCExceptionType.ERROR, ex, vCCExceptionSource.UI, "Error on creating server automatically");
+                    vCCException.LogError(vCCExceptionType.Error, ex, vCCExceptionSource.UI, "Error on creating server automatically");
                     errorDetails += "   Error: " + ex.Message + "  -  Stacktrace: " + ex.StackTrace;
                     return false;
                 }
@@ -638,7 +633,7 @@ namespace prileno.vCCDesktopFrontend.Controls
                 }
                 catch (Exception ex)
                 {
-                    vCCException.LogError(vCCExceptionType.ERROR, ex, vCCExceptionSource.UI, "Error on cloning server automatically");
+                    vCCException.LogError(vCCExceptionType.Error, ex, vCCExceptionSource.UI, "Error on cloning server automatically");
                     errorDetails += "   Error: " + ex.Message + "  -  Stacktrace: " + ex.StackTrace;
                     return false;
                 }
@@ -666,7 +661,7 @@ namespace prileno.vCCDesktopFrontend.Controls
                 }
                 catch (Exception ex)
                 {
-                    vCCException.LogError(vCCExceptionType.ERROR, ex, vCCExceptionSource.UI, "Error on deleting dataitem automatically");
+                    vCCException.LogError(vCCExceptionType.Error, ex, vCCExceptionSource.UI, "Error on deleting dataitem automatically");
                     return false;
                 }
                 return this.DeleteItemSilentSuccessfull;

@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Data;
 using System.Windows.Forms;
 using Common = prileno.vCCAPI.Common;
-using Interfaces = prileno.vCCAPI.Interfaces;
 using Resources = prileno.vCCCommonLib.Configuration.GetResources;
 using Config = prileno.vCCCommonLib.Configuration;
 using DevComponents.DotNetBar;
@@ -81,7 +80,7 @@ namespace prileno.vCCDesktopFrontend.Dialogs
 		// Message handlers
 		private void DialogFind_HelpButtonClicked(object sender, System.ComponentModel.CancelEventArgs e)
 		{
-			HelpFileCaller.OpenHelpTopic((int)Config.HelpTopics.HelpSearchTopic);
+			HelpFileCaller.OpenHelpTopic((int)HelpTopics.HelpSearchTopic);
 		}
 		
 		/// <summary>

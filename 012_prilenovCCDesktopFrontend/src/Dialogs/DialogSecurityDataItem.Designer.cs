@@ -6,6 +6,7 @@ namespace prileno.vCCDesktopFrontend.Dialogs
     using prileno.vCCAPI.Resources;
     using prileno.vCCCommonLib.Factory;
     using prileno.vCCCommonLib.Factory.Security;
+    using prileno.vCCCommonLib.Security;
     using prileno.vCCCommonLib.ModuleAccess;
     using prileno.WinCommonLibC.Controls;
     public class DialogSecurityDataItem : System.Windows.Forms.Form
@@ -353,7 +354,7 @@ namespace prileno.vCCDesktopFrontend.Dialogs
                 // Remove all Entries with this external Id
                 for (int i = m_SecurityObjectType.SecurityForDataItemsAll.Count - 1; i >= 0; i--)
                 {
-                    if (m_SecurityObjectType.SecurityForDataItemsAll[i].ExternalIdentifier == this.m_LastExternalId)
+                    if (m_SecurityObjectType.SecurityForDataItemsAll[i].ExternalId == this.m_LastExternalId)
                     {
                         this.m_SecurityObjectType.SecurityForDataItemsAll.RemoveAt(i);
                     }

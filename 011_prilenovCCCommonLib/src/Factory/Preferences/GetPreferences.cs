@@ -25,11 +25,19 @@ namespace prileno.vCCCommonLib.Factory.Preferences
             if (GetXmlConfiguration.FileMode)
             {
                 string path = GetXmlConfiguration.SettingsFilePath;
+                Hashtable values = new Hashtable();
+                // A fresh file-mode start has no settings file in the user's folder yet: it starts
+                // with no values, and the first saved value creates the file
+                // (ConfigDb.SaveToSettingsFile). A settings file given on the command line must exist.
                 if (!File.Exists(path))
                 {
-                    return false;
+                    if (!string.IsNullOrEmpty(GetXmlConfiguration.CustomizedSettingsFilePath))
+                    {
+                        return false;
+                    }
+                    ConfigValues = values;
+                    return true;
                 }
-                Hashtable values = new Hashtable();
                 try
                 {
                     XmlDocument doc = new XmlDocument();

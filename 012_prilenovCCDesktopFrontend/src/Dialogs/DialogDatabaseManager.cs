@@ -1,0 +1,127 @@
+using System;
+using System.IO;
+using System.Windows.Forms;
+using System.Xml;
+using prileno.vCCCommonLib.Configuration;
+using prileno.vCCCommonLib.ExceptionHandler;
+using prileno.vCCCommonLib.Factory;
+using prileno.vCCCommonLib.ModuleAccess;
+
+namespace prileno.vCCDesktopFrontend.Dialogs
+{
+    /// <summary>
+    /// The environments: the database the console works on. Connect makes the given connection
+    /// the first instance of the configuration file; Switch (Retry) starts the program again.
+    /// </summary>
+    public class DialogDatabaseManager : Form
+    {
+        private bool m_Connected;
+        private TextBox textBoxConnection = new TextBox();
+        private Button buttonConnect = new Button();
+        private Button buttonSwitch = new Button();
+        private Button buttonCancel = new Button();
+
+        /// <summary>
+        /// When set, the module versions are checked against the versions this console supports.
+        /// </summary>
+        public static bool CheckVersion { get; set; }
+
+        public DialogDatabaseManager(bool showEnvironments)
+        {
+            Text = GetResources.Res("DialogDatabaseManager.Title");
+            Size = new System.Drawing.Size(480, 150);
+            StartPosition = FormStartPosition.CenterScreen;
+            textBoxConnection.Dock = DockStyle.Top;
+            textBoxConnection.Text = GetDbProvider.GetConnectionString();
+            FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, Height = 34, FlowDirection = FlowDirection.RightToLeft };
+            buttonCancel.Text = GetResources.Res("Cancel");
+            buttonCancel.DialogResult = DialogResult.Cancel;
+            buttonSwitch.Text = GetResources.Res("DialogDatabaseManager.Switch");
+            buttonSwitch.DialogResult = DialogResult.Retry;
+            buttonSwitch.Visible = showEnvironments;
+            buttonConnect.Text = GetResources.Res("DialogDatabaseManager.Connect");
+            buttonConnect.Click += new EventHandler(buttonConnect_Click);
+            buttons.Controls.Add(buttonCancel);
+            buttons.Controls.Add(buttonSwitch);
+            buttons.Controls.Add(buttonConnect);
+            Controls.Add(textBoxConnection);
+            Controls.Add(buttons);
+            AcceptButton = buttonConnect;
+            CancelButton = buttonCancel;
+        }
+
+        public bool Connected
+        {
+            get { return m_Connected; }
+        }
+
+        public void ResetActiveConnection()
+        {
+            m_Connected = false;
+        }
+
+        /// <summary>
+        /// True when version checking is off or every loaded module has a supported version.
+        /// </summary>
+        public bool CheckModuleVersions()
+        {
+            if (!CheckVersion)
+                return true;
+            foreach (IModuleComplete module in ModuleAccessor.Modules)
+                if (!ModuleAccessor.CheckLicenseVersion(module.ModuleData.ModuleVersion))
+                    return false;
+            return true;
+        }
+
+        /// <summary>
+        /// Installs the modules into the database that the given configuration file names,
+        /// without any interface.
+        /// </summary>
+        public bool CreateDatabaseSilent(string installFile)
+        {
+            try
+            {
+                GetXmlConfiguration.CustomizedConfigurationFile = installFile;
+                GetXmlConfiguration.LoadConfiguration(string.Empty);
+                GetXmlConfiguration.FileMode = false;
+                if (!GetDbProvider.CheckConnectionString() || !ModuleAccessor.LoadModules(true))
+                    return false;
+                ModuleAccessor.CreateModuleVersions(GetDbProvider.GetConnectionString(), GetXmlConfiguration.GetValueAsString("AccessUser"));
+                return true;
+            }
+            catch (Exception err)
+            {
+                vCCException.LogError(vCCExceptionType.BasicException, err, vCCExceptionSource.Database, GetResources.ResError("DialogDatabaseManager.CreateDatabase.Error"), false);
+                return false;
+            }
+        }
+
+        private void buttonConnect_Click(object sender, EventArgs e)
+        {
+            GetXmlConfiguration.LoadConfiguration(textBoxConnection.Text, "Database");
+            if (!GetDbProvider.CheckConnectionString())
+            {
+                MessageBox.Show(this, GetResources.ResError("DialogDatabaseManager.Connect.Error"), Text, MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                return;
+            }
+            SaveAsFirstInstance(textBoxConnection.Text);
+            m_Connected = true;
+            DialogResult = DialogResult.OK;
+        }
+
+        private static void SaveAsFirstInstance(string connectionString)
+        {
+            XmlDocument doc = new XmlDocument();
+            if (File.Exists(GetXmlConfiguration.ConfigurationFile))
+                doc.Load(GetXmlConfiguration.ConfigurationFile);
+            else
+                doc.AppendChild(doc.CreateElement("Configuration"));
+            XmlElement instance = doc.CreateElement("Instance");
+            instance.SetAttribute("Name", "Database");
+            instance.AppendChild(doc.CreateElement("vCCDbConnection")).InnerText = connectionString;
+            doc.DocumentElement.PrependChild(instance);
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(GetXmlConfiguration.ConfigurationFile)));
+            doc.Save(GetXmlConfiguration.ConfigurationFile);
+        }
+    }
+}
