@@ -109,7 +109,7 @@ Public Property PSRunspacePool() As RunspacePool
         End Set
     End Property
 
-Default Public Property PSRunspace(Optional RSIndex As Integer = 0) As Runspace
+Public Property PSRunspace(Optional RSIndex As Integer = 0) As Runspace
 Get
 Return m_colRunspaces((m_Servername + m_Username) + m_Password)
 End Get

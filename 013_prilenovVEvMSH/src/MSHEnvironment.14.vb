@@ -14,16 +14,6 @@ Partial Public Class MSHEnvironment
 
 #Region "Variables"
 
-    ''' <summary>
-    ''' This comma-separated property list is passed as the second format argument of the
-    ''' host-by-ID query in GetHost.
-    ''' </summary>
-    Private Const c_HostPropertyNamesBase As String = "OverallState,Name,FullyQualifiedDomainName,ComputerName,VMPaths," & _
-                                                      "VirtualizationPlatform,SupportsLiveMigration,VMHostGroup,HostCluster,VMs," & _
-                                                      "DiskVolumes,RemoteStorageTotalCapacity,RemoteStorageAvailableCapacity," & _
-                                                      "LocalStorageTotalCapacity,LocalStorageAvailableCapacity,TotalStorageCapacity," & _
-                                                      "AvailableStorageCapacity,UsedStorageCapacity,ID,ObjectType,VirtualServerState," & _
-                                                      "MinimumMemoryPerVM,MaximumMemoryPerVM,SuggestedMaximumMemoryPerVM"
 
     ' CPowerShellHelper
 
@@ -33,13 +23,6 @@ Partial Public Class MSHEnvironment
 
 #Region "Methods - Overrides                -------------------"
 
-    Private Shared Function EscapePSString(ByVal value As String) As String
-        If String.IsNullOrEmpty(value) Then Return value
-        ' The backtick is escaped first. Otherwise the backticks added for quotes and dollar
-        ' signs would be doubled again. The result is only fit for use inside double-quoted
-        ' PowerShell strings, and null or empty input is returned unchanged.
-        Return value.Replace("`", "``").Replace("""", "`""").Replace("$", "`$")
-    End Function
 
     ''' <summary>
     ''' The result is a parameter string starting with a space, for appending to a

@@ -568,7 +568,7 @@ Partial Public Class MSHEnvironment
                     ' An adapter without a Network is created with -NoConnection and gets none
                     ' of the VLAN or optimization parameters.
                     If Not newNetAdapter.Network Is Nothing Then
-                        Dim targetVMNetwork As vVE.Structure.VEStructureItem = newNetAdapter.Network
+                        Dim targetVMNetwork As VEStructureItem = newNetAdapter.Network
                         'Define the network
                         'Get VMNetwork
                         psParamSetBuilderVmNetwork.AppendFormat(My.Resources.PSSC_Get_VMNetworkByID_In_Variable, targetVMNetwork.Identifier)
@@ -591,7 +591,7 @@ Partial Public Class MSHEnvironment
                             End If
 
                         ElseIf Not targetVMNetwork.Subnets Is Nothing AndAlso targetVMNetwork.Subnets.Count > 0 Then
-                            Dim targetVMSubnet As vVE.Structure.VEStructureItem = targetVMNetwork.Subnets.Values(0)
+                            Dim targetVMSubnet As VEStructureItem = targetVMNetwork.Subnets.Values(0)
                             'Define the subnet
                             psParamSetBuilderVmNetwork.AppendFormat(My.Resources.PSSC_Get_VMSubnetByNameAndVMNetwork_In_Variable, targetVMSubnet.Name, "$vmNetwork")
                             psParamSetBuilderVmNetwork.AppendLine()
@@ -702,10 +702,10 @@ Partial Public Class MSHEnvironment
 
             'Store the clone NIC script
             If bCloneNicScriptPresent Then
-                Dim sCloneNicScript As String = Logic.VELogicHelperClass.ListToString(Of String)(psCommandLines)
+                Dim sCloneNicScript As String = VELogicHelperClass.ListToString(Of String)(psCommandLines)
 
                 'Write the script into the data store
-                Using da As vVE.DataAccess.IDataAccess = VEDataAccessFactorySQL.GetInstance().GetDataAccess()
+                Using da As IDataAccess = VEDataAccessFactorySQL.GetInstance().GetDataAccess()
                     ' Scripts are stored per tree node item, so a later clone on the same node
                     ' replaces the stored script. The description is reset to empty at the
                     ' same time.
@@ -729,25 +729,6 @@ Partial Public Class MSHEnvironment
 
     End Function
 
-    'Escapes a value so that it is taken literally inside a double-quoted PowerShell string
-    Private Shared Function EscapePSDoubleQuotedString(ByVal value As String) As String
-        ' Nothing and empty strings are returned unchanged.
-        If String.IsNullOrEmpty(value) Then Return value
-        Dim sb As New Text.StringBuilder(value.Length)
-        For Each c As Char In value
-            Select Case c
-                ' The backtick is PowerShell's escape character. $ would start variable
-                ' expansion, and the straight and typographic double quotes (U+201C, U+201D,
-                ' U+201E) all end a double-quoted PowerShell string. For example, a$b"c
-                ' becomes a`$b`"c. Single quotes are literal inside double quotes and are left
-                ' alone.
-                Case "`"c, "$"c, """"c, ChrW(&H201C), ChrW(&H201D), ChrW(&H201E)
-                    sb.Append("`"c)
-            End Select
-            sb.Append(c)
-        Next
-        Return sb.ToString()
-    End Function
 
 #End Region
 

@@ -1,5 +1,4 @@
 Imports vvelogic.vmsh
-Imports leostream_api
 Imports vVECommonlib.vvecommonlib.ProvisioningProAPI
 Imports vVECommonlib.vvecommonlib.dataaccesslayer
 Imports prileno.vSphereCommonLib
@@ -8,7 +7,7 @@ Imports prileno.vSphereCommonLib.VMWareConsole
 
 Partial Public Class MSHEnvironment
 
-    Inherits vVECommonLib.VEConnector
+    Inherits VEConnector
 #Region "Private variables"
 
 #End Region
@@ -155,19 +154,19 @@ Partial Public Class MSHEnvironment
                 ' and so maps to UNKNOWN.
                 Select Case VMState.ToLower
                     Case "running"
-                        cvm.PowerStatus = leostream_api.PowerState.ACTIVE
+                        cvm.PowerStatus = PowerState.ACTIVE
                     Case "poweroff"
-                        cvm.PowerStatus = leostream_api.PowerState.INACTIVE
+                        cvm.PowerStatus = PowerState.INACTIVE
                     Case "saved"
-                        cvm.PowerStatus = leostream_api.PowerState.SUSPENDED
+                        cvm.PowerStatus = PowerState.SUSPENDED
                     Case "paused"
-                        cvm.PowerStatus = leostream_api.PowerState.PAUSED
+                        cvm.PowerStatus = PowerState.PAUSED
                     Case "resuming"
-                        cvm.PowerStatus = leostream_api.PowerState.STARTING
+                        cvm.PowerStatus = PowerState.STARTING
                     Case "creationfailed", "migrationfailed", "updatefailed", "deletionfailed"
-                        cvm.PowerStatus = leostream_api.PowerState.FAILED
+                        cvm.PowerStatus = PowerState.FAILED
                     Case Else
-                        cvm.PowerStatus = leostream_api.PowerState.UNKNOWN
+                        cvm.PowerStatus = PowerState.UNKNOWN
                 End Select
             End If
             SetLongFromPSPropertyInfo(properties("Memory"), cvm.Memory)

@@ -3,7 +3,7 @@ Imports prileno.vVE.Core.Classes
 Imports System.Management.Automation
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel
-Imports prileno.vVE.Core.VELogicHelper
+Imports prileno.vVE.VELogicHelperClass
 Imports prileno.vVE.Core.Logging
 Imports System.Resources
 Imports prileno.vVE.FileSystem
@@ -199,7 +199,7 @@ Partial Public Class MSHEnvironment
                     Return VEFunctionsResult.vecIllegalPowerStateChange
                 Else
                     CommandsToRun = New String() {strVMQuery, My.Resources.PSSC_Suspend_VM_Asynchron}
-                    RequestedState = PowerState.vmSuspended
+                    RequestedState = PowerState.vmPaused
                 End If
             Case VMRequestedStateChange.ResetVM
                 If VMObject.PowerStatus <> PowerState.vmPoweredOn Then

@@ -10,18 +10,6 @@ Imports prileno.vCC
 Partial Public Class MSHEnvironment
     Inherits VEConnector
 
-    ''' <summary>
-    ''' This is the property list passed to the host query. Name, ID, the capacity fields,
-    ''' VirtualizationPlatform, DiskVolumes, VMPaths and the three memory limits are read back from
-    ''' it in SetHostProperties.
-    ''' </summary>
-    Private Const c_HostPropertyNamesBase As String = "OverallState,Name,FullyQualifiedDomainName,ComputerName,VMPaths,VirtualizationPlatform,SupportsLiveMigration,VMHostGroup,HostCluster,VMs,DiskVolumes,RemoteStorageTotalCapacity,RemoteStorageAvailableCapacity,LocalStorageTotalCapacity,LocalStorageAvailableCapacity,TotalStorageCapacity,AvailableStorageCapacity,UsedStorageCapacity,ID,ObjectType,VirtualServerState,MinimumMemoryPerVM,MaximumMemoryPerVM,SuggestedMaximumMemoryPerVM"
-    Private Const c_HostPropertyNamesSort As String = "VirtualizationPlatform,Name"
-    ''' <summary>
-    ''' These are the properties selected from Get-SCJob. A property removed here is absent from the
-    ''' objects passed to SetJobProperties.
-    ''' </summary>
-    Private Const c_JobPropertyNamesExtended As String = "CmdletName,CurrentStep,Description,EndTime,ErrorInfo,ID,Name,ObjectType,Owner,OwnerIdentifier,Progress,ProgressValue,ResultName,ResultObjectID,ResultObjectType,ResultObjectTypeName,StartTime,Status,StatusString,Target,TargetObjectID,TargetObjectType,AdditionalMessages,IsCompleted,IsFullyCached,IsRestartable,IsStoppable,IsViewOnly,IsVisible,MarkedForDeletion,RootStep,ServerConnection,SessionOwner,Source,Steps,StepsLoaded,WasNotifiedOfCancel"
 
 #Region "  MyMethods"
 
@@ -171,14 +159,14 @@ Partial Public Class MSHEnvironment
     ''' <summary>
     ''' Always returns False, because conversion is not supported for this environment.
     ''' </summary>
-    Public Overrides Function ConvertTemplateInVM(ParentStructureItems As Common.Classes.PropertiesToCommit, VMObject As General.VirtualMachine) As Boolean
+    Public Overrides Function ConvertTemplateInVM(ParentStructureItems As PropertiesToCommit, VMObject As VirtualMachine) As Boolean
         Return False
     End Function
 
     ''' <summary>
     ''' Always returns False, because conversion is not supported for this environment.
     ''' </summary>
-    Public Overrides Function ConvertVMInTemplate(VMObject As General.VirtualMachine) As Boolean
+    Public Overrides Function ConvertVMInTemplate(VMObject As VirtualMachine) As Boolean
         Return False
     End Function
 
