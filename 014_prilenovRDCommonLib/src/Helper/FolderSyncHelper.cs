@@ -17,7 +17,6 @@ using prileno.vCCAPI.User;
 using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Database;
 using prileno.vCCCommonLib.Helper;
-using prileno.vCCCommonLib.Themes;
 using prileno.vRDCommonLib.Params;
 using prileno.vSIT2;
 using prileno.vVE;
