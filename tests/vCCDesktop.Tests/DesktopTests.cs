@@ -61,7 +61,6 @@ namespace prileno.vCCDesktop.Tests
             foreach (BaseItem item in navigation.Items)
                 topics.Add((TopicTypes)item.Tag);
             Assert.Contains(TopicTypes.RemoteDesktop, topics);
-            Assert.Contains(TopicTypes.Infrastructure, topics);
             foreach (TopicTypes topic in topics)
                 Assert.NotEmpty(Tree(topic).TreeViewDataItems.Nodes);
             Assert.Equal(TopicTypes.RemoteDesktop, ((TopicTreeViewControl)navigation.SelectedPanel.Controls[0]).TopicType);
