@@ -3,6 +3,7 @@ using System.IO;
 using System.Windows.Forms;
 using System.Xml;
 using prileno.vCCCommonLib.Configuration;
+using prileno.vCCCommonLib.Database;
 using prileno.vCCCommonLib.ExceptionHandler;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.ModuleAccess;
@@ -84,6 +85,9 @@ namespace prileno.vCCDesktopFrontend.Dialogs
                 GetXmlConfiguration.CustomizedConfigurationFile = installFile;
                 GetXmlConfiguration.LoadConfiguration(string.Empty);
                 GetXmlConfiguration.FileMode = false;
+                // the core tables and procedures come first: the licence and the module versions are read from them
+                InstallDb.GetStandardInstallHelper("vCCCommonLib.dll", "prileno.vCCCommonLib.sql.", true, GetXmlConfiguration.GetValueAsString("AccessUser"), GetDbProvider.GetConnectionString())
+                    .ExecuteDbScripts(new string[] { "Schema.sql", "StoredProc.sql" }, true);
                 if (!GetDbProvider.CheckConnectionString() || !ModuleAccessor.LoadModules(true))
                     return false;
                 ModuleAccessor.CreateModuleVersions(GetDbProvider.GetConnectionString(), GetXmlConfiguration.GetValueAsString("AccessUser"));
