@@ -15,6 +15,11 @@ namespace CloudAdminCommon.Access
         {
             Messages.Add(type + ": " + text + (ex == null ? string.Empty : " " + ex.Message));
         }
+
+        public void AddMessage(object owner, MessageTypes type, string title, string text)
+        {
+            Messages.Add(type + ": " + title + ": " + text);
+        }
     }
 
     /// <summary>

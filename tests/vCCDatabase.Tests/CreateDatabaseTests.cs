@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Threading;
 using MySqlConnector;
 using Xunit;
 
@@ -43,6 +44,25 @@ namespace prileno.vCCDatabase.Tests
             {
                 connection.Open();
                 Assert.Equal(1L, Convert.ToInt64(new MySqlCommand("SELECT COUNT(*) FROM information_schema.tables WHERE table_schema = 'vcc_createdb' AND table_name = 'vConsoleConfig'", connection).ExecuteScalar()));
+            }
+
+            // the start with that database (/dcs:) connects to it and reaches the licence check
+            string trace = Path.Combine(home, "trace.log");
+            File.Delete(trace);
+            start.Arguments = "vCCDesktop.exe \"/dcs:" + builder.ConnectionString + "\" /trace:" + trace;
+            using (Process process = Process.Start(start))
+            {
+                string text = string.Empty;
+                for (int i = 0; i < 120 && !text.Contains("icense"); i++)
+                {
+                    Thread.Sleep(500);
+                    if (File.Exists(trace))
+                        using (StreamReader reader = new StreamReader(new FileStream(trace, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)))
+                            text = reader.ReadToEnd();
+                }
+                if (!process.HasExited)
+                    process.Kill();
+                Assert.Contains("Error reading license file", text);
             }
         }
     }

@@ -6,6 +6,8 @@ using CloudAdminCommon.Helper;
 using CommonHelper.Helper;
 using PlugInVMware.DataObjects;
 using prileno.vSIT2;
+using prileno.vVE;
+using prileno.vVE.vVM.Frontend;
 using static CloudAdminAPI.BaseIds;
 
 namespace PlugInVMware.Controls

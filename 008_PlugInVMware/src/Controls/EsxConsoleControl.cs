@@ -2,24 +2,14 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using CloudAdminCommon.Interfaces;
-using vVE.Frontend.Backend;
 using prileno.vVE.vVM;
 using prileno.vVE.vVM.Frontend;
 using System.Drawing;
-using prileno.VMware.vVM;
-using CloudAdminResources.Extensions;
-using prileno.Frontend.FormElements.Controls;
-using prilenoBackend.DataObjects;
-using vVELogic.Frontend.FormElements.Controls;
 #region using Namespaces der Zielanwendung irreelevant fuer Plug-In
-using CloudAdminCommon.Logger;
-using CloudAdminCommon.Properties;
-using CloudAdminCommon.Exceptions;
 using CommonHelper;
 using prileno.vVE;
 using CloudAdminCommon.DataObjects;
 using CloudAdminCommon;
-using CloudAdminCommon.DataModel;
 #endregion
 using PlugInVMware.Helper;
 
