@@ -368,6 +368,7 @@ namespace prileno.vCCDesktop
             // 
             this.buttonItemSecurityGroups.Name = "buttonItemSecurityGroups";
             this.buttonItemSecurityGroups.Text = "Security Groups";
+            this.buttonItemSecurityGroups.Click += new System.EventHandler(this.buttonItemPermissions_Click);
             // 
             // buttonItemUserAccounts
             // 

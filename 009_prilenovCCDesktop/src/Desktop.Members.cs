@@ -252,7 +252,8 @@ namespace prileno.vCCDesktop
                 Assembly assembly = Assembly.LoadFrom(adminItem.AssemblyName);
                 Type type = assembly.GetType(adminItem.ClassFullName, true, true);
                 MethodInfo start = type.GetMethod(adminItem.StartFunction);
-                start.Invoke(start.IsStatic ? null : Activator.CreateInstance(type), null);
+                // the modules' menu functions take the icon of their item
+                start.Invoke(start.IsStatic ? null : Activator.CreateInstance(type), start.GetParameters().Length == 1 ? new object[] { adminItem.Icon } : null);
             };
             return item;
         }

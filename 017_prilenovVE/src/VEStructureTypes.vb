@@ -80,7 +80,7 @@ Public Enum VEStructureTypes As Integer
   Host = HostSystem
   VMHost = HostSystem
   ESXHost = HostSystem
-  EsxServer = HostSystem
+  EsxServer = VirtualEnvironment
   HyperVServer = HostSystem
   SCVMMHost = HostSystem
   VMwareESXHost = HostSystem

@@ -45,6 +45,7 @@ Public Class VirtualMachine
   Public FolderPath As String
   Public ConsoleIdentifier As String
   Public OSSystemname As String
+  Public OSHostName As String
   Public UUID As String
   Public HostCPUMhz As String
   Public vName As String

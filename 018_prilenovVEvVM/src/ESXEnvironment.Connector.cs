@@ -18,7 +18,7 @@ namespace prileno.vVE.vVM {
 
 		/// <summary>The properties SetVMProperties reads.</summary>
 		private static readonly string[] s_vmPathSet = { "name", "parent", "resourcePool", "runtime.powerState", "runtime.host", "config.template", "config.uuid",
-			"config.guestFullName", "config.hardware.numCPU", "config.hardware.memoryMB", "config.annotation", "guest.toolsStatus", "summary.config.vmPathName", "datastore" };
+			"config.guestFullName", "config.hardware.numCPU", "config.hardware.memoryMB", "config.annotation", "guest.toolsStatus", "guest.hostName", "guest.net", "summary.config.vmPathName", "datastore" };
 
 		#endregion
 
@@ -219,6 +219,14 @@ namespace prileno.vVE.vVM {
 			vm.IsTemplate = true.Equals(Value(properties, "config.template")) || childType == ObjectTypes.Templates;
 			vm.UUID = (string)Value(properties, "config.uuid");
 			vm.OSSystemname = (string)Value(properties, "config.guestFullName");
+			vm.OSHostName = (string)Value(properties, "guest.hostName");
+			foreach (var nic in Value(properties, "guest.net") as Vim25Api.GuestNicInfo[] ?? new Vim25Api.GuestNicInfo[0]) {
+				var adapter = new VENetworkAdapter();
+				adapter.Order = vm.NetworkAdapter.Count;
+				adapter.MACAddress = nic.macAddress;
+				adapter.IP_v4 = nic.ipAddress?.FirstOrDefault(ip => ip.Contains('.'));
+				vm.NetworkAdapter.Add(adapter.Order, adapter);
+			}
 			vm.Description = (string)Value(properties, "config.annotation");
 			vm.vCPU = Convert.ToInt32(Value(properties, "config.hardware.numCPU") ?? 0);
 			vm.Memory = Convert.ToInt64(Value(properties, "config.hardware.memoryMB") ?? 0);
@@ -291,11 +299,12 @@ namespace prileno.vVE.vVM {
 			return GetObjectChilds(StartObject, ChildType, false);
 		}
 
+		/// <summary>The machines and/or templates below the start object; null when the server can't be connected, as the inventory view.</summary>
 		protected override Dictionary<string, VirtualMachine> GetObjectChilds(VEStructureItem StartObject, ObjectTypes ChildType, bool AllProperties) {
-			var result = new Dictionary<string, VirtualMachine>();
 			if (!EnsureConnected()) {
-				return result;
+				return null;
 			}
+			var result = new Dictionary<string, VirtualMachine>();
 			var start = StartObject == null || StartObject.MyType == VEStructureTypes.Root ? m_sic.rootFolder : GetManagedObject(StartObject);
 			var cache = new EsxManagedObjectPropertyCache();
 			var found = FindObjects(start, "VirtualMachine", s_vmPathSet);
@@ -319,7 +328,7 @@ namespace prileno.vVE.vVM {
 		}
 
 		public override VirtualMachine GetVirtualMachineOrTemplateByName(string VMName, bool AllProperties) {
-			return GetObjectChilds(null, ObjectTypes.All, AllProperties).Values.FirstOrDefault(vm => string.Equals(vm.Name, VMName, StringComparison.OrdinalIgnoreCase));
+			return GetObjectChilds(null, ObjectTypes.All, AllProperties)?.Values.FirstOrDefault(vm => string.Equals(vm.Name, VMName, StringComparison.OrdinalIgnoreCase));
 		}
 
 		public override bool IsExistsVMOrTemplate(string Name) {

@@ -33,16 +33,11 @@ namespace CloudAdminCommon.Access
         public static QuickSearchSettings QuickSearchSettings = new QuickSearchSettings();
 
         /// <summary>
-        /// Id of the item that holds the environment's settings, created when the environment lacks it.
+        /// Id under which the environment's settings keep their properties.
         /// </summary>
         public static System.Guid SettingsId
         {
-            get
-            {
-                if (DataAccessor.BaseItemGet(ConnectionManager.ID_SETTINGS) == null)
-                    DataAccessor.BaseItemSet(new CloudAdminAPI.DataObjects.BaseItem { ItemId = ConnectionManager.ID_SETTINGS, NodeTypeId = CloudAdminAPI.BaseIds.NodeTypeIds.Settings, Text = "Settings" });
-                return ConnectionManager.ID_SETTINGS;
-            }
+            get { return ConnectionManager.ID_SETTINGS; }
         }
     }
 
@@ -79,13 +74,14 @@ namespace CloudAdminCommon.Access
     }
 
     /// <summary>
-    /// Fixed ids of the root items of the four trees.
+    /// Fixed ids of the root items of the trees: the root folders of the program's store (0, -1, -2).
+    /// The store holds no favourites; their id stays reserved.
     /// </summary>
     public static class ConnectionManager
     {
-        public static readonly System.Guid ID_CONNECTIONS_ROOT = new System.Guid("6a1c0000-0000-4000-8000-000000000001");
-        public static readonly System.Guid ID_APPLICATIONS_ROOT = new System.Guid("6a1c0000-0000-4000-8000-000000000002");
-        public static readonly System.Guid ID_CREDENTIALS_ROOT = new System.Guid("6a1c0000-0000-4000-8000-000000000003");
+        public static readonly System.Guid ID_CONNECTIONS_ROOT = DataAccessor.ToItemId(0, (int)prileno.vCCAPI.ObjectTypes.vRD_Folder);
+        public static readonly System.Guid ID_APPLICATIONS_ROOT = DataAccessor.ToItemId(-2, (int)prileno.vCCAPI.ObjectTypes.vRD_ExternalApplicationsFolder);
+        public static readonly System.Guid ID_CREDENTIALS_ROOT = DataAccessor.ToItemId(-1, (int)prileno.vCCAPI.ObjectTypes.vRD_CredentialsFolder);
         public static readonly System.Guid ID_FAVORITES_ROOT = new System.Guid("6a1c0000-0000-4000-8000-000000000004");
         public static readonly System.Guid ID_SETTINGS = new System.Guid("6a1c0000-0000-4000-8000-000000000005");
     }

@@ -1,15 +1,29 @@
 using System;
 using System.Collections.Generic;
+using System.Data;
+using System.IO;
+using System.Reflection;
+using System.Security.Cryptography;
+using System.Text;
 using static CloudAdminAPI.BaseIds;
 using CloudAdminAPI.DataObjects;
 using CloudAdminAPI.Interfaces;
 using CloudAdminCommon.DataObjects;
+using prileno.vCCAPI;
+using prileno.vCCAPI.Helper;
+using prileno.vCCAPI.Modules;
+using prileno.vCCCommonLib.Helper;
+using prileno.vCCCommonLib.Security;
+using prileno.vCCCommonLib.Configuration;
+using prileno.vCCCommonLib.Database;
+using prileno.vCCCommonLib.Factory.Preferences;
+using prileno.vCCCommonLib.User;
 
 namespace CloudAdminCommon.Access
 {
     /// <summary>
-    /// Items, properties, users and logs of the current environment. Every change is written to the
-    /// environment file at once and logged in the change log.
+    /// Items, properties, users and logs of the current environment: the items and their properties in the
+    /// program's store, what the program doesn't hold in the environment file. Every change is logged in the change log.
     /// </summary>
     public static class DataAccessor
     {
@@ -37,7 +51,47 @@ namespace CloudAdminCommon.Access
 
         #endregion
 
-        private static List<BaseItem> Items => EnvironmentAccessor.CurrentEnvironment.Items;
+        private static IItemStore m_Items;
+        private static bool m_ItemsOpen;
+
+        /// <summary>
+        /// The program's store, opened at first use after Initialize or ClearCache.
+        /// </summary>
+        private static IItemStore Items
+        {
+            get
+            {
+                if (m_Items == null)
+                    m_Items = (IItemStore)Assembly.LoadFrom(Path.Combine(Path.GetDirectoryName(typeof(DataAccessor).Assembly.Location), "CloudAdminStore.dll"))
+                        .CreateInstance("CloudAdminCommon.Access.ProgramItemStore");
+                if (!m_ItemsOpen)
+                    m_Items.Open();
+                m_ItemsOpen = true;
+                return m_Items;
+            }
+        }
+
+        /// <summary>
+        /// The id of an item of the store: its store id and its object type, the rest zero.
+        /// </summary>
+        public static Guid ToItemId(int id, int objectType)
+        {
+            return new Guid(id, (short)objectType, 0, new byte[8]);
+        }
+
+        /// <summary>
+        /// False when the id is no id of an item of the store.
+        /// </summary>
+        public static bool FromItemId(Guid itemId, out int id, out ObjectTypes objectType)
+        {
+            byte[] bytes = itemId.ToByteArray();
+            id = BitConverter.ToInt32(bytes, 0);
+            objectType = (ObjectTypes)BitConverter.ToInt16(bytes, 4);
+            for (int i = 6; i < bytes.Length; i++)
+                if (bytes[i] != 0)
+                    return false;
+            return objectType != ObjectTypes.All;
+        }
 
         #region Environment
 
@@ -82,41 +136,47 @@ namespace CloudAdminCommon.Access
         }
 
         /// <summary>
-        /// Opens the environment named by StartEnvironment.
+        /// Opens the environment named by StartEnvironment as the program opens an instance of its
+        /// configuration: file mode or database, with its preferences and its change log.
         /// </summary>
         public static bool Initialize()
         {
+            GetXmlConfiguration.LoadConfiguration(StartEnvironment);
+            GetXmlConfiguration.FileMode = GetXmlConfiguration.GetValueAsString("vCCDbConnection") == "Offline";
+            ChangeLogAccessor.ChangeLog = new ChangeLogHelper();
+            try
+            {
+                if (!GetPreferences.LoadConfigurationFromDatabase())
+                    return false;
+            }
+            catch (Exception ex)
+            {
+                MessagesAccessor.Messages.AddMessage(null, CloudAdminAPI.Access.MessageTypes.Error, StartEnvironment, ex);
+                return false;
+            }
+            m_ItemsOpen = false;
             return EnvironmentAccessor.Load(StartEnvironment);
         }
 
         /// <summary>
-        /// Drops what is held in memory and reads the environment file again.
+        /// Drops what is held in memory: the store is read again at the next use.
         /// </summary>
         public static void ClearCache()
         {
+            m_ItemsOpen = false;
             EnvironmentAccessor.Load(EnvironmentAccessor.CurrentEnvironment.EnvironmentName);
         }
 
         /// <summary>
-        /// Returns the four root items, creating those the environment lacks.
+        /// Returns the root folders of the store.
         /// </summary>
         public static List<IBaseItem> GetRootItems()
         {
-            AddRootItem(ConnectionManager.ID_CONNECTIONS_ROOT, NodeTypeIds.FolderConnections, "Connections");
-            AddRootItem(ConnectionManager.ID_APPLICATIONS_ROOT, NodeTypeIds.FolderApplications, "Applications");
-            AddRootItem(ConnectionManager.ID_CREDENTIALS_ROOT, NodeTypeIds.FolderCredentials, "Credentials");
-            AddRootItem(ConnectionManager.ID_FAVORITES_ROOT, NodeTypeIds.FavoritesFolder, "Favorites");
             return BaseItemGetChilds(Guid.Empty);
         }
 
-        private static void AddRootItem(Guid itemId, Guid nodeTypeId, string text)
-        {
-            if (Find(itemId) == null)
-                BaseItemSet(new BaseItem { ItemId = itemId, NodeTypeId = nodeTypeId, ImageId = ImageIds.Folder, Text = text });
-        }
-
         /// <summary>
-        /// A file environment reads the properties with its items, so there is nothing more to load.
+        /// The store reads the properties with its items, so there is nothing more to load.
         /// </summary>
         public static void LoadProperties()
         {
@@ -126,37 +186,20 @@ namespace CloudAdminCommon.Access
 
         #region Items
 
-        private static BaseItem Find(Guid itemId)
-        {
-            return Items.Find(i => i.ItemId == itemId);
-        }
-
-        private static BaseItem Copy(IBaseItem item)
-        {
-            return new BaseItem
-            {
-                ItemId = item.ItemId, ParentItemId = item.ParentItemId, UserId = item.UserId, NodeTypeId = item.NodeTypeId, ImageId = item.ImageId,
-                Text = item.Text, Description = item.Description, Private = item.Private, ExternalId = item.ExternalId
-            };
-        }
-
         /// <summary>
-        /// Returns a copy of the item, or null when it doesn't exist.
+        /// Returns the item, or null when it doesn't exist.
         /// </summary>
         public static IBaseItem BaseItemGet(Guid itemId)
         {
-            BaseItem item = Find(itemId);
-            return item == null ? null : Copy(item);
+            return Items.Get(itemId);
         }
 
         /// <summary>
-        /// Returns copies of the children (Guid.Empty: the root items), or null when the parent doesn't exist.
+        /// Returns the children (Guid.Empty: the root items), or null when the parent doesn't exist.
         /// </summary>
         public static List<IBaseItem> BaseItemGetChilds(Guid parentItemId)
         {
-            if (parentItemId != Guid.Empty && Find(parentItemId) == null)
-                return null;
-            return Items.FindAll(i => i.ParentItemId == parentItemId).ConvertAll<IBaseItem>(Copy);
+            return Items.GetChilds(parentItemId);
         }
 
         /// <summary>
@@ -164,46 +207,35 @@ namespace CloudAdminCommon.Access
         /// </summary>
         public static IBaseItem GetBaseItemByName(IBaseItem parentItem, string itemPath)
         {
-            Guid parentId = parentItem == null ? Guid.Empty : parentItem.ItemId;
-            BaseItem item = null;
+            IBaseItem item = parentItem;
             foreach (string text in itemPath.Split(new[] { '\\', '/' }, StringSplitOptions.RemoveEmptyEntries))
             {
-                item = Items.Find(i => i.ParentItemId == parentId && string.Equals(i.Text, text, StringComparison.OrdinalIgnoreCase));
+                List<IBaseItem> childs = BaseItemGetChilds(item == null ? Guid.Empty : item.ItemId);
+                item = childs == null ? null : childs.Find(i => string.Equals(i.Text, text, StringComparison.OrdinalIgnoreCase));
                 if (item == null)
                     return null;
-                parentId = item.ItemId;
             }
-            return item == null ? null : Copy(item);
+            return item == parentItem ? null : item;
         }
 
         /// <summary>
-        /// Creates the item, or updates it when its id exists; a new item needs an existing parent.
+        /// Updates the item when its id exists, else creates it in its parent folder with the id the store
+        /// gives it, written back into the item.
         /// </summary>
         public static bool BaseItemSet(IBaseItem item)
         {
-            BaseItem stored = Find(item.ItemId);
-            if (stored == null)
-            {
-                if (item.ParentItemId != Guid.Empty && Find(item.ParentItemId) == null)
-                    return false;
-                Items.Add(Copy(item));
-                return Log(item, "Created");
-            }
-            Items[Items.IndexOf(stored)] = Copy(item);
-            return Log(item, "Changed");
+            bool exists = BaseItemGet(item.ItemId) != null;
+            return Items.Set(item) && Log(item, exists ? "Changed" : "Created");
         }
 
         /// <summary>
-        /// Removes the item with all items below it and their properties.
+        /// Removes the item with all items below it; root folders stay.
         /// </summary>
         public static bool BaseItemRemove(Guid itemId)
         {
-            BaseItem item = Find(itemId);
-            if (item == null)
+            IBaseItem item = BaseItemGet(itemId);
+            if (item == null || !Items.Remove(itemId))
                 return false;
-            foreach (IBaseItem child in BaseItemGetChilds(itemId))
-                BaseItemRemove(child.ItemId);
-            Items.Remove(item);
             EnvironmentAccessor.CurrentEnvironment.Properties.RemoveAll(p => p.ItemId == itemId);
             return Log(item, "Removed");
         }
@@ -214,24 +246,28 @@ namespace CloudAdminCommon.Access
 
         /// <summary>
         /// Returns the shared properties XML of the item's role, or an empty string when none are stored.
+        /// The store holds those of connections, credentials and applications; the environment file the rest.
         /// </summary>
         public static string PropertiesGet(Guid itemId, Guid nodeTypeId, Guid propertiesId, PropertiesUsageTypes usageType = PropertiesUsageTypes.Undefined)
         {
             PropertiesItemData data = EnvironmentAccessor.CurrentEnvironment.Properties.Find(p => p.ItemId == itemId && p.PropertiesId == propertiesId && p.UserId == Guid.Empty);
-            return data == null ? string.Empty : data.XmlData;
+            string xmlData = data == null ? string.Empty : data.XmlData;
+            return Items.PropertiesGet(itemId, propertiesId, xmlData) ?? xmlData;
         }
 
         /// <summary>
-        /// Stores the properties of an existing item.
+        /// Stores the properties of an existing item, or of the environment's settings.
         /// </summary>
         public static bool PropertiesSet(PropertiesItemData data)
         {
-            BaseItem item = Find(data.ItemId);
+            IBaseItem item = data.ItemId == ConnectionManager.ID_SETTINGS ? new BaseItem { ItemId = data.ItemId, Text = "Settings" } : BaseItemGet(data.ItemId);
             if (item == null)
                 return false;
+            string rest = Items.PropertiesSet(data);
             List<PropertiesItemData> properties = EnvironmentAccessor.CurrentEnvironment.Properties;
             properties.RemoveAll(p => p.ItemId == data.ItemId && p.PropertiesId == data.PropertiesId && p.UserId == data.UserId);
-            properties.Add(data);
+            if (rest != string.Empty)
+                properties.Add(rest == null ? data : new PropertiesItemData { ItemId = data.ItemId, PropertiesId = data.PropertiesId, UserId = data.UserId, XmlData = rest });
             return Log(item, "Properties changed");
         }
 
@@ -239,15 +275,14 @@ namespace CloudAdminCommon.Access
 
         #region Transactions
 
-        private static List<BaseItem> m_TransactionItems;
         private static List<PropertiesItemData> m_TransactionProperties;
 
         /// <summary>
-        /// Keeps the items and properties as they are, so that EndTransaction(false) can restore them.
+        /// Holds the changes until EndTransaction, which keeps them or rolls them back.
         /// </summary>
         public static void StartTransaction()
         {
-            m_TransactionItems = new List<BaseItem>(Items);
+            Items.StartTransaction();
             m_TransactionProperties = new List<PropertiesItemData>(EnvironmentAccessor.CurrentEnvironment.Properties);
         }
 
@@ -256,13 +291,14 @@ namespace CloudAdminCommon.Access
         /// </summary>
         public static void EndTransaction(bool commit)
         {
-            if (!commit && m_TransactionItems != null)
+            if (m_TransactionProperties == null)
+                return;
+            Items.EndTransaction(commit);
+            if (!commit)
             {
-                EnvironmentAccessor.CurrentEnvironment.Items = m_TransactionItems;
                 EnvironmentAccessor.CurrentEnvironment.Properties = m_TransactionProperties;
                 EnvironmentAccessor.Save();
             }
-            m_TransactionItems = null;
             m_TransactionProperties = null;
         }
 
@@ -270,9 +306,39 @@ namespace CloudAdminCommon.Access
 
         #region Users, security and logs
 
+        /// <summary>
+        /// The user the program logged in (UserLogin), the members of the program's security groups (a
+        /// database keeps them), and the internal users of the environment.
+        /// </summary>
         public static List<ConsoleUser> ConsoleUserGetAll()
         {
-            return new List<ConsoleUser>(EnvironmentAccessor.CurrentEnvironment.Users);
+            var users = new List<ConsoleUser>(EnvironmentAccessor.CurrentEnvironment.Users);
+            if (!GetXmlConfiguration.FileMode)
+                foreach (var group in SecurityDb.GetAllSecurityGroups())
+                    foreach (var member in group.GroupUsers)
+                        if (!users.Exists(u => u.Username == member.Username && u.Domain == member.Domain))
+                            users.Add(new ConsoleUser
+                            {
+                                Id = ToUserId(member.SID + member.Domain + "\\" + member.Username), Username = member.Username, Domain = member.Domain, Sid = member.SID,
+                                UserType = (CloudAdminAPI.Security.SecurityUserTypes)(int)member.UserType
+                            });
+            string[] name = ConfigDb.CurrentUserName.Split('\\');
+            if (name[0].Length > 0 && !users.Exists(u => u.Username == name[name.Length - 1] && u.Domain == (name.Length > 1 ? name[0] : string.Empty)))
+                users.Insert(0, new ConsoleUser
+                {
+                    Id = ToUserId(ConfigDb.CurrentUserName), Username = name[name.Length - 1],
+                    Domain = name.Length > 1 ? name[0] : string.Empty, Sid = UserLogin.LastSid, UserType = CloudAdminAPI.Security.SecurityUserTypes.Domain
+                });
+            return users;
+        }
+
+        /// <summary>
+        /// The program names its users by SID or name: the same name gives the same id.
+        /// </summary>
+        private static Guid ToUserId(string name)
+        {
+            using (MD5 md5 = MD5.Create())
+                return new Guid(md5.ComputeHash(Encoding.UTF8.GetBytes(name)));
         }
 
         /// <summary>
@@ -280,7 +346,7 @@ namespace CloudAdminCommon.Access
         /// </summary>
         public static bool SecurityItemIsAllowedForIdent(Guid itemId, string securityIdent)
         {
-            return Find(itemId) != null;
+            return BaseItemGet(itemId) != null;
         }
 
         /// <summary>
@@ -374,11 +440,28 @@ namespace CloudAdminCommon.Access
         }
 
         /// <summary>
-        /// Returns the logs of the type in the time range; empty filters match all.
+        /// Returns the logs of the type in the time range; empty filters match all. A database keeps the
+        /// program's logs (changes, errors, logins); file mode keeps none, so they are in the environment file.
         /// </summary>
         public static List<LogItem> LogsGet(LogTypes logType, Guid itemId, DateTime from, DateTime to, string itemName, string username, string computer)
         {
-            return EnvironmentAccessor.CurrentEnvironment.Logs.FindAll(l => l.LogType == logType && (itemId == Guid.Empty || l.ItemId == itemId)
+            List<LogItem> logs = EnvironmentAccessor.CurrentEnvironment.Logs;
+            if (!GetXmlConfiguration.FileMode)
+            {
+                logs = new List<LogItem>();
+                if (logType <= LogTypes.Security)
+                    foreach (DataRow row in LogsDb.GetLogs((LogsDb.LogTypes)logType).Rows)
+                        logs.Add(new LogItem
+                        {
+                            LogType = logType, LogId = ToItemId(Convert.ToInt32(row["LogId"]), 0), Timestamp = Convert.ToDateTime(row["LogDate"]),
+                            Username = row["Username"].ToString(), Computer = row["Machine"].ToString(),
+                            ItemId = ToItemId(row["DataId"] as int? ?? 0, row["ObjectType"] as int? ?? 0), ItemName = row["ItemName"].ToString(),
+                            Action = logType == LogTypes.Security ? ((SecurityLogActions)Convert.ToInt32(row["Action"])).ToString() : row["ResourceKey"].ToString(),
+                            Status = row["Successful"] is bool successful && !successful ? "Failed" : "Success",
+                            ErrorType = row["Source"].ToString(), Message = row["Message"].ToString(), Details = row["Details"].ToString()
+                        });
+            }
+            return logs.FindAll(l => l.LogType == logType && (itemId == Guid.Empty || l.ItemId == itemId)
                 && l.Timestamp >= from && l.Timestamp <= to
                 && Matches(itemName, l.ItemName) && Matches(username, l.Username) && Matches(computer, l.Computer));
         }
@@ -389,7 +472,8 @@ namespace CloudAdminCommon.Access
         }
 
         /// <summary>
-        /// Writes a log entry and saves the environment.
+        /// Writes a log entry: a database into the program's logs (logins into its security log, the rest into
+        /// its change log), file mode into the environment file.
         /// </summary>
         internal static bool Log(LogItem logItem)
         {
@@ -397,8 +481,21 @@ namespace CloudAdminCommon.Access
             logItem.Timestamp = DateTime.Now;
             logItem.Username = CurrentUsername;
             logItem.Computer = Environment.MachineName;
-            EnvironmentAccessor.CurrentEnvironment.Logs.Add(logItem);
-            return EnvironmentAccessor.Save();
+            if (GetXmlConfiguration.FileMode)
+            {
+                EnvironmentAccessor.CurrentEnvironment.Logs.Add(logItem);
+                return EnvironmentAccessor.Save();
+            }
+            int id;
+            ObjectTypes type;
+            if (!FromItemId(logItem.ItemId, out id, out type))
+                id = (int)(type = ObjectTypes.All);
+            if (logItem.LogType == LogTypes.Security && logItem.Action == "Login")
+                LogsDb.InsertSecurityLog(logItem.Username, SecurityLogActions.Logon, logItem.Status == "Success");
+            else
+                ChangeLogAccessor.ChangeLog.InsertChangeLog(id, logItem.ItemName, (int)type, string.Empty, TopicTypes.Connection, ModuleTypes.RemoteDesktop,
+                    logItem.Action == "Created" ? ChangeLogActions.Add : logItem.Action == "Removed" ? ChangeLogActions.Delete : ChangeLogActions.Update, logItem.Action, logItem.Details);
+            return true;
         }
 
         private static bool Log(IBaseItem item, string action)

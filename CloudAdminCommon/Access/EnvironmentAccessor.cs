@@ -5,18 +5,19 @@ using System.Xml.Serialization;
 using CloudAdminAPI.DataObjects;
 using CloudAdminCommon.Config;
 using CloudAdminCommon.DataObjects;
+using prileno.vCCCommonLib.Configuration;
 
 namespace CloudAdminCommon.Access
 {
     /// <summary>
-    /// An environment in file mode: its settings and everything stored in it, kept in one XML file.
+    /// What the program doesn't hold of an environment (an instance of the program's configuration), kept
+    /// in one XML file: the environment's type and protection, the properties its store has no place for,
+    /// internal users, security groups and the logs.
     /// </summary>
     public class EnvironmentData
     {
         public string EnvironmentName = string.Empty;
         public EnvironmentTypes EnvironmentType = EnvironmentTypes.Personal;
-        public string LicenseKey = string.Empty;
-        public List<BaseItem> Items = new List<BaseItem>();
         public List<PropertiesItemData> Properties = new List<PropertiesItemData>();
         public List<ConsoleUser> Users = new List<ConsoleUser>();
         public List<LogItem> Logs = new List<LogItem>();
@@ -29,7 +30,7 @@ namespace CloudAdminCommon.Access
 
     /// <summary>
     /// Opens and saves the environment files, one per environment, named after the environment, in the
-    /// folder CloudAdmin/Environments of the user's application data.
+    /// folder CloudAdmin of the program's configuration folder.
     /// </summary>
     public static class EnvironmentAccessor
     {
@@ -40,21 +41,22 @@ namespace CloudAdminCommon.Access
 
         public static string GetEnvironmentFile(string environmentName)
         {
-            return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "CloudAdmin", "Environments", environmentName + ".xml");
+            return Path.Combine(GetXmlConfiguration.ConfigurationFolderUser, "CloudAdmin", environmentName + ".xml");
         }
 
         /// <summary>
-        /// Opens the environment; false when its file is missing or can't be read.
+        /// Opens the environment (a new one when it has no file yet); false when its file can't be read.
         /// </summary>
         public static bool Load(string environmentName)
         {
             string file = GetEnvironmentFile(environmentName);
-            if (string.IsNullOrEmpty(environmentName) || !File.Exists(file))
-                return false;
             try
             {
-                using (var stream = File.OpenRead(file))
-                    CurrentEnvironment = (EnvironmentData)new XmlSerializer(typeof(EnvironmentData)).Deserialize(stream);
+                if (!File.Exists(file))
+                    CurrentEnvironment = new EnvironmentData();
+                else
+                    using (var stream = File.OpenRead(file))
+                        CurrentEnvironment = (EnvironmentData)new XmlSerializer(typeof(EnvironmentData)).Deserialize(stream);
                 CurrentEnvironment.EnvironmentName = environmentName;
                 return true;
             }
@@ -73,6 +75,7 @@ namespace CloudAdminCommon.Access
             string file = GetEnvironmentFile(CurrentEnvironment.EnvironmentName);
             try
             {
+                Directory.CreateDirectory(Path.GetDirectoryName(file));
                 using (var stream = File.Create(file))
                     new XmlSerializer(typeof(EnvironmentData)).Serialize(stream, CurrentEnvironment);
                 return true;

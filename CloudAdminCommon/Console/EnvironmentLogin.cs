@@ -5,6 +5,9 @@ using CloudAdminCommon.Access;
 using CloudAdminCommon.DataObjects;
 using CommonHelper.License;
 using CloudAdminCommon.Helper;
+using prileno.vCCCommonLib.Database;
+using prileno.vCCCommonLib.Factory.Preferences;
+using prileno.vCCCommonLib.User;
 
 namespace CloudAdminConsole.Helper
 {
@@ -19,8 +22,9 @@ namespace CloudAdminConsole.Helper
         public static bool TimeBombError;
 
         /// <summary>
-        /// Opens the environment named by DataAccessor.StartEnvironment, checks its licence and logs the user in:
-        /// an internal user by name and password, else the Windows account running the session.
+        /// Opens the environment named by DataAccessor.StartEnvironment, checks the licence the program keeps in
+        /// its preferences and logs the user in: an internal user by name and password, else the Windows account
+        /// running the session, as the program's pass-through login does.
         /// Returns 0 on success, a negative value when the login failed.
         /// </summary>
         public static int LoginSilent(CmdLineArguments args)
@@ -30,7 +34,7 @@ namespace CloudAdminConsole.Helper
             if (!DataAccessor.Initialize())
                 return -1;
 
-            LicenseClass license = LicenseHandler.GetLicense(EnvironmentAccessor.CurrentEnvironment.LicenseKey);
+            LicenseClass license = LicenseHandler.GetLicense(GetPreferences.GetValueAsString(PreferencesTypes.CoreLicense));
             if (license == null)
                 return -2;
 
@@ -51,12 +55,8 @@ namespace CloudAdminConsole.Helper
             }
             else
             {
-                user = EnvironmentAccessor.CurrentEnvironment.Users.Find(u => u.Username == Environment.UserName && u.Domain == Environment.UserDomainName);
-                if (user == null)
-                {
-                    user = new ConsoleUser { Id = Guid.NewGuid(), Username = Environment.UserName, Domain = Environment.UserDomainName };
-                    EnvironmentAccessor.CurrentEnvironment.Users.Add(user);
-                }
+                UserLogin.InitPassThrough();
+                user = DataAccessor.ConsoleUserGetAll().Find(u => (u.Domain.Length > 0 ? u.Domain + "\\" : string.Empty) + u.Username == ConfigDb.CurrentUserName);
             }
 
             DataAccessor.CurrentUsername = user == null ? args.LoginUsername : user.Username;

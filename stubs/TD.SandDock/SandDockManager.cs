@@ -15,6 +15,7 @@ namespace TD.SandDock
         private readonly List<DockControl> m_Controls = new List<DockControl>();
         private readonly List<DockContainer> m_Containers = new List<DockContainer>();
         private DockControl m_Active;
+        private bool m_Activating;
 
         /// <summary>The vendor's product activation; this stand-in has nothing to activate.</summary>
         public static void ActivateProduct(string licenseKey) { }
@@ -126,9 +127,18 @@ namespace TD.SandDock
 
         internal void OnActivated(DockControl control)
         {
-            if (m_Active == control && control.ContainsFocus) return;
+            // a handler that selects the window's content enters the window again: that is no new activation
+            if (m_Activating || (m_Active == control && control.ContainsFocus)) return;
             m_Active = control;
-            DockControlActivated?.Invoke(this, new DockControlEventArgs(control));
+            m_Activating = true;
+            try
+            {
+                DockControlActivated?.Invoke(this, new DockControlEventArgs(control));
+            }
+            finally
+            {
+                m_Activating = false;
+            }
         }
 
         internal void OnShowContextMenu(ShowControlContextMenuEventArgs e)

@@ -79,6 +79,12 @@ namespace Vim25Api
     public enum VirtualMachineToolsStatus { toolsNotInstalled, toolsNotRunning, toolsOld, toolsOk }
     public enum TaskInfoState { queued, running, success, error }
 
+    public class GuestNicInfo
+    {
+        public string macAddress { get; set; }
+        public string[] ipAddress { get; set; }
+    }
+
     public class LocalizedMethodFault
     {
         public string localizedMessage { get; set; }

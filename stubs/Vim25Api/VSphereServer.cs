@@ -172,6 +172,8 @@ namespace Vim25Api.StandIn
             vm["runtime.host"] = host.Ref;
             vm["runtime.powerState"] = state;
             vm["guest.toolsStatus"] = state == VirtualMachinePowerState.poweredOn ? VirtualMachineToolsStatus.toolsOk : VirtualMachineToolsStatus.toolsNotRunning;
+            vm["guest.hostName"] = name + ".contoso.local";
+            vm["guest.net"] = new[] { new GuestNicInfo { macAddress = $"00:50:56:00:00:{m_nextId % 256:x2}", ipAddress = new[] { $"10.0.0.{m_nextId % 256}", "fe80::1" } } };
             vm["config.template"] = template;
             vm["config.uuid"] = Guid.NewGuid().ToString();
             vm["config.guestFullName"] = "Microsoft Windows Server 2019 (64-bit)";

@@ -42,18 +42,21 @@ namespace CloudAdminPlugIns.Tests
             }
         }
 
-        [Fact]
-        public void NavigationPanelHidesTheNodesTheQuickSearchDoesNotMatch()
+        [Theory]
+        [InlineData(typeof(NavigationControl))]
+        [InlineData(typeof(LayoutsViewsControl))]
+        public void DockPanelHidesTheNodesTheQuickSearchDoesNotMatch(Type panelType)
         {
             var tree = new AdvTree();
             tree.Nodes.Add(new Node("Servers"));
             tree.Nodes.Add(new Node("Clients"));
-            var panel = new NavigationControl { AdvTree = tree };
+            dynamic panel = Activator.CreateInstance(panelType);
+            panel.AdvTree = tree;
             using (var host = new Form())
             {
-                host.Controls.Add(panel);
+                host.Controls.Add((Control)panel);
                 host.Show();
-                TestEnvironment.Field<TextBox>(panel, "textBoxXSearch").Text = "serv";
+                TestEnvironment.Field<TextBox>((object)panel, "textBoxXSearch").Text = "serv";
                 panel.CheckFilterAfterRefresh();
                 Assert.True(tree.Nodes[0].Visible);
                 Assert.False(tree.Nodes[1].Visible);

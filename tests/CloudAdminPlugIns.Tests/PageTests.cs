@@ -36,13 +36,18 @@ namespace CloudAdminPlugIns.Tests
         [Fact]
         public void SshPageShowsAndSavesItsPropertiesAndMergesOnlyTaggedFields()
         {
+            // the session list shows the PuTTY sessions of the registry by their decoded names
+            string session = "web " + Guid.NewGuid().ToString("N");
+            string key = "Software\\SimonTatham\\PuTTY\\Sessions\\" + session.Replace(" ", "%20");
+            Registry.CurrentUser.CreateSubKey(key).Close();
             var page = new SSHConnectionPropertiesControl();
+            Registry.CurrentUser.DeleteSubKey(key);
             using (Host(page))
             {
-                page.Properties = new SSHConnectionProperties { Port = "2222", Compression = true, PuTTYSession = string.Empty, Logfile = "/tmp/ssh.log", AppendLogFile = true };
+                page.Properties = new SSHConnectionProperties { Port = "2222", Compression = true, PuTTYSession = session, Logfile = "/tmp/ssh.log", AppendLogFile = true };
                 page.ReadOnly = false;
                 var saved = (SSHConnectionProperties)page.Properties;
-                Assert.Equal(new SSHConnectionProperties { Port = "2222", Compression = true, PuTTYSession = string.Empty, Logfile = "/tmp/ssh.log", AppendLogFile = true }, saved);
+                Assert.Equal(new SSHConnectionProperties { Port = "2222", Compression = true, PuTTYSession = session, Logfile = "/tmp/ssh.log", AppendLogFile = true }, saved);
                 TestEnvironment.Field<MaskedTextBox>(page, "textBoxPort").Text = "22";
                 Assert.Equal("22", ((SSHConnectionProperties)page.Properties).Port);
 

@@ -18,7 +18,11 @@ namespace CloudAdminPlugIns.Tests
         static TestEnvironment()
         {
             // The environment files go to a folder of the test run (Mono reads ApplicationData from XDG_CONFIG_HOME).
-            System.Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Path.GetTempPath(), "CloudAdminPlugIns.Tests"));
+            // A clean folder each run: the program's store file lives there too.
+            string folder = Path.Combine(Path.GetTempPath(), "CloudAdminPlugIns.Tests");
+            if (Directory.Exists(folder))
+                Directory.Delete(folder, true);
+            System.Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", folder);
         }
 
         public static string Open()

@@ -73,7 +73,68 @@ namespace CloudAdminPlugIns.Tests
             Assert.Equal(new[] { "db01", "web01" }, DataAccessor.BaseItemGetChilds(host.ItemId).Select(i => i.Text).OrderBy(n => n));
             IBaseItem web = TestEnvironment.Child(host.ItemId, "web01");
             Assert.Equal(target.ItemId, PropertiesOf<EsxMachineProperties>(web, NodeRolePropertyIds.VMware_Connection).EsxHostId);
+            Assert.Equal("web01.contoso.local", PropertiesOf<ConnectionProperties>(web, NodeRolePropertyIds.ConnectionProperties).Destination);
             Assert.NotEqual(DateTime.MinValue, PropertiesOf<EsxSyncProperties>(target, NodeRolePropertyIds.VMware_Folder_Sync).LastSync);
+        }
+
+        [Fact]
+        public void VMwareHostAndClusterSyncMirrorsTheInventoryTreeWithTheAddressesOfTheMachines()
+        {
+            TestEnvironment.Open();
+            string server = "esx" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            Vim25Api.StandIn.VSphereServers.Register(server, User, Password);
+            IBaseItem target = TestEnvironment.AddFolder(ConnectionManager.ID_CONNECTIONS_ROOT, "ESX");
+            var props = new EsxSyncProperties { EsxHost = server, CredId = AddCredentials(null, false).ItemId, SyncType = SyncType.HostAndClusters, Mapping = SyncMapping.NameIPv4 };
+
+            Licensed(ProductType.Free, () => Assert.True(SyncHelper.StartSyncVMware(null, target, props, true)));
+
+            IBaseItem datacenter = TestEnvironment.Child(TestEnvironment.Child(target.ItemId, "Datacenters").ItemId, "DC1");
+            Assert.Equal(new[] { "db01", "web01" }, DataAccessor.BaseItemGetChilds(datacenter.ItemId).Select(i => i.Text).OrderBy(n => n));
+            var web = PropertiesOf<ConnectionProperties>(TestEnvironment.Child(datacenter.ItemId, "web01"), NodeRolePropertyIds.ConnectionProperties);
+            Assert.StartsWith("10.0.0.", web.Destination);
+            Assert.Equal(web.Destination, web.IpAddress);
+            Assert.StartsWith("00:50:56:", web.MacAddress);
+        }
+
+        [Fact]
+        public void VMwareSyncWithAnUnknownServerReportsItAndChangesNothing()
+        {
+            TestEnvironment.Open();
+            IBaseItem target = TestEnvironment.AddFolder(ConnectionManager.ID_CONNECTIONS_ROOT, "ESX");
+            var props = new EsxSyncProperties { EsxHost = "unknown" + Guid.NewGuid().ToString("N"), CredId = AddCredentials(null, false).ItemId, SyncType = SyncType.VMs };
+            MessagesAccessor.Messages.Messages.Clear();
+
+            // the connector shows the program's error box for the failed connection; the test answers it
+            Licensed(ProductType.Free, () => Assert.Single(TestEnvironment.CloseModals(() => Assert.False(SyncHelper.StartSyncVMware(null, target, props, true)), System.Windows.Forms.DialogResult.OK)));
+
+            Assert.Contains(PlugInVMware.Properties.Resources.NoValidEsxServer, MessagesAccessor.Messages.Messages.Single());
+            Assert.Empty(DataAccessor.BaseItemGetChilds(target.ItemId));
+            Assert.Empty(DataAccessor.PropertiesGet(target.ItemId, target.NodeTypeId, NodeRolePropertyIds.VMware_Folder_Sync));
+        }
+
+        [Fact]
+        public void ConsoleClientOpensTheConsoleOfASyncedMachineAndItsMenuStopsTheMachine()
+        {
+            TestEnvironment.Open();
+            string server = "esx" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            Vim25Api.StandIn.VSphereServers.Register(server, User, Password);
+            IBaseItem target = TestEnvironment.AddFolder(ConnectionManager.ID_CONNECTIONS_ROOT, "ESX");
+            var props = new EsxSyncProperties { EsxHost = server, CredId = AddCredentials(null, false).ItemId, SyncType = SyncType.VMs };
+            Licensed(ProductType.Free, () => Assert.True(SyncHelper.StartSyncVMware(null, target, props, true)));
+            IBaseItem web = TestEnvironment.Child(TestEnvironment.Child(target.ItemId, "esx01.contoso.local").ItemId, "web01");
+
+            using (var client = new PlugInVMware.Controls.EsxConsoleControl())
+            {
+                int connected = 0;
+                client.OnConnected += sender => connected++;
+                Assert.True(client.Connect(new ConnectionParameter { BaseItem = web }, null));
+                Assert.Equal(1, connected);
+                Assert.Contains("web01", TestEnvironment.Field<System.Windows.Forms.Panel>(client, "panel1").Controls[0].Controls[0].Text);
+
+                ((System.Windows.Forms.ToolStripMenuItem)client.AdministrationToolbarMenuItems.Single()).DropDownItems["buttonItemEsxStop"].PerformClick();
+            }
+            using (var esx = new prileno.vVE.vVM.ESXEnvironment(new prileno.vVE.VirtualEnvironment { ServerAddress = server, Username = User, Password = Password }))
+                Assert.Equal(prileno.vVE.PowerState.PowerOff, esx.GetVirtualMachineOrTemplateByName("web01", false).PowerStatus);
         }
 
         [Fact]

@@ -8,6 +8,9 @@ using System.Windows.Forms;
 using prileno.CommonLib.License;
 using prileno.vCCAPI;
 using prileno.vCCAPI.Common;
+using prileno.vCCAPI.Helper;
+using prileno.vCCAPI.Resources;
+using prileno.vCCCommonLib.Helper;
 using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.ModuleAccess;
@@ -56,13 +59,23 @@ namespace prileno.vRDControls.Tests
             StoreManager.StoreProvider = null;
             ModuleStructure module = (ModuleStructure)ModuleAccessor.GetModule(prileno.vCCAPI.Modules.ModuleTypes.RemoteDesktop).ModuleData.ModuleOriginal;
             Assert.True(module.InitializeModule());
+            // each call is a new start of the program: the windows of the last one close, and the
+            // connection tab page joins its workspace anew when a tree opens it
+            if (MenuHandler.ConnectionManager != null)
+                MenuHandler.ConnectionManager.DisconnectAll();
+            typeof(Connection).GetField("m_ConnectionUserControl", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, null);
+            typeof(SessionWatcher).GetField("m_Instance", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, null);
             DesktopAccessor.DesktopInterface = new TestDesktop();
-            ConnectionTab tab = new ConnectionTab();
+            ResourcesAccessor.StandardImages = new StandardImages();
+            ResourcesAccessor.StandardStrings = new StandardResources();
+            TraceLogAccessor.TraceLog = new TraceLogHelper(string.Empty);
+            // the program loads the tab pages from beside it
+            LicenseHandler.WebAppFolder = System.AppDomain.CurrentDomain.BaseDirectory;
+            // until a tree opens the tab page, the module has a connection manager without windows
             ConnectionManager manager = new ConnectionManager();
-            manager.Initialize(tab);
             ConnectionManagerAccessor.ConnectionManager = manager;
             MenuHandler.ConnectionManager = manager;
-            MenuHandler.ConnectionUserControl = tab;
+            MenuHandler.ConnectionUserControl = null;
             return module;
         }
 

@@ -119,6 +119,41 @@ namespace prileno.vRDDatabase.Tests
             }
         }
 
+        /// <summary>
+        /// The modules as the program has them once the licence is verified, for the module's tab page.
+        /// </summary>
+        private static void LoadModules()
+        {
+            System.Collections.ArrayList list = new System.Collections.ArrayList();
+            list.Add(new prileno.CommonLib.License.LicenseModule(typeof(prileno.vCCResources.ModuleStructure).Assembly.Location, "Core", "7.0", string.Empty, null, int.MaxValue, int.MaxValue, false, prileno.CommonLib.License.ProductType.Enterprise));
+            list.Add(new prileno.CommonLib.License.LicenseModule(typeof(prileno.vRDResources.ModuleStructure).Assembly.Location, "RemoteDesktop", "7.0", string.Empty, null, int.MaxValue, int.MaxValue, false, prileno.CommonLib.License.ProductType.Enterprise));
+            List<prileno.vCCCommonLib.Factory.IModuleComplete> modules = new List<prileno.vCCCommonLib.Factory.IModuleComplete>();
+            foreach (string field in new[] { "m_Modules", "m_AllModules" })
+                typeof(prileno.vCCCommonLib.ModuleAccess.ModuleAccessor).GetField(field, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static).SetValue(null, modules);
+            typeof(prileno.vCCCommonLib.ModuleAccess.ModuleAccessor).GetMethod("LoadModulesByList", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static)
+                .Invoke(null, new object[] { list, true, modules, new List<prileno.vCCCommonLib.Factory.IModuleComplete>() });
+        }
+
+        [Fact]
+        public void ACredentialsFolderHoldingAnotherUsersPrivateCredentialsIsNotDeleted()
+        {
+            LoadModules();
+            int team = AddFolder(-1, "Team", FolderTypes.CredFolder);
+            AddCredentials(AddFolder(team, "Inner", FolderTypes.CredFolder), "Mine", "private", true);
+            prileno.vRDControls.TabPages.Connection page = new prileno.vRDControls.TabPages.Connection
+            {
+                TabPageData = new prileno.vCCCommonLib.Factory.TabPageData(new prileno.vCCCommonLib.Factory.TreeNodeItem { Id = team, ObjectType = ObjectTypes.CredentialsFolder }, null, null)
+            };
+
+            NewStore("bob");
+            int messages;
+            Assert.False(WithDialogs(() => page.TreeNodeItemDelete(true), out messages));
+            Assert.Equal(1, messages);
+
+            NewStore("alice");
+            Assert.True(page.TreeNodeItemDelete(true));
+        }
+
         [Fact]
         public void InstallRunsAgainOnAnInstalledDatabase()
         {

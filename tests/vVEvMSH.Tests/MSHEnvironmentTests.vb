@@ -36,15 +36,26 @@ Public Class MSHEnvironmentTests
     End Function
 
     <Fact>
-    Public Sub DialogValidatesTheRightPasswordAndConnectingRefusesAWrongOne()
+    Public Sub DialogValidatesTheRightPasswordAndShowsTheErrorForAWrongOne()
         Dim environment As VirtualEnvironment = NewEnvironment()
         Dim isValid As Boolean
         Call New MSHDialogs().ValidateEnvironmentSettings(environment.ServerAddress, User, Password, 5985, isValid)
         Assert.True(isValid)
 
-        environment.Password = "wrong"
-        Dim ex As Exception = Record.Exception(Sub() Call New MSHEnvironment().ConnectEnvironment4Job(environment))
-        Assert.Contains("Access is denied", ex.Message)
+        isValid = False
+        Dim answered As Integer
+        Using timer As New Windows.Forms.Timer With {.Interval = 300}
+            AddHandler timer.Tick, Sub()
+                                       For Each form As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().Where(Function(f) f.Modal).ToList()
+                                           answered += 1
+                                           form.DialogResult = Windows.Forms.DialogResult.OK
+                                       Next
+                                   End Sub
+            timer.Start()
+            Call New MSHDialogs().ValidateEnvironmentSettings(environment.ServerAddress, User, "wrong", 5985, isValid)
+        End Using
+        Assert.Equal(1, answered)
+        Assert.False(isValid)
     End Sub
 
     <Fact>

@@ -34,14 +34,37 @@ Public Class ESXModuleTests
     End Sub
 
     <Fact>
-    Public Sub TheDialogValidatesTheEnvironmentSettings()
+    Public Sub TheDialogValidatesTheRightPasswordAndShowsTheErrorForAWrongOne()
         Dim serverName As String = "esx" & Guid.NewGuid().ToString("N").Substring(0, 8)
         VSphereServers.Register(serverName, "root", "Pa55word")
         Dim isValid As Boolean
 
         Call New ESXDialogs().ValidateEnvironmentSettings(serverName, "root", "Pa55word", 443, isValid)
-
         Assert.True(isValid)
+
+        isValid = False
+        Assert.Equal(1, AnswerMessageBoxes(Sub() Call New ESXDialogs().ValidateEnvironmentSettings(serverName, "root", "wrong", 443, isValid)))
+        Assert.False(isValid)
     End Sub
+
+    ''' <summary>
+    ''' Runs the action while a timer answers the message boxes it opens; returns how many it answered.
+    ''' </summary>
+    Private Shared Function AnswerMessageBoxes(action As Action) As Integer
+        Dim count As Integer
+        Using timer As New Windows.Forms.Timer With {.Interval = 300}
+            AddHandler timer.Tick, Sub()
+                                       For Each form As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
+                                           If form.Modal Then
+                                               count += 1
+                                               form.DialogResult = Windows.Forms.DialogResult.OK
+                                           End If
+                                       Next
+                                   End Sub
+            timer.Start()
+            action()
+        End Using
+        Return count
+    End Function
 
 End Class

@@ -245,9 +245,9 @@ namespace PlugInVMware.Helper
                      parVm.ComputerName = vm.Name;
                      // The computer name falls back from the guest OS host name to the VM name. An
                      // IPv4 address may replace it further down.
-                     if (!string.IsNullOrEmpty(vm.OSSystemname))
+                     if (!string.IsNullOrEmpty(vm.OSHostName))
                      {
-                        parVm.ComputerName = vm.OSSystemname;
+                        parVm.ComputerName = vm.OSHostName;
                      }
                      if (vm.NetworkAdapter != null && vm.NetworkAdapter.Count > 0)
                      {

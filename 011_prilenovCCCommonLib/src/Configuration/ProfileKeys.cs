@@ -141,7 +141,7 @@ namespace prileno.vCCCommonLib.Configuration
         CACHE_DataEnabled = 92,
         CaiWshClient = 93,
         ConnectAllWithoutDelay = 94,
-        CsvCharacter = 95,
+        CsvCharacter = ImportExportDelimiter,
         Default_Disable_Allow_Connect_All = 96,
         Default_Double_Click_Connect = 97,
         ExitNoMsg = 98,

@@ -295,6 +295,11 @@ namespace prileno.vCCCommonLib.Database
         private static List<ITreeNodeItem> ReadItems(string procedure, Action<IDbProvider> parameters)
         {
             List<ITreeNodeItem> list = new List<ITreeNodeItem>();
+            // file mode has no data items table: its items are the modules' own (dynamic) items
+            if (GetXmlConfiguration.FileMode)
+            {
+                return list;
+            }
             IDbProvider provider = GetDbProvider.GetProvider();
             try
             {

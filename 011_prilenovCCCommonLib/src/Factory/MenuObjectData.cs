@@ -6,13 +6,14 @@ using prileno.vCCAPI.NewDialog;
 namespace prileno.vCCCommonLib.Factory
 {
     /// <summary>
-    /// Which object menu entries the selected tree item allows, and its lock state.
+    /// Which object menu entries the selected tree item allows, and its lock state. New, edit
+    /// and save are allowed until a rule of the item takes them away.
     /// </summary>
     public class MenuObjectData
     {
-        public bool MenuNew { get; set; }
-        public bool MenuEdit { get; set; }
-        public bool MenuSave { get; set; }
+        public bool MenuNew { get; set; } = true;
+        public bool MenuEdit { get; set; } = true;
+        public bool MenuSave { get; set; } = true;
         public bool MenuDelete { get; set; }
         public bool MenuRename { get; set; }
         public bool MenuCut { get; set; }

@@ -118,6 +118,11 @@ namespace prileno.vCCCommonLib.Security
         /// </summary>
         public static List<SecurityGroupAssignments> GetSecurityGroupAssignmentsForItem(int itemId, ObjectTypes objectType, string externalId)
         {
+            // file mode keeps no permissions
+            if (GetXmlConfiguration.FileMode)
+            {
+                return new List<SecurityGroupAssignments>();
+            }
             List<SecurityGroupAssignments> list = SecurityDb.GetSecurityAssignmentsForItem(itemId, objectType, externalId);
             if ((list == null || list.Count == 0) && itemId > 0)
             {
@@ -128,6 +133,11 @@ namespace prileno.vCCCommonLib.Security
 
         public static List<SecurityGroupAssignments> GetSecurityGroupAssignmentsForItemsParent(int itemId, ObjectTypes objectType, string externalId)
         {
+            // the file mode store keeps no data items to find the parent in
+            if (GetXmlConfiguration.FileMode)
+            {
+                return new List<SecurityGroupAssignments>();
+            }
             SecurityDataItem parent;
             if (!m_ParentChildTable.TryGetValue(new SecurityDataItem(itemId, objectType, externalId ?? string.Empty), out parent))
             {

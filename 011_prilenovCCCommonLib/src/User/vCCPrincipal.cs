@@ -35,6 +35,10 @@ namespace prileno.vCCCommonLib.User
                 {
                     // no Windows accounts on this platform
                 }
+                catch (PlatformNotSupportedException)
+                {
+                    // no Windows accounts on this platform
+                }
             }
             CurrentRole = new SecurityRole();
         }

@@ -664,7 +664,7 @@ namespace prileno.vCCDesktopFrontend.Controls
                     m_DetailFormTemplate.TreeNodeItemLeft();
                 }
 
-                ArrayList allTabPages = ModuleAccessor.GetObjectTypeTabPages(ObjectTypes.OBJECT_DESKTOP);
+                ArrayList allTabPages = ModuleAccessor.GetObjectTypeTabPages(nodeObjectType.ObjectType);
                 if (!nodeObjectType.Category && !Configuration.GetXmlConfiguration.FileMode)
                 {
                     // Updating TabPages for this specific a DataItem

@@ -4,7 +4,7 @@ using System.Collections.Generic;
 using System.Collections.Specialized;
 using System.ComponentModel;
 using System.Data;
-using System.Data.OleDb;
+using Microsoft.Jet.OLEDB;
 using System.Globalization;
 using System.IO;
 using System.Text;

@@ -27,10 +27,11 @@ namespace prileno.vRDCommonLib.Params
         ConnectionFolder = 0,
         NormalFolder = ConnectionFolder,
         Connections = ConnectionFolder,
-        Folder = ConnectionFolder,
         Leaf = ConnectionFolder,
         CredFolder = 1,
         PrivateCredentialFolder = CredFolder,
+        // the spelling of the credentials tab page, which looks for the sub folders of a credentials folder
+        Folder = CredFolder,
         AppFolder = 2
     }
 

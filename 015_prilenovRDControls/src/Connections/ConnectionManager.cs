@@ -71,12 +71,14 @@ namespace prileno.vRDCommonLib
         public IConnectionDocument Connect(ConnectionParams connParams, ConnectionOptions options)
         {
             ConnectionParams p = (ConnectionParams)connParams.Clone();
-            p.ConnProtocol = options.SetProtocol ? options.Protocol : (p.ConnProtocol == ConnectionProtocol.Default ? p.GeneralParams.DefaultProtocol : p.ConnProtocol);
+            // a stored connection opens with its default protocol; the others (quick connect,
+            // web links) carry theirs
+            p.ConnProtocol = options.SetProtocol ? options.Protocol : (p.Id > 0 || p.ConnProtocol == ConnectionProtocol.Default ? p.GeneralParams.DefaultProtocol : p.ConnProtocol);
             if (options.SetPlace)
             {
-                p.ConnPlace = options.Place;
                 p.GeneralParams.ConnectionPlace = options.Place;
             }
+            p.ConnPlace = p.GeneralParams.ConnectionPlace;
             if (options.SetMonitor)
             {
                 p.MonitorId = options.Monitor;
@@ -101,12 +103,17 @@ namespace prileno.vRDCommonLib
             {
                 p.Credentials = StoreManager.GetCredentialsFromHost(p);
             }
+            if (p.Credentials != null && p.Credentials.PasswordPrompt && !PasswordPromptDialog.Prompt(p))
+            {
+                return null;
+            }
 
             IConnectionDocument doc = m_ConnectionPanel.AddNewConnectionDocument(p);
             ConnectionControl control = (ConnectionControl)doc;
             control.DocumentClosing += DocumentClosing;
             m_Documents.Add(doc);
-            ConnStateParams state = new ConnStateParams { ItemId = p.Id, CredId = p.Credentials != null ? p.Credentials.Id : -1, MonId = p.MonitorId, Place = p.ConnPlace, Protocol = p.ConnProtocol, TabId = p.TabId };
+            // the window keeps its id in the saved layout, by which a restart reopens it
+            ConnStateParams state = new ConnStateParams { ItemId = p.Id, CredId = p.Credentials != null ? p.Credentials.Id : -1, MonId = p.MonitorId, Place = p.ConnPlace, Protocol = p.ConnProtocol, TabId = control.DockControl.Guid };
             m_ConnStates.Add(doc, state);
             StoreManager.ConnStates.Add(state);
             ConnectionOpening?.Invoke(doc);
@@ -135,16 +142,28 @@ namespace prileno.vRDCommonLib
             }
         }
 
+        /// <summary>
+        /// Connects the stored connection id anew, each open window of it with the protocol, place
+        /// and credentials it was opened with.
+        /// </summary>
         public void Reconnect(int id)
         {
+            List<ConnStateParams> states = GetOpenedConnections(id).ConvertAll(doc => m_ConnStates[doc]);
             Disconnect(id);
-            Connect(id);
+            if (states.Count == 0)
+            {
+                Connect(id);
+            }
+            foreach (ConnStateParams state in states)
+            {
+                Connect(id, new ConnectionOptions { SetProtocol = true, Protocol = state.Protocol, SetPlace = true, Place = state.Place, SetMonitor = true, Monitor = state.MonId, SetCreds = state.CredId > 0, CredId = state.CredId });
+            }
         }
 
         public void Reconnect(IConnectionDocument doc)
         {
             Disconnect(doc);
-            Connect(doc.ConnectionParams);
+            Connect(doc.ConnectionParams, new ConnectionOptions { SetProtocol = true, Protocol = doc.ConnectionParams.ConnProtocol });
         }
 
         public void ReconnectAll()

@@ -30,8 +30,10 @@ namespace prileno.vRDControls.Dialogs
 
             m_ConnectionPropertiesControl.Modify = true;
             StoreManager.StoreProvider.OpenConnection();
-            m_ConnectionPropertiesControl.ConnectionParams = StoreManager.StoreProvider.GetDefaultConnection();
+            ConnectionParams defaultParams = StoreManager.StoreProvider.GetDefaultConnection();
             StoreManager.StoreProvider.CloseConnection();
+            // a store without a default connection starts from the built-in settings
+            m_ConnectionPropertiesControl.ConnectionParams = defaultParams ?? new ConnectionParams(null);
             ok.Click += delegate { ConnectionParams.SetDefaults(m_ConnectionPropertiesControl.ConnectionParams); };
         }
     }

@@ -34,11 +34,11 @@ namespace prileno.vRDControls.Dialogs
 
             m_ConnectionPropertiesControl.Modify = true;
             m_ConnectionPropertiesControl.ProfileMode = true;
-            ConnectionParams profile = (ConnectionParams)GetPreferences.GetValueAsObject(PreferencesTypes.UPConfig, typeof(ConnectionParams), false);
+            ConnectionParams profile = (ConnectionParams)GetPreferences.GetValueAsObject(PreferencesTypes.vRD_PersonalProfile, typeof(ConnectionParams), false);
             m_ConnectionPropertiesControl.ConnectionParams = profile ?? new ConnectionParams();
             ok.Click += delegate
             {
-                ConfigDb.SaveConfigurationValue(PreferencesTypes.UPConfig, m_ConnectionPropertiesControl.ConnectionParams, typeof(ConnectionParams), PreferencesPageTypes.UserSpecificPreferences);
+                ConfigDb.SaveConfigurationValue(PreferencesTypes.vRD_PersonalProfile, m_ConnectionPropertiesControl.ConnectionParams, typeof(ConnectionParams), PreferencesPageTypes.UserSpecificPreferences);
             };
         }
     }

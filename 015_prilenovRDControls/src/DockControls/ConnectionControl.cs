@@ -56,8 +56,11 @@ namespace prileno.vRDControls.DockControls
                     return new SSHTelnetClientControl(connectionParams);
                 case ConnectionProtocol.HTTP:
                     return new HttpClientControl(connectionParams);
-                default:
+                case ConnectionProtocol.RDP:
+                case ConnectionProtocol.RDPConsole:
                     return new RdpClientControl(connectionParams);
+                default:
+                    throw new NotSupportedException("No client for the protocol " + connectionParams.ConnProtocol + ".");
             }
         }
 

@@ -80,7 +80,7 @@ namespace prileno.vRDControls.DockControls
             StoreManager.StoreProvider.OpenConnection();
             CredentialsParams credParams = StoreManager.StoreProvider.GetCredentials(m_Params.SyncParams.CredId);
 
-            StoreManager.StoreProvider.OpenConnection();
+            StoreManager.StoreProvider.CloseConnection();
 
             // A missing credential set, or one that requires a prompt, closes the panel before the
             // Load handler is attached. No connection is attempted and the control is never added

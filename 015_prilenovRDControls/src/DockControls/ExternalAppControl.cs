@@ -58,7 +58,10 @@ namespace prileno.vRDControls.DockControls
             }
             ExtAppProcess = Process.Start(info);
             ExtAppProcess.EnableRaisingEvents = true;
-            ExtAppProcess.Exited += delegate { BeginInvoke(new MethodInvoker(OnStopped)); };
+            // the window may not be shown yet when the process ends: its end is handed to the UI
+            // thread it was started on
+            System.Threading.SynchronizationContext context = System.Threading.SynchronizationContext.Current ?? new WindowsFormsSynchronizationContext();
+            ExtAppProcess.Exited += delegate { context.Post(delegate { OnStopped(); }, null); };
             AppStarted?.Invoke(m_Id, this);
             if (extappParams.WaitForExit)
                 ExtAppProcess.WaitForExit(extappParams.MaximumWaitExit * 1000);

@@ -18,6 +18,8 @@ namespace prileno.vRDControls.DockControls
 
         public OverviewControl()
         {
+            ContextMenuStrip = new ContextMenuStrip();
+            ContextMenuStrip.Items.Add(Properties.Resources.OverviewDocument_ContextMenu_RefreshThumbnails, null, delegate { TabPages.MenuHandler.OnRefreshThumbnails(false); });
             Controls.Add(m_Panel);
         }
 

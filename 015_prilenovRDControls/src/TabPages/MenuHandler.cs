@@ -1465,7 +1465,7 @@ namespace prileno.vRDControls.TabPages
                     if (SaveLayoutData)
                     {
                         string dockingLayout = m_ConnectionUserControl.GetDockingLayout();
-                        ConfigDb.SaveConfigurationValue(PreferencesTypes.DockingLayout, dockingLayout, PreferencesPageTypes.UserSpecificPreferences);
+                        ConfigDb.SaveConfigurationValue(PreferencesTypes.vRD_DockingLayout, dockingLayout, PreferencesPageTypes.UserSpecificPreferences);
                     }
                 }
             }

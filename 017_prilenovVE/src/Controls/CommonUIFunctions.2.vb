@@ -374,6 +374,34 @@ Partial Class CommonUIFunctions
             VEHelperClass.TrySetVisible(tsmAktionen, "tsmCloneToTemplate", False)
             VEHelperClass.TrySetVisible(tsmAktionen, "tssDieci", False)
         End If
+
+        HandleClicks()
+    End Sub
+
+    ''' <summary>
+    ''' Hands the clicks of the toolbar, bottom toolbar and context menu items to the actions of
+    ''' this class, by the items' names (tsb... and tsm...). Items a page doesn't have are skipped.
+    ''' </summary>
+    Private Sub HandleClicks()
+        Dim actions As New Dictionary(Of String, EventHandler) From {
+            {"Start", AddressOf Start_Click}, {"Stop", AddressOf Stop_Click}, {"Pause", AddressOf Pause_Click}, {"Reset", AddressOf Reset_Click},
+            {"GuestShutdown", AddressOf GuestShutdown_Click}, {"GuestReboot", AddressOf GuestReboot_Click},
+            {"ConvertInVM", AddressOf ConvertInVM_Click}, {"ConvertInTemplate", AddressOf ConvertInTemplate_Click},
+            {"Migrate", AddressOf Migrate_Click}, {"Clone", AddressOf Clone_Click}, {"CloneToTemplate", AddressOf CloneToTemplate_Click},
+            {"Delete", AddressOf Delete_Click}, {"RepairVM", AddressOf Repair_Click}, {"LoadDetails", AddressOf LoadDetails_Click},
+            {"SelectAll", AddressOf SelectAll_Click}, {"SelectNone", AddressOf SelectNone_Click}, {"Refresh", AddressOf Refresh_Click},
+            {"Find", AddressOf Find_Click}, {"CreateDirectly", AddressOf CreateDirectly_Click}, {"CreateNewConfig", AddressOf CreateNewConfig_Click},
+            {"CreateViaClone", AddressOf CreateDirectlyByClone_Click}, {"Assign", AddressOf AssignVMsTemplates_Click},
+            {"RemoveAssignment", AddressOf RemoveAssignment_Click}, {"CancelAsync", AddressOf CancelAsync_Click},
+            {"LoadVMs", AddressOf LoadVMs_Click}, {"LoadTemplates", AddressOf LoadTemplates_Click}, {"LoadVMsTemplates", AddressOf LoadOnlyVEObjects_Click},
+            {"LoadNoAssignments", AddressOf LoadWithoutAssignments_Click}, {"LoadAll", AddressOf LoadAllChilds_Click}}
+        For Each action As KeyValuePair(Of String, EventHandler) In actions
+            For Each items As ToolStripItemCollection In New ToolStripItemCollection() {m_objToolbar.Items, m_objBottomToolbar.Items, m_objContextMenu.Items}
+                For Each item As ToolStripItem In items.Find("tsb" & action.Key, True).Concat(items.Find("tsm" & action.Key, True))
+                    AddHandler item.Click, action.Value
+                Next
+            Next
+        Next
     End Sub
 
 

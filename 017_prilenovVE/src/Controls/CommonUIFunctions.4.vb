@@ -21,7 +21,7 @@ Partial Friend Class CommonUIFunctions
 	''' <summary>
 	''' Raised with the dialog's assigned items only when the user confirms with OK.
 	''' </summary>
-	Private Event SetAssignments As SetAssignmentsEventHandler
+	Friend Event SetAssignments As SetAssignmentsEventHandler
 
 #End Region ' Events
 

@@ -12,7 +12,7 @@ Namespace Controls
 
 #Region "Members"
 		Private m_clsEnvironment As VEConnector
-		Private m_clsCommon As vVE.Controls.CommonUIFunctions
+		Private WithEvents m_clsCommon As vVE.Controls.CommonUIFunctions
 		Private m_bLoaded As Boolean
 #End Region
 
@@ -121,9 +121,25 @@ Namespace Controls
 		End Sub
 
 		''' <summary>
+		''' Sets the grid, toolbars and context menu up for the environment's connector and the folder's
+		''' structure item; CommonUIFunctions then runs the toolbar's actions. It runs before LoadDatas.
+		''' </summary>
+		Public Sub Initialize(ByVal Connector As VEConnector, ByVal StructureItem As VEStructureItem)
+			m_clsEnvironment = Connector
+			With CommonClass
+				.VMEnvironment = Connector
+				.StructureItem = StructureItem
+				.IsInfrastructurePage = True
+				.InitializeGrid(flxVMs, False, False)
+				.InitializeToolstripContextMenu(tspHost, tspBottom, cmsHost)
+				.Initialize(prileno.vCCAPI.TopicTypes.Infrastructure, 0, False)
+			End With
+		End Sub
+
+		''' <summary>
 		''' These handlers pass their arguments on unchanged as this control's own events.
 		''' </summary>
-		Private Sub m_clsCommon_CloneTaskFinish(ByVal CreatedVM As VirtualMachine, ByVal ItemID As Integer, ByVal Reload As Boolean)
+		Private Sub m_clsCommon_CloneTaskFinish(ByVal CreatedVM As VirtualMachine, ByVal ItemID As Integer, ByVal Reload As Boolean) Handles m_clsCommon.CloneTaskFinish
 			RaiseEvent CloneTaskFinish(CreatedVM, ItemID, Reload)
 		End Sub
 
@@ -131,33 +147,33 @@ Namespace Controls
 		''' ByRef on both levels lets a host handler replace VE2Fill, and the caller sees the new
 		''' object.
 		''' </summary>
-		Private Sub m_clsCommon_GetEnvironmentClass(ByRef VE2Fill As VirtualEnvironment)
+		Private Sub m_clsCommon_GetEnvironmentClass(ByRef VE2Fill As VirtualEnvironment) Handles m_clsCommon.GetEnvironmentClass
             RaiseEvent FillEnvironmentClass(VE2Fill)
 		End Sub
 
 		''' <summary>
 		''' The host receives the same list reference, not a copy.
 		''' </summary>
-		Private Sub m_clsCommon_SetAssignments(ByRef ListOfItems As System.Collections.Generic.List(Of VirtualMachine))
+		Private Sub m_clsCommon_SetAssignments(ByRef ListOfItems As System.Collections.Generic.List(Of VirtualMachine)) Handles m_clsCommon.SetAssignments
 			RaiseEvent SaveAssignments(ListOfItems)
 		End Sub
 
-		Private Sub m_clsCommon_VMCreated(ByVal VEEnvironment As VirtualEnvironment, ByVal TaskIdentifier As String, ByVal ItemID As Integer)
+		Private Sub m_clsCommon_VMCreated(ByVal VEEnvironment As VirtualEnvironment, ByVal TaskIdentifier As String, ByVal ItemID As Integer) Handles m_clsCommon.VMCreated
 			RaiseEvent VMCreated(VEEnvironment, TaskIdentifier, ItemID)
 		End Sub
 
-		Private Sub m_clsCommon_VMDeleted(ByVal DBIndex As Integer)
+		Private Sub m_clsCommon_VMDeleted(ByVal DBIndex As Integer) Handles m_clsCommon.VMDeleted
 			RaiseEvent VMDeleted(DBIndex)
 		End Sub
 
-		Private Sub m_clsCommon_AddEnvironmentHandler()
+		Private Sub m_clsCommon_AddEnvironmentHandler() Handles m_clsCommon.AddEnvironmentHandler
 			' The Shared event is wired on the class, and the step event on the current
 			' m_clsEnvironment instance.
 			AddHandler VEConnector.ObjectChildCount, AddressOf m_clsEnvironment_HostChildCount
 			AddHandler m_clsEnvironment.StepReadObjectChilds, AddressOf m_clsEnvironment_ReadChildProperties
 		End Sub
 
-		Private Sub m_clsCommon_RemoveEnvironmentHandler()
+		Private Sub m_clsCommon_RemoveEnvironmentHandler() Handles m_clsCommon.RemoveEnvironmentHandler
 			' ObjectChildCount is a Shared event, so its handler keeps this control referenced
 			' until removed. The instance handler is removed only when m_clsEnvironment is set.
 			RemoveHandler VEConnector.ObjectChildCount, AddressOf m_clsEnvironment_HostChildCount
@@ -166,11 +182,11 @@ Namespace Controls
 			End If
 		End Sub
 
-        Private Sub m_clsCommon_ReloadTabPage()
+        Private Sub m_clsCommon_ReloadTabPage() Handles m_clsCommon.ReloadTabPage
             RaiseEvent ReloadTabPage()
         End Sub
 
-        Private Sub m_clsCommon_VmNetworkAdaptersRefreshed(ByVal virtualMachine As VirtualMachine)
+        Private Sub m_clsCommon_VmNetworkAdaptersRefreshed(ByVal virtualMachine As VirtualMachine) Handles m_clsCommon.VmNetworkAdaptersRefreshed
             RaiseEvent VmNetworkAdaptersRefreshed(virtualMachine)
         End Sub
 

@@ -39,7 +39,7 @@ Partial Public Class StructureObjectUI
     Private m_bgwLoader As BackgroundWorker    
     Private m_clsVEConnector As VEConnector
     Private m_clsStructureItem As VEStructureItem
-    Private m_clsCommon As CommonUIFunctions
+    Private WithEvents m_clsCommon As CommonUIFunctions
     Private m_clsEnvironment As VirtualEnvironment
     ''' <summary>
     ''' Pending audit entries, held between GetChanges and WriteChangeLogs.
@@ -184,6 +184,24 @@ Partial Public Class StructureObjectUI
     ''' <remarks></remarks>
     Public Sub KillThreads()
         Me.CommonClass.KillThreads()
+    End Sub
+
+    ''' <summary>
+    ''' Sets the grid, toolbars and context menu up for the environment's connector, the environment
+    ''' and the structure object shown; CommonUIFunctions then runs the toolbar's actions and loads
+    ''' the object's machines from the environment. It runs before LoadDatas.
+    ''' </summary>
+    Public Sub Initialize(ByVal Connector As VEConnector, ByVal Environment As VirtualEnvironment, ByVal StructureItem As VEStructureItem)
+        m_clsVEConnector = Connector
+        m_clsEnvironment = Environment
+        m_clsStructureItem = StructureItem
+        With Me.CommonClass
+            .VMEnvironment = Connector
+            .StructureItem = StructureItem
+            .InitializeGrid(flxVMs, False, False)
+            .InitializeToolstripContextMenu(tspHost, tspBottom, cmsHost)
+            .Initialize(TopicTypes.Infrastructure, 0, True)
+        End With
     End Sub
 
     ''' <summary>
@@ -371,7 +389,7 @@ Partial Public Class StructureObjectUI
     ''' AddEventhandler
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub m_clsCommon_AddEnvironmentHandler()
+    Private Sub m_clsCommon_AddEnvironmentHandler() Handles m_clsCommon.AddEnvironmentHandler
         ' ObjectChildCount is a Shared event, so it holds a reference to this control until the
         ' matching RemoveHandler runs.
         AddHandler VEConnector.ObjectChildCount, AddressOf m_clsVEConnector_ObjectChildCount
@@ -382,7 +400,7 @@ Partial Public Class StructureObjectUI
     ''' Remove Eventhandler
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub m_clsCommon_RemoveEnvironmentHandler()
+    Private Sub m_clsCommon_RemoveEnvironmentHandler() Handles m_clsCommon.RemoveEnvironmentHandler
         ' The Shared handler is removed even when no connector instance exists; only the instance
         ' event needs the Nothing check.
         RemoveHandler VEConnector.ObjectChildCount, AddressOf m_clsVEConnector_ObjectChildCount

@@ -234,6 +234,8 @@ namespace prileno.vCCCommonLib.Factory.Preferences
         GeneralUi_ToolstripLayout = DotNetBarManager,
         GeneralUi_ShowOverviewGroup = 63,
         USERMANTYPE = 64,
-        vRDConvertLegacyData = 65
+        vRDConvertLegacyData = 65,
+        /// <summary>vRD: the user's personal connection profile</summary>
+        vRD_PersonalProfile = 66
     }
 }

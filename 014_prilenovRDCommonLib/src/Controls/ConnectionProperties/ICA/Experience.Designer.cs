@@ -136,7 +136,7 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.ICA
             this.checkBoxX6.Size = new System.Drawing.Size(19, 21);
             this.checkBoxX6.Style = DevComponents.DotNetBar.eDotNetBarStyle.VS2005;
             this.checkBoxX6.TabIndex = 19;
-            this.checkBoxX6.Tag = "ultiEdit:ICASessionReliability";
+            this.checkBoxX6.Tag = "MultiEdit:ICASessionReliability";
             this.checkBoxX6.TextVisible = false;
             this.checkBoxX6.Visible = false;
             // 
@@ -278,7 +278,7 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.ICA
             this.checkBoxX2.Size = new System.Drawing.Size(19, 21);
             this.checkBoxX2.Style = DevComponents.DotNetBar.eDotNetBarStyle.VS2005;
             this.checkBoxX2.TabIndex = 16;
-            this.checkBoxX2.Tag = "ultiEdit:ICACompression";
+            this.checkBoxX2.Tag = "MultiEdit:ICACompression";
             this.checkBoxX2.TextVisible = false;
             this.checkBoxX2.Visible = false;
             // 
@@ -296,7 +296,7 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.ICA
             this.checkBoxX3.Size = new System.Drawing.Size(19, 21);
             this.checkBoxX3.Style = DevComponents.DotNetBar.eDotNetBarStyle.VS2005;
             this.checkBoxX3.TabIndex = 17;
-            this.checkBoxX3.Tag = "ultiEdit:ICABitmapCaching";
+            this.checkBoxX3.Tag = "MultiEdit:ICABitmapCaching";
             this.checkBoxX3.TextVisible = false;
             this.checkBoxX3.Visible = false;
             // 
@@ -314,7 +314,7 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.ICA
             this.checkBoxX5.Size = new System.Drawing.Size(19, 21);
             this.checkBoxX5.Style = DevComponents.DotNetBar.eDotNetBarStyle.VS2005;
             this.checkBoxX5.TabIndex = 18;
-            this.checkBoxX5.Tag = "ultiEdit:ICAQueue";
+            this.checkBoxX5.Tag = "MultiEdit:ICAQueue";
             this.checkBoxX5.TextVisible = false;
             this.checkBoxX5.Visible = false;
             // 

@@ -1,43 +1,54 @@
+using System.Collections.Generic;
 using System.Web;
 using System.Windows.Forms;
 using Microsoft.Win32;
+using PlugInSSHTelnet.Controls;
+using PlugInSSHTelnet.DataObjects;
 using prileno.vRDCommonLib.Helper;
 using prileno.vRDCommonLib.Params;
-using prileno.vRDCommonLib.Properties;
 
 namespace prileno.vRDCommonLib.Controls.ConnectionProperties.SSH
 {
     /// <summary>
-    /// Edits the SSH settings: the PuTTY session to start from, the port and compression.
+    /// Edits the SSH settings of a connection: the SSH page of the SSH/Telnet plug-in, on the SSH
+    /// params of the connection. Its log file settings have no place in those params and stay
+    /// hidden; its multi-edit check boxes carry the keys StoreManager reads.
     /// </summary>
-    public class Connection : UserControl
+    public class Connection : SSHConnectionPropertiesControl
     {
-        private TableLayoutPanel tableLayoutPanel1;
-        private ComboBox cbSession;
-        private TextBox txtPort;
-        private CheckBox chkCompression;
+        private static readonly Dictionary<string, string> MultiEditKeys = new Dictionary<string, string>
+        {
+            { "MultiEdit:SshPort", "MultiEdit:SSHPort" },
+            { "MultiEdit:SshSession", "MultiEdit:SSHPuTTYSession" },
+            { "MultiEdit:SshCompression", "MultiEdit:SSHCompression" }
+        };
+
         private ConnectionSSHParams m_Params = new ConnectionSSHParams();
         private bool m_MultiEdit;
         private bool m_CsvMode;
 
         public Connection()
         {
-            InitializeComponent();
+            foreach (Control c in Descendants(this))
+            {
+                string tag = c.Tag as string;
+                if (tag != null && tag.StartsWith("MultiEdit:"))
+                    c.Tag = MultiEditKeys.ContainsKey(tag) ? MultiEditKeys[tag] : null;
+                if (c.Name == "labelXLogSettings" || c.Name == "labelLogFile" || c.Name == "textBoxLogFile" || c.Name == "checkBoxAppendLog" || c.Name == "buttonXBrowseLogfile")
+                    c.Visible = false;
+            }
+            Params = m_Params;
             PropertyPageLayout.WriteOnFocusLost(this, delegate { var p = Params; });
         }
 
-        private void InitializeComponent()
+        private static IEnumerable<Control> Descendants(Control parent)
         {
-            this.tableLayoutPanel1 = PropertyPageLayout.Create(this);
-            this.cbSession = CreatePuTTYSessionList();
-            this.txtPort = new TextBox();
-            this.chkCompression = new CheckBox { Text = Resources.ConnectionSSHProperties_CheckBoxCompression_Text };
-            PropertyPageLayout.AddHeading(this.tableLayoutPanel1, Resources.ConnectionSSHProperties_GroupBoxPuTTYSession_Text);
-            PropertyPageLayout.AddRow(this.tableLayoutPanel1, "SSHPuTTYSession", null, this.cbSession);
-            PropertyPageLayout.AddHeading(this.tableLayoutPanel1, Resources.ConnectionSSHProperties_GroupBoxConnection_Text);
-            PropertyPageLayout.AddRow(this.tableLayoutPanel1, "SSHPort", Resources.ConnectionSSHProperties_LabelSSHPort_Text, this.txtPort);
-            PropertyPageLayout.AddRow(this.tableLayoutPanel1, "SSHCompression", null, this.chkCompression);
-            this.Name = "Connection";
+            foreach (Control c in parent.Controls)
+            {
+                yield return c;
+                foreach (Control d in Descendants(c))
+                    yield return d;
+            }
         }
 
         /// <summary>
@@ -68,7 +79,7 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.SSH
             set
             {
                 m_MultiEdit = value;
-                PropertyPageLayout.SetMultiEdit(this.tableLayoutPanel1, value);
+                MultiEditHelper.SetMultiEditCheckBoxes(this, value);
             }
         }
 
@@ -81,25 +92,28 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.SSH
             set
             {
                 m_CsvMode = value;
-                txtPort.Enabled = !value;
+                Controls.Find("textBoxPort", true)[0].Enabled = !value;
             }
         }
 
+        /// <summary>
+        /// The getter writes the page into the params it returns; the setter keeps the caller's
+        /// object. The plug-in's "none" session is PuTTY's default settings.
+        /// </summary>
         public ConnectionSSHParams Params
         {
             get
             {
-                m_Params.PuTTYSession = cbSession.Text;
-                m_Params.Port = txtPort.Text;
-                m_Params.Compression = chkCompression.Checked;
+                SSHConnectionProperties properties = (SSHConnectionProperties)Properties;
+                m_Params.Port = properties.Port;
+                m_Params.Compression = properties.Compression;
+                m_Params.PuTTYSession = properties.PuTTYSession.Length > 0 ? properties.PuTTYSession : new ConnectionSSHParams().PuTTYSession;
                 return m_Params;
             }
             set
             {
                 m_Params = value;
-                cbSession.Text = value.PuTTYSession;
-                txtPort.Text = value.Port;
-                chkCompression.Checked = value.Compression;
+                Properties = new SSHConnectionProperties { Port = value.Port, Compression = value.Compression, PuTTYSession = value.PuTTYSession };
             }
         }
     }

@@ -173,7 +173,7 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.VNC
                     this.comboTreeCredentials.Nodes.Add(item);
                 }
             }
-            DotNetBarTreeNodeHelper.SelectItemInComboTree(m_Params.ProxyCredentialsId, this.comboTreeCredentials);
+            DotNetBarTreeNodeHelper.SelectItemInComboTree(m_Params.ProxyCredentialsId, this.comboTreeCredentials, true);
         }
 
         #endregion
@@ -231,7 +231,7 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.VNC
                 this.txtProxyPort.Text = value.ProxyPort.ToString();
                 this.txtProxyIp.Text = value.ProxyIP;
 
-                DotNetBarTreeNodeHelper.SelectItemInComboTree(value.ProxyCredentialsId, this.comboTreeCredentials);
+                DotNetBarTreeNodeHelper.SelectItemInComboTree(value.ProxyCredentialsId, this.comboTreeCredentials, true);
             }
         }
 

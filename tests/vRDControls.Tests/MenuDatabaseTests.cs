@@ -1,0 +1,123 @@
+using System;
+using System.Data.Common;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using prileno.vCCAPI;
+using prileno.vCCCommonLib.Configuration;
+using prileno.vCCCommonLib.Database;
+using prileno.vCCCommonLib.Factory.Preferences;
+using prileno.vCCCommonLib.ModuleAccess;
+using prileno.vCCDesktopFrontend.Dialogs;
+using prileno.vRDCommonLib;
+using prileno.vRDCommonLib.Params;
+using prileno.vRDCommonLib.Providers;
+using prileno.vRDControls.Dialogs;
+using prileno.vRDControls.SettingsTabs;
+using prileno.vRDControls.TabPages;
+using prileno.vRDResources;
+using prileno.vSIT2;
+using Xunit;
+
+namespace prileno.vRDControls.Tests
+{
+    /// <summary>
+    /// The module in database mode on the database vrd_h9b of the server PRILENO_TEST_DB names,
+    /// installed the way the silent install does it.
+    /// </summary>
+    public class MenuDatabaseTests : IDisposable
+    {
+        public MenuDatabaseTests()
+        {
+            MenuTree.Open();
+            string server = Environment.GetEnvironmentVariable("PRILENO_TEST_DB");
+            Assert.False(string.IsNullOrEmpty(server), "PRILENO_TEST_DB is not set");
+            DbConnectionStringBuilder builder = new DbConnectionStringBuilder { ConnectionString = server };
+            builder["Database"] = "vrd_h9b";
+            InstallDb.GetStandardInstallHelper("vCCCommonLib.dll", "prileno.vCCCommonLib.sql.", true, string.Empty, builder.ConnectionString)
+                .ExecuteDbScripts(new[] { "Schema.sql", "StoredProc.sql" }, true);
+            Assembly.LoadFrom(Path.Combine(Path.GetDirectoryName(typeof(MenuDatabaseTests).Assembly.Location), "vRDInstall.dll"));
+            InstallDb.GetStandardInstallHelper("vRDInstall.dll", "prileno.vRDInstall.", true, string.Empty, builder.ConnectionString)
+                .ExecuteDbScripts(new[] { "Schema.dbSchema.sql", "StoredProc.dbStoredProc.sql" }, true);
+            GetXmlConfiguration.LoadConfiguration(builder.ConnectionString, "Database");
+            vSecureIT2.InitializeWithStandardPwd();
+            Assert.True(RemoteDesktopModule.Load(false));
+            StoreManager.StoreProvider = null;
+            Assert.True(((ModuleStructure)ModuleAccessor.GetModule(prileno.vCCAPI.Modules.ModuleTypes.RemoteDesktop).ModuleData.ModuleOriginal).InitializeModule());
+            Assert.IsType<SQLStoreProvider>(StoreManager.StoreProvider);
+        }
+
+        public void Dispose()
+        {
+            GetXmlConfiguration.LoadConfiguration(string.Empty);
+            StoreManager.StoreProvider = null;
+        }
+
+        private static int AddConnection(int parentId, string name)
+        {
+            ConnectionParams connection = new ConnectionParams();
+            connection.GeneralParams.ConnectionName = name;
+            connection.GeneralParams.ServerName = name + ".lan";
+            StoreManager.StoreProvider.OpenConnection();
+            int id = StoreManager.StoreProvider.AddNewConnection(parentId, connection);
+            StoreManager.StoreProvider.CloseConnection();
+            return id;
+        }
+
+        [Fact]
+        public void SqlBackupAndRestore_BringBackTheStoreOfTheBackup()
+        {
+            string name = "kept" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            AddConnection(0, name);
+            string file = Path.Combine(Path.GetTempPath(), "vrd-h9b.vrsb");
+            File.Delete(file);
+            Assert.Single(MenuTree.Messages(() => MenuHandler.OnBackup(file, true)));
+            Assert.True(File.Exists(file));
+
+            AddConnection(0, "after" + name);
+            // the warning is answered Yes, then the restore reports its success
+            Assert.Equal(2, MenuTree.Messages(() => MenuHandler.OnRestore(file, true)).Count);
+            string[] names = StoreManager.GetSubConnectionsSorted(0).Select(c => c.GeneralParams.ConnectionName).ToArray();
+            Assert.Contains(name, names);
+            Assert.DoesNotContain("after" + name, names);
+        }
+
+        [Fact]
+        public void AnalyseAndRepair_ShowsTheHiddenConnectionAndRepairsIt()
+        {
+            SQLStoreProvider store = (SQLStoreProvider)StoreManager.StoreProvider;
+            store.RepairConsistency();
+            int id = AddConnection(0, "lost");
+            store.OpenConnection();
+            store.MoveItem(id, 999999, ObjectTypes.vRDConnection, ObjectTypes.vRDFolderConn);
+            store.CloseConnection();
+
+            MenuTree.Answer<DialogAnalyseAndRepair>(() => new MenuHandler().AnalyseAndRepair(null), dialog =>
+            {
+                ListView list = DialogTests.All(dialog).OfType<ListView>().Single();
+                Assert.Equal(new[] { "0", "0", "0", "1", "0", "0" }, list.Items.Cast<ListViewItem>().Select(i => i.SubItems[1].Text).ToArray());
+                DialogTests.All(dialog).OfType<Button>().Single().PerformClick();
+                Assert.All(list.Items.Cast<ListViewItem>(), i => Assert.Equal("0", i.SubItems[1].Text));
+            });
+            StoreManager.ClearCache();
+            store.OpenConnection();
+            Assert.Equal(0, store.GetConnection(id).ParentId);
+            store.CloseConnection();
+        }
+
+        [Fact]
+        public void PermissionPage_SavesItsSettingInTheDatabase()
+        {
+            ConfigDb.SaveConfigurationValue(PreferencesTypes.AllowParsePublicPwd, false.ToString(), PreferencesPageTypes.CommonPreferences);
+            MenuTree.Answer<DialogPreferences>(() => new DialogPreferences().ShowDialog(), dialog =>
+            {
+                ((CheckBox)DialogTests.All(dialog).OfType<PermissionSettings>().Single().Controls.Find("checkBoxParsePublicPwd", true).Single()).Checked = true;
+                ((Button)dialog.AcceptButton).PerformClick();
+            });
+            Assert.True(GetPreferences.GetValueAsBoolean(PreferencesTypes.AllowParsePublicPwd, false));
+            using (DialogPreferences again = new DialogPreferences())
+                Assert.True(((CheckBox)DialogTests.All(again).OfType<PermissionSettings>().Single().Controls.Find("checkBoxParsePublicPwd", true).Single()).Checked);
+        }
+    }
+}
