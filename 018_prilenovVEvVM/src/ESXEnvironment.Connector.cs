@@ -802,11 +802,9 @@ namespace prileno.vVE.vVM {
 			if (VMObject == null || ParentStructureItems == null || !EnsureConnected()) {
 				return false;
 			}
-			var pool = IsGiven(ParentStructureItems.ResourcePool) ? ReferenceOf(ParentStructureItems.ResourcePool.Identifier)
-				: IsGiven(ParentStructureItems.Cluster) ? (Vim25Api.ManagedObjectReference)Value(GetProperties(ReferenceOf(ParentStructureItems.Cluster.Identifier), "resourcePool"), "resourcePool") : null;
 			var host = IsGiven(ParentStructureItems.Host) ? ReferenceOf(ParentStructureItems.Host.Identifier) : null;
 			try {
-				m_service.MarkAsVirtualMachine(new Vim25Api.ManagedObjectReference("VirtualMachine", VMObject.Identifier), pool, host);
+				m_service.MarkAsVirtualMachine(new Vim25Api.ManagedObjectReference("VirtualMachine", VMObject.Identifier), TargetPool(ParentStructureItems), host);
 				return true;
 			} catch (System.Web.Services.Protocols.SoapException ex) {
 				LastErrorDescription = ex.Message;
@@ -836,8 +834,25 @@ namespace prileno.vVE.vVM {
 			return true;
 		}
 
+		/// <summary>The resource pool of the target: the one given, or that of the cluster given.</summary>
+		private Vim25Api.ManagedObjectReference TargetPool(PropertiesToCommit Target) {
+			return IsGiven(Target.ResourcePool) ? ReferenceOf(Target.ResourcePool.Identifier)
+				: IsGiven(Target.Cluster) ? (Vim25Api.ManagedObjectReference)Value(GetProperties(ReferenceOf(Target.Cluster.Identifier), "resourcePool"), "resourcePool") : null;
+		}
+
+		/// <summary>Moves the VM to the host (or the cluster) of the target and waits until it is there.</summary>
 		public override bool MigrateVM(VirtualMachine VMObject, PropertiesToCommit Target) {
-			return false;
+			if (VMObject == null || Target == null || !EnsureConnected()) {
+				return false;
+			}
+			var host = IsGiven(Target.Host) ? ReferenceOf(Target.Host.Identifier) : null;
+			try {
+				return WaitForTask(m_service.MigrateVM_Task(new Vim25Api.ManagedObjectReference("VirtualMachine", VMObject.Identifier), TargetPool(Target), host,
+					Vim25Api.VirtualMachineMovePriority.defaultPriority, Vim25Api.VirtualMachinePowerState.poweredOff, false));
+			} catch (System.Web.Services.Protocols.SoapException ex) {
+				LastErrorDescription = ex.Message;
+				return false;
+			}
 		}
 
 		#endregion

@@ -165,6 +165,9 @@ namespace ScvmmStandIn
             return vm;
         }
 
+        /// <summary>Adds a virtual machine on the first host in the state another client of the server left it in (e.g. "MigrationFailed").</summary>
+        public void AddVirtualMachine(string name, string status) => AddVM(name, Hosts[0], status, VMNetworks[0]);
+
         internal void PlaceVM(PSObject vm, PSObject host)
         {
             vm.Set("VMHost", host).Set("HostName", host.ToString()).Set("HostId", host.Get("ID")).Set("HostType", "VMHost")

@@ -78,6 +78,7 @@ namespace Vim25Api
     public enum VirtualMachinePowerState { poweredOff, poweredOn, suspended }
     public enum VirtualMachineToolsStatus { toolsNotInstalled, toolsNotRunning, toolsOld, toolsOk }
     public enum TaskInfoState { queued, running, success, error }
+    public enum VirtualMachineMovePriority { lowPriority, highPriority, defaultPriority }
 
     public class GuestNicInfo
     {

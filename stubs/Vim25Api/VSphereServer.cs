@@ -1,5 +1,5 @@
 // Stand-in for a VMware vSphere server: a small in-memory inventory (a datacenter with VM, template and host folders,
-// a cluster with one host and its resource pool, a datastore, a network, two VMs and a template) that the property
+// a cluster with one host (AddHost adds more) and its resource pool, a datastore, a network, two VMs and a template) that the property
 // collector walks and the virtual machine calls change. Servers are registered by VSphereServers.Register or by the
 // environment variable VSPHERE_STANDIN="server;user;password".
 using System;
@@ -162,6 +162,18 @@ namespace Vim25Api.StandIn
             AddVM("W2019-Template", templates, null, host, VirtualMachinePowerState.poweredOff, true);
         }
 
+        /// <summary>Adds a connected host to the cluster, with the datastore and network of the first host.</summary>
+        public void AddHost(string name)
+        {
+            lock (this)
+            {
+                ManagedObject cluster = m_objects["domain-c5"], first = m_objects["host-6"];
+                ManagedObject host = Add("HostSystem", "host-" + m_nextId++, name, cluster);
+                foreach (string path in new[] { "runtime.connectionState", "summary.hardware.numCpuCores", "summary.hardware.memorySize", "datastore", "network" }) host[path] = first[path];
+                Append(cluster, "host", host.Ref);
+            }
+        }
+
         private ManagedObject AddVM(string name, ManagedObject folder, ManagedObject pool, ManagedObject host, VirtualMachinePowerState state, bool template)
         {
             ManagedObject vm = Add("VirtualMachine", "vm-" + m_nextId++, name, folder);
@@ -211,6 +223,21 @@ namespace Vim25Api.StandIn
             ManagedObject clone = AddVM(name, target, template ? null : pool, host,
                 spec?.powerOn == true && !template ? VirtualMachinePowerState.poweredOn : VirtualMachinePowerState.poweredOff, template);
             foreach (string path in new[] { "config.guestFullName", "config.hardware.numCPU", "config.hardware.memoryMB", "config.annotation" }) clone[path] = source[path];
+        }
+
+        /// <summary>Moves a virtual machine to another host and/or resource pool.</summary>
+        internal void Migrate(ManagedObject vm, ManagedObjectReference pool, ManagedObjectReference host)
+        {
+            if (true.Equals(vm["config.template"])) throw new InvalidOperationException("The operation is not supported on a template.");
+            if (pool == null && host == null) throw new InvalidOperationException("A specified parameter was not correct: host");
+            foreach (var move in new[] { ("runtime.host", host), ("resourcePool", pool) })
+            {
+                if (move.Item2 == null) continue;
+                ManagedObject target = Object(move.Item2);
+                if (vm[move.Item1] is ManagedObjectReference current && m_objects.TryGetValue(current.Value, out ManagedObject source)) Remove(source, "vm", vm.Ref);
+                Append(target, "vm", vm.Ref);
+                vm[move.Item1] = target.Ref;
+            }
         }
 
         internal void Create(ManagedObject folder, VirtualMachineConfigSpec config, ManagedObjectReference pool, ManagedObjectReference host)

@@ -68,6 +68,12 @@ namespace Vim25Api
             return server.RunTask("VirtualMachine.clone", vm, o => server.Clone(o, folder, name, spec));
         }
 
+        public ManagedObjectReference MigrateVM_Task(ManagedObjectReference vm, ManagedObjectReference pool, ManagedObjectReference host, VirtualMachineMovePriority priority, VirtualMachinePowerState state, bool stateSpecified)
+        {
+            VSphereServer server = Server();
+            return server.RunTask("VirtualMachine.migrate", vm, o => server.Migrate(o, pool, host));
+        }
+
         public ManagedObjectReference CreateVM_Task(ManagedObjectReference folder, VirtualMachineConfigSpec config, ManagedObjectReference pool, ManagedObjectReference host)
         {
             VSphereServer server = Server();

@@ -273,6 +273,19 @@ namespace prileno.vRDControls.Tests
             }
             Assert.False(window.IsOpen);
             Assert.False(MenuHandler.ConnectionManager.HasOpenedConnection(true));
+
+            // a connection connected via external application starts its application instead
+            ConnectionParams connection = StoreConnection(MenuTree.ConnectionId);
+            connection.ExtAppParams.ExternalAppId = MenuTree.AppId;
+            SaveConnection(connection);
+            File.Delete(mark);
+            MenuTree.Select(tree, MenuTree.ConnectionId);
+            ConnectionMenu.Click(tree, VIA, "Connection_MenuExtension_ConnectViaExtApp");
+            control = ((SandDockManager)DesktopAccessor.DesktopInterface.SandDockManager).GetDockControls().Where(c => c.IsOpen)
+                .SelectMany(c => c.Controls.OfType<ExternalAppControl>()).Single();
+            Assert.True(control.ExtAppProcess.WaitForExit(10000));
+            Assert.Equal(folder, File.ReadAllText(mark).Trim());
+            Assert.Empty(MenuHandler.ConnectionManager.ConnectionDocuments);
         }
 
         [Fact]

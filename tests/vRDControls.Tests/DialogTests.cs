@@ -36,12 +36,17 @@ namespace prileno.vRDControls.Tests
         /// </summary>
         private static void Edit(Form dialog, string oldText, string newText)
         {
+            Edit(dialog, oldText, newText, (Button)dialog.AcceptButton);
+            Assert.Equal(DialogResult.OK, dialog.DialogResult);
+        }
+
+        private static void Edit(Form dialog, string oldText, string newText, Button button)
+        {
             TextBoxBase box = All(dialog).OfType<TextBoxBase>().First(t => t.Text == oldText && (oldText != string.Empty || t.Name == "txtComputerName"));
             box.Focus();
             box.Text = newText;
-            ((Button)dialog.AcceptButton).Focus();
-            ((Button)dialog.AcceptButton).PerformClick();
-            Assert.Equal(DialogResult.OK, dialog.DialogResult);
+            button.Focus();
+            button.PerformClick();
         }
 
         public static IEnumerable<Control> All(Control parent)
@@ -86,6 +91,45 @@ namespace prileno.vRDControls.Tests
 
             ShowProperties<ExternalAppsDialog>(tree, MenuTree.AppId, dialog => Edit(dialog, "true", "false"));
             Assert.Equal("false", Stored(() => StoreManager.StoreProvider.GetExternalApplication(MenuTree.AppId)).FileName);
+        }
+
+        /// <summary>
+        /// Opens the properties of the first of two items of a kind from the tree's menu, edits
+        /// it, steps to the second with Next, edits that and presses OK.
+        /// </summary>
+        private static void EditBoth<T>(TopicTreeViewControl tree, int firstId, string[] oldTexts, string[] newTexts) where T : Form
+        {
+            MenuTree.Select(tree, firstId);
+            MenuTree.Answer<T>(() => ConnectionMenu.Click(tree, "Connection_MenuExtension_Properties"), dialog =>
+            {
+                Edit(dialog, oldTexts[0], newTexts[0], All(dialog).OfType<Button>().Single(b => b.Name == "buttonNext"));
+                Edit(dialog, oldTexts[1], newTexts[1]);
+            });
+        }
+
+        [Fact]
+        public void PropertiesDialogs_StepToTheNextItemAndSaveTheEditsOfEach()
+        {
+            TopicTreeViewControl tree = MenuTree.Open();
+            // a second item of each kind beside the first
+            int folderId = MenuTree.AddFolder("Sites");
+            int credentialId = MenuTree.Add(ObjectTypes.TN_Credential, -1, new CredentialsParams { Name = "guest", UserName = "visitor" });
+            int credFolderId = MenuTree.Add(ObjectTypes.TN_CredFolder, -1, new FolderParams { Name = "Locks" });
+            int appFolderId = MenuTree.Add(ObjectTypes.TN_Folder_App, -2, new FolderParams { Name = "Toys" });
+            int appId = MenuTree.Add(ObjectTypes.ExternalApp, -2, new ExternalAppParams { DisplayName = "viewer", FileName = "cat" });
+            tree.RefreshTree();
+
+            EditBoth<CredentialsDialog>(tree, MenuTree.CredentialId, new[] { "administrator", "visitor" }, new[] { "root", "nobody" });
+            Assert.Equal(new[] { "root", "nobody" }, new[] { MenuTree.CredentialId, credentialId }.Select(id => Stored(() => StoreManager.StoreProvider.GetCredentials(id)).UserName).ToArray());
+
+            EditBoth<FolderDialog>(tree, MenuTree.FolderId, new[] { "Servers", "Sites" }, new[] { "Hosts", "Places" });
+            EditBoth<CredFolderDialog>(tree, MenuTree.CredFolderId, new[] { "Keys", "Locks" }, new[] { "Vault", "Safe" });
+            EditBoth<AppFolderDialog>(tree, MenuTree.AppFolderId, new[] { "Tools", "Toys" }, new[] { "Utilities", "Games" });
+            Assert.Equal(new[] { "Hosts", "Places", "Vault", "Safe", "Utilities", "Games" }, new[] { MenuTree.FolderId, folderId, MenuTree.CredFolderId, credFolderId, MenuTree.AppFolderId, appFolderId }
+                .Select(id => Stored(() => StoreManager.StoreProvider.GetFolder(id)).Name).ToArray());
+
+            EditBoth<ExternalAppsDialog>(tree, MenuTree.AppId, new[] { "true", "cat" }, new[] { "false", "tac" });
+            Assert.Equal(new[] { "false", "tac" }, new[] { MenuTree.AppId, appId }.Select(id => Stored(() => StoreManager.StoreProvider.GetExternalApplication(id)).FileName).ToArray());
         }
 
         [Fact]

@@ -67,10 +67,15 @@ namespace prileno.vRDControls.Tests
 
         public static int AddFolder(string name)
         {
+            return Add(ObjectTypes.Folder, 0, new FolderParams { Name = name });
+        }
+
+        public static int Add(ObjectTypes type, int parentId, object data)
+        {
             int id = 0;
             string externalId = string.Empty;
             ((ModuleStructure)ModuleAccessor.GetModule(prileno.vCCAPI.Modules.ModuleTypes.RemoteDesktop).ModuleData.ModuleOriginal)
-                .InsertDynamicDataItem(new TreeNodeItem { ObjectType = ObjectTypes.Folder, ParentId = 0 }, new FolderParams { Name = name }, ref id, ref externalId);
+                .InsertDynamicDataItem(new TreeNodeItem { ObjectType = type, ParentId = parentId }, data, ref id, ref externalId);
             return id;
         }
 

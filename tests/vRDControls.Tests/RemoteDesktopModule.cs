@@ -65,7 +65,10 @@ namespace prileno.vRDControls.Tests
                 MenuHandler.ConnectionManager.DisconnectAll();
             typeof(Connection).GetField("m_ConnectionUserControl", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, null);
             typeof(SessionWatcher).GetField("m_Instance", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, null);
-            DesktopAccessor.DesktopInterface = new TestDesktop();
+            // the desktop is set once for the process; each start has a new desktop window
+            if (DesktopAccessor.DesktopInterface == null)
+                DesktopAccessor.DesktopInterface = new TestDesktop();
+            ((TestDesktop)DesktopAccessor.DesktopInterface).Restart();
             ResourcesAccessor.StandardImages = new StandardImages();
             ResourcesAccessor.StandardStrings = new StandardResources();
             TraceLogAccessor.TraceLog = new TraceLogHelper(string.Empty);
@@ -90,13 +93,19 @@ namespace prileno.vRDControls.Tests
     /// </summary>
     public class TestDesktop : IDesktop
     {
-        private readonly Form m_Form = new Form();
-        private readonly SandDockManager m_SandDockManager = new SandDockManager();
+        private Form m_Form;
+        private SandDockManager m_SandDockManager;
 
-        public TestDesktop()
+        /// <summary>
+        /// A new start of the program: the desktop window of the last start closes with the
+        /// windows of its workspace, and a new one with its own dock manager opens.
+        /// </summary>
+        public void Restart()
         {
-            m_SandDockManager.DockSystemContainer = m_Form;
-            m_SandDockManager.OwnerForm = m_Form;
+            if (m_Form != null)
+                m_Form.Dispose();
+            m_Form = new Form();
+            m_SandDockManager = new SandDockManager { DockSystemContainer = m_Form, OwnerForm = m_Form };
         }
 
         public Form DesktopWindow { get { return m_Form; } }

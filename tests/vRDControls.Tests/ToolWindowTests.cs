@@ -28,7 +28,7 @@ namespace prileno.vRDControls.Tests
         private static T Window<T>() where T : Control
         {
             return ((SandDockManager)DesktopAccessor.DesktopInterface.SandDockManager).GetDockControls()
-                .Where(c => c.IsOpen).SelectMany(c => c.Controls.OfType<T>()).Last();
+                .Where(c => c.IsOpen).SelectMany(c => c.Controls.OfType<T>()).Single();
         }
 
         private static IEnumerable<Control> All(Control parent)

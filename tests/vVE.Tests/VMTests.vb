@@ -71,6 +71,40 @@ Public Class VMTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TheTabMigratesItsVMToTheHostPicked()
+        Dim environment As VirtualEnvironment = VEFixture.NewEsxEnvironment()
+        Vim25Api.StandIn.VSphereServers.Register(environment.ServerAddress, VEFixture.User, VEFixture.Password).AddHost("esx02.contoso.local")
+        Dim connector As New prileno.vVE.vVM.ESXEnvironment(environment)
+        Assert.True(connector.ConnectEnvironment(environment))
+        Using host As New Form, user As New WizardUser
+            Dim tab As ServerClientUI = OpenTab(host, connector, environment, VEFixture.VMNamed(connector, "web01"))
+            user.Then("SelectCloneProperties", Sub(d) WizardUser.BrowseTarget(d, VEStructureTypes.HostSystem))
+            user.Then("SelectProperty", Sub(d)
+                                            Dim hosts As ComboBox = WizardUser.Find(Of ComboBox)(d, "cboValues")
+                                            hosts.SelectedIndex = hosts.Items.Cast(Of VEStructureItem).ToList().FindIndex(Function(h) h.Name = "esx02.contoso.local")
+                                            WizardUser.Click(WizardUser.Find(Of Button)(d, "btnOK"))
+                                        End Sub)
+            user.Then("SelectCloneProperties", Sub(d) WizardUser.Click(WizardUser.Find(Of Button)(d, "btnOK")))
+            VEFixture.Field(Of ToolStripItem)(tab, "tsbMigrate").PerformClick()
+            user.Verify()
+        End Using
+        Assert.Equal("esx02.contoso.local", VEFixture.VMNamed(connector, "web01").VMHost.Name)
+    End Sub
+
+    <Fact>
+    Public Sub TheTabRepairsAVMWhoseMigrationFailed()
+        Dim environment As VirtualEnvironment = VEFixture.NewHyperVEnvironment()
+        ScvmmStandIn.ScvmmServers.Register(environment.ServerAddress, VEFixture.User, VEFixture.Password).AddVirtualMachine("app01", "MigrationFailed")
+        Dim connector As New prileno.vVE.vMSH.MSHEnvironment(environment)
+        Assert.True(connector.ConnectEnvironment(environment))
+        Using host As New Form
+            Dim tab As ServerClientUI = OpenTab(host, connector, environment, VEFixture.VMNamed(connector, "app01"))
+            Assert.False(VEFixture.Field(Of ToolStripItem)(tab, "tsbStart").Enabled)
+            ClickAndSee(connector, tab, "tsbRepairVM", Function(vm) vm.PowerStatus = PowerState.PowerOff)
+        End Using
+    End Sub
+
     <Theory>
     <MemberData(NameOf(VEFixture.Connectors), MemberType:=GetType(VEFixture))>
     Public Sub TheTabLoadsNoVMWhenTheEnvironmentRefusesTheConnection(ByVal platform As String)

@@ -229,12 +229,11 @@ namespace prileno.vRDControls.TabPages
 
         public static void OnConnectToServer(ConnectionParams currConnParams, ConnectionOptions options)
         {
-            // External-app entries are started through the app manager with no connection ID (-1)
-            // and the entry's own ID as credential argument; they never reach the connection
-            // manager.
-            if (currConnParams.ConnProtocol == ConnectionProtocol.ExternalApp)
+            // Connections that this connect opens with the external application start the
+            // connection's app through the app manager; they never reach the connection manager.
+            if ((options.SetProtocol ? options.Protocol : currConnParams.GeneralParams.DefaultProtocol) == ConnectionProtocol.ExternalApp)
             {
-                m_ExtAppManager.Start(currConnParams.ExtAppParams.ExternalAppId, -1, currConnParams.Id, false);
+                m_ExtAppManager.Start(currConnParams.ExtAppParams.ExternalAppId, currConnParams.Id, -1, false);
                 return;
             }
             m_ConnectionManager.Connect(currConnParams, options);

@@ -395,12 +395,17 @@ Partial Class CommonUIFunctions
             {"RemoveAssignment", AddressOf RemoveAssignment_Click}, {"CancelAsync", AddressOf CancelAsync_Click},
             {"LoadVMs", AddressOf LoadVMs_Click}, {"LoadTemplates", AddressOf LoadTemplates_Click}, {"LoadVMsTemplates", AddressOf LoadOnlyVEObjects_Click},
             {"LoadNoAssignments", AddressOf LoadWithoutAssignments_Click}, {"LoadAll", AddressOf LoadAllChilds_Click}}
-        For Each action As KeyValuePair(Of String, EventHandler) In actions
-            For Each items As ToolStripItemCollection In New ToolStripItemCollection() {m_objToolbar.Items, m_objBottomToolbar.Items, m_objContextMenu.Items}
-                For Each item As ToolStripItem In items.Find("tsb" & action.Key, True).Concat(items.Find("tsm" & action.Key, True))
-                    AddHandler item.Click, action.Value
-                Next
-            Next
+        ' The items of the drop-downs are walked too (Find does not search them on every platform).
+        Dim handle As Action(Of ToolStripItemCollection) = Nothing
+        handle = Sub(items)
+                     For Each item As ToolStripItem In items
+                         Dim action As EventHandler = Nothing
+                         If (item.Name.StartsWith("tsb") OrElse item.Name.StartsWith("tsm")) AndAlso actions.TryGetValue(item.Name.Substring(3), action) Then AddHandler item.Click, action
+                         If TypeOf item Is ToolStripDropDownItem Then handle(DirectCast(item, ToolStripDropDownItem).DropDownItems)
+                     Next
+                 End Sub
+        For Each items As ToolStripItemCollection In New ToolStripItemCollection() {m_objToolbar.Items, m_objBottomToolbar.Items, m_objContextMenu.Items}
+            handle(items)
         Next
     End Sub
 

@@ -280,6 +280,7 @@ Partial Public Class StructureObjectUI
 
             With Me.CommonClass
                 .StructureItem = m_clsStructureItem
+                .CreateWizard = Me.VECreateWizard
                 .UIIsLocked = IsLocked
                 .CurrentTreeNodeItem = TreenodeItemObject
 
