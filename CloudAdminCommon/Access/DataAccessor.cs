@@ -441,7 +441,8 @@ namespace CloudAdminCommon.Access
 
         /// <summary>
         /// Returns the logs of the type in the time range; empty filters match all. A database keeps the
-        /// program's logs (changes, errors, logins); file mode keeps none, so they are in the environment file.
+        /// program's logs (changes, errors, logins), and its store the connection history and the server logbooks;
+        /// file mode keeps none, so they are in the environment file.
         /// </summary>
         public static List<LogItem> LogsGet(LogTypes logType, Guid itemId, DateTime from, DateTime to, string itemName, string username, string computer)
         {
@@ -460,6 +461,8 @@ namespace CloudAdminCommon.Access
                             Status = row["Successful"] is bool successful && !successful ? "Failed" : "Success",
                             ErrorType = row["Source"].ToString(), Message = row["Message"].ToString(), Details = row["Details"].ToString()
                         });
+                else
+                    logs = Items.LogsGet(logType, itemId);
             }
             return logs.FindAll(l => l.LogType == logType && (itemId == Guid.Empty || l.ItemId == itemId)
                 && l.Timestamp >= from && l.Timestamp <= to
@@ -473,7 +476,7 @@ namespace CloudAdminCommon.Access
 
         /// <summary>
         /// Writes a log entry: a database into the program's logs (logins into its security log, the rest into
-        /// its change log), file mode into the environment file.
+        /// its change log), file mode into the environment file. The environment file is saved in both modes.
         /// </summary>
         internal static bool Log(LogItem logItem)
         {
@@ -495,7 +498,7 @@ namespace CloudAdminCommon.Access
             else
                 ChangeLogAccessor.ChangeLog.InsertChangeLog(id, logItem.ItemName, (int)type, string.Empty, TopicTypes.Connection, ModuleTypes.RemoteDesktop,
                     logItem.Action == "Created" ? ChangeLogActions.Add : logItem.Action == "Removed" ? ChangeLogActions.Delete : ChangeLogActions.Update, logItem.Action, logItem.Details);
-            return true;
+            return EnvironmentAccessor.Save();
         }
 
         private static bool Log(IBaseItem item, string action)

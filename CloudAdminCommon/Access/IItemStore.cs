@@ -49,5 +49,11 @@ namespace CloudAdminCommon.Access
         void StartTransaction();
 
         void EndTransaction(bool commit);
+
+        /// <summary>
+        /// The connection history (History) or the server logbook of the connection, or of every connection for
+        /// Guid.Empty (Computer), as the store keeps them.
+        /// </summary>
+        List<LogItem> LogsGet(LogTypes logType, Guid itemId);
     }
 }

@@ -11,7 +11,11 @@ namespace CloudAdminCommon.Access
         Error,
         Security,
         History,
-        Computer
+        Computer,
+        /// <summary>The connection history, by the name Get-RDLogs's users type.</summary>
+        Session = History,
+        /// <summary>The server logbook, by the name Get-RDLogs's users type.</summary>
+        Logbook = Computer
     }
 
     /// <summary>

@@ -45,17 +45,27 @@ namespace CloudAdminConsole.Helper
             }
 
             ConfigDataAccessor.License = license;
+            return Login(args);
+        }
 
+        /// <summary>
+        /// Logs the user in once the licence check has passed. Both logins set up the environment's encryption
+        /// key as the program's pass-through login does; an internal user is then the current user.
+        /// Returns 0 on success, -4 when the login failed.
+        /// </summary>
+        public static int Login(CmdLineArguments args)
+        {
+            UserLogin.InitPassThrough();
             ConsoleUser user;
             if (args.LoginMethod == "1")
             {
                 string hash = GetPasswordHash(args.LoginPassword);
                 user = EnvironmentAccessor.CurrentEnvironment.Users.Find(u => u.Username == args.LoginUsername && u.Domain == args.LoginDomain
                     && u.PasswordHash.Length > 0 && u.PasswordHash == hash);
+                ConfigDb.CurrentUserName = (args.LoginDomain.Length > 0 ? args.LoginDomain + "\\" : string.Empty) + args.LoginUsername;
             }
             else
             {
-                UserLogin.InitPassThrough();
                 user = DataAccessor.ConsoleUserGetAll().Find(u => (u.Domain.Length > 0 ? u.Domain + "\\" : string.Empty) + u.Username == ConfigDb.CurrentUserName);
             }
 

@@ -259,7 +259,11 @@ namespace CloudAdminCommon.Access
                         Stamp(c);
                         return s.AddNewConnection(parentId, c);
                     case ObjectTypes.vRD_CredentialsPublic:
-                        return s.AddNewCredential(parentId, new CredentialsParams { Name = item.Text, Description = item.Description, Private = item.Private, LastUpdate = DateTime.Now, LastUpdateBy = ConfigDb.CurrentUserName });
+                        // a new item has the default properties: an empty password, no prompt for it
+                        return s.AddNewCredential(parentId, new CredentialsParams
+                        {
+                            Name = item.Text, Description = item.Description, Private = item.Private, PasswordPrompt = false, Password = new byte[0], LastUpdate = DateTime.Now, LastUpdateBy = ConfigDb.CurrentUserName
+                        });
                     case ObjectTypes.vRD_ExternalApplications:
                         return s.AddNewExternalApplication(parentId, new ExternalAppParams { DisplayName = item.Text, ImageId = Image(item.ImageId, ImageIds.Application), LastUpdateBy = ConfigDb.CurrentUserName });
                     default:
@@ -427,6 +431,51 @@ namespace CloudAdminCommon.Access
                 });
             }
             return null;
+        }
+
+        #endregion
+
+        #region Logs
+
+        /// <summary>
+        /// The database store keeps the history of the connections opened and closed, and a logbook of each
+        /// server; the XML store keeps neither.
+        /// </summary>
+        public List<LogItem> LogsGet(LogTypes logType, Guid itemId)
+        {
+            var logs = new List<LogItem>();
+            SQLStoreProvider store = Store as SQLStoreProvider;
+            if (store != null && logType == LogTypes.History)
+                foreach (HistoryParams h in Call(s => store.GetHistory()))
+                    logs.Add(new LogItem
+                    {
+                        LogType = logType, LogId = Guid.NewGuid(), Timestamp = h.ConnectionDate, Username = h.ConsoleUser, Computer = h.ClientName,
+                        ItemId = DataAccessor.ToItemId(h.Id, (int)ObjectTypes.vRD_Connection), ItemName = h.ConnectionName,
+                        Action = h.Disconnect ? "Disconnect" : "Connect", Protocol = h.Protocol.ToString(), Destination = h.ServerName, UsedCred = h.UserName
+                    });
+            else if (store != null)
+                AddLogbook(logs, store, Get(itemId == Guid.Empty ? ConnectionManager.ID_CONNECTIONS_ROOT : itemId));
+            return logs;
+        }
+
+        /// <summary>
+        /// Adds the logbook of the connection, or of every connection below the folder.
+        /// </summary>
+        private void AddLogbook(List<LogItem> logs, SQLStoreProvider store, IBaseItem item)
+        {
+            int id;
+            ObjectTypes type;
+            if (item == null || !DataAccessor.FromItemId(item.ItemId, out id, out type))
+                return;
+            if (type != ObjectTypes.vRD_Connection)
+                GetChilds(item.ItemId).ForEach(child => AddLogbook(logs, store, child));
+            else
+                foreach (ServerLogData l in store.GetServerLogEntries(id))
+                    logs.Add(new LogItem
+                    {
+                        LogType = LogTypes.Computer, LogId = DataAccessor.ToItemId(l.LogId, 0), Timestamp = l.ServerLogDate, Username = l.Username, Details = l.Details,
+                        ItemId = item.ItemId, ItemName = item.Text
+                    });
         }
 
         #endregion

@@ -78,13 +78,11 @@ namespace prileno.vCCCommonLib.User
                 {
                     groups = SecurityDb.GetAllAssignedGroupsForUsername(ident.FullName);
                 }
-                else
+                else if (!string.IsNullOrEmpty(UserSid))
                 {
+                    // only a Windows account has SIDs (and the collection holding them)
                     IdentityReferenceCollection sids = new IdentityReferenceCollection();
-                    if (!string.IsNullOrEmpty(UserSid))
-                    {
-                        sids.Add(new SecurityIdentifier(UserSid));
-                    }
+                    sids.Add(new SecurityIdentifier(UserSid));
                     if (m_GroupSids != null)
                     {
                         foreach (IdentityReference sid in m_GroupSids)
@@ -92,10 +90,7 @@ namespace prileno.vCCCommonLib.User
                             sids.Add(sid);
                         }
                     }
-                    if (sids.Count > 0)
-                    {
-                        groups = SecurityDb.GetAllAssignedGroupsForSids(sids) ?? groups;
-                    }
+                    groups = SecurityDb.GetAllAssignedGroupsForSids(sids) ?? groups;
                 }
             }
             SecurityAccessor.AssignedGroups = groups;
