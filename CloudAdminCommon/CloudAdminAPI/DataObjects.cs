@@ -44,7 +44,7 @@ namespace CloudAdminAPI.DataObjects
     /// </summary>
     public enum ConnectionProtocols
     {
-        None,
+        None = -1,
         RDP,
         ICA,
         VNC,

@@ -12,5 +12,7 @@ namespace CloudAdminCommon.DataObjects
         public string IpAddress = string.Empty;
         public string MacAddress = string.Empty;
         public string Url = string.Empty;
+        /// <summary>The port of the connection's protocol; 0 leaves it as it is.</summary>
+        public int Port;
     }
 }

@@ -179,6 +179,7 @@ namespace CloudAdminCommon.Helper
             if (columns == null || columns.ConnectionIpAddress) props.IpAddress = sp.IPv4;
             if (columns == null || columns.ConnectionMACAddress) props.MacAddress = sp.MACAddress;
             if (columns == null || columns.ConnectionUrl) props.Url = sp.Url;
+            if (columns == null || columns.ConnectionPort) props.Port = sp.Port;
             DataAccessor.PropertiesSet(new PropertiesItemData
             {
                 ItemId = item.ItemId, PropertiesId = NodeRolePropertyIds.ConnectionProperties,

@@ -81,21 +81,27 @@ namespace CloudAdminCommon.Helper
     public static class TreeHelper
     {
         /// <summary>
-        /// True when the node's text (extended: any of its cells) holds the search text, or matches it as a regular expression.
+        /// True when the node's text (extended: any of its cells) holds the search text, or matches it as a regular expression,
+        /// or when one of its children does; each child level is shown or hidden the same way.
         /// </summary>
         public static bool CheckNodeVisibleBySearch(Node node, string search, bool extendedSearch, bool useRegEx)
         {
-            if (string.IsNullOrEmpty(search))
-                return true;
+            bool visible = string.IsNullOrEmpty(search);
             foreach (Cell cell in node.Cells)
             {
+                if (visible)
+                    break;
                 string text = cell.Text ?? string.Empty;
-                if (useRegEx ? Regex.IsMatch(text, search, RegexOptions.IgnoreCase) : text.IndexOf(search, StringComparison.OrdinalIgnoreCase) >= 0)
-                    return true;
+                visible = useRegEx ? Regex.IsMatch(text, search, RegexOptions.IgnoreCase) : text.IndexOf(search, StringComparison.OrdinalIgnoreCase) >= 0;
                 if (!extendedSearch)
                     break;
             }
-            return false;
+            foreach (Node child in node.Nodes)
+            {
+                child.Visible = CheckNodeVisibleBySearch(child, search, extendedSearch, useRegEx);
+                visible |= child.Visible;
+            }
+            return visible;
         }
     }
 }

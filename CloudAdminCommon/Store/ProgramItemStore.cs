@@ -308,18 +308,16 @@ namespace CloudAdminCommon.Access
         }
 
         /// <summary>
-        /// The protocol of the same name; None is the store's Default.
+        /// The protocol of the same value; None is the store's Default.
         /// </summary>
         private static ConnectionProtocol ToProtocol(ConnectionProtocols protocol)
         {
-            ConnectionProtocol value;
-            return Enum.TryParse(protocol.ToString(), out value) ? value : ConnectionProtocol.Default;
+            return (ConnectionProtocol)(int)protocol;
         }
 
         private static ConnectionProtocols ToProtocols(ConnectionProtocol protocol)
         {
-            ConnectionProtocols value;
-            return Enum.TryParse(protocol.ToString(), out value) ? value : ConnectionProtocols.None;
+            return Enum.IsDefined(typeof(ConnectionProtocols), (int)protocol) ? (ConnectionProtocols)(int)protocol : ConnectionProtocols.None;
         }
 
         public string PropertiesGet(Guid itemId, Guid propertiesId, string xmlData)
@@ -379,6 +377,12 @@ namespace CloudAdminCommon.Access
                     c.GeneralParams.DefaultProtocol = ToProtocol(p.Protocol);
                     c.GeneralParams.MACAddress = p.MacAddress;
                     c.GeneralParams.MgmtBoardUrl = p.Url;
+                    if (p.Port > 0)
+                    {
+                        // The store keeps a port per protocol: this one is the connection's own protocol's.
+                        c.ConnProtocol = c.GeneralParams.DefaultProtocol;
+                        c.Port = p.Port;
+                    }
                     Stamp(c);
                     s.SetConnection(id, c);
                     return Write(new ConnectionProperties { IpAddress = p.IpAddress });

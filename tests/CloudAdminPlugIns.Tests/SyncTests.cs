@@ -83,6 +83,31 @@ namespace CloudAdminPlugIns.Tests
         }
 
         [Fact]
+        public void CsvSyncGivesTheProgramsConnectionTheTelnetProtocolAndPortOfTheFile()
+        {
+            TestEnvironment.Open();
+            IBaseItem target = TestEnvironment.AddFolder(ConnectionManager.ID_CONNECTIONS_ROOT, "Imported");
+            string file = Path.GetTempFileName();
+            File.WriteAllLines(file, new[] { "ConnectionName;ConnectionDestination;ConnectionProtocol;ConnectionPort", "switch;10.0.0.9;Telnet;2323" });
+
+            Assert.True(SyncHelper.SyncCsv(null, target.ItemId, new CsvProperties { SourceFile = file }));
+
+            IBaseItem item = TestEnvironment.Child(target.ItemId, "switch");
+            Assert.Equal(ConnectionProtocols.Telnet, ConnectionOf(item).Protocol);
+            DataAccessor.FromItemId(item.ItemId, out int id, out _);
+            prileno.vRDCommonLib.Interfaces.IStoreProvider store = prileno.vRDCommonLib.StoreManager.StoreProvider;
+            store.OpenConnection();
+            try
+            {
+                Assert.Equal("2323", store.GetConnection(id).TelnetParams.Port);
+            }
+            finally
+            {
+                store.CloseConnection();
+            }
+        }
+
+        [Fact]
         public void CsvSyncOfAMissingFileChangesNothing()
         {
             TestEnvironment.Open();
