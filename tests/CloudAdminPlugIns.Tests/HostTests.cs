@@ -15,7 +15,6 @@ using PlugInSync.Controls;
 using PlugInSync.DataObjects;
 using PlugInVMware.Controls;
 using PlugInVMware.DataObjects;
-using prileno.vSIT2;
 using Xunit;
 using static CloudAdminAPI.BaseIds;
 
@@ -147,12 +146,7 @@ namespace CloudAdminPlugIns.Tests
             TestEnvironment.Open();
             string server = Unique("esx");
             Vim25Api.StandIn.VSphereServers.Register(server, "root", "Pa55word");
-            var credentials = new BaseItem { ItemId = Guid.NewGuid(), ParentItemId = ConnectionManager.ID_CREDENTIALS_ROOT, NodeTypeId = NodeTypeIds.Credential, Text = Unique("esx account") };
-            DataAccessor.BaseItemSet(credentials);
-            IBaseItem account = TestEnvironment.Child(ConnectionManager.ID_CREDENTIALS_ROOT, credentials.Text);
-            DataAccessor.PropertiesSet(new PropertiesItemData { ItemId = account.ItemId, PropertiesId = NodeRolePropertyIds.CredentialProperties,
-                XmlData = SerializerFunctions.GetXmlStringForObject(typeof(CloudAdminCommon.DataObjects.CredentialsProperties),
-                    new CloudAdminCommon.DataObjects.CredentialsProperties { Username = "root", Password = vSecureIT2.SetClearTextPassword("Pa55word") }) });
+            IBaseItem account = VMwareSyncTests.AddCredentials(null, false);
             string name = Unique("vmware");
             IBaseItem folder = TestEnvironment.AddFolder(ConnectionManager.ID_CONNECTIONS_ROOT, name);
             DataAccessor.PropertiesSet(new PropertiesItemData { ItemId = folder.ItemId, PropertiesId = NodeRolePropertyIds.VMware_Folder_Sync,

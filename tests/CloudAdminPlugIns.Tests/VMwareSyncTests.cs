@@ -29,7 +29,7 @@ namespace CloudAdminPlugIns.Tests
             ScvmmStandIn.ScvmmServer.JobSeconds = 1;
         }
 
-        private static IBaseItem AddCredentials(string domain, bool alwaysPrompt)
+        internal static IBaseItem AddCredentials(string domain, bool alwaysPrompt)
         {
             var item = new BaseItem { ItemId = Guid.NewGuid(), ParentItemId = ConnectionManager.ID_CREDENTIALS_ROOT, NodeTypeId = NodeTypeIds.Credential, Text = "sync account" };
             DataAccessor.BaseItemSet(item);
