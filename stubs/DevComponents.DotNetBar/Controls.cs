@@ -43,6 +43,18 @@ namespace DevComponents.DotNetBar
                 m_Menu.Show(this, new Point(0, Height));
             }
         }
+
+        /// <summary>
+        /// The button draws its caption itself in one line: Mono's plain button draws none in the low (21 pixel)
+        /// buttons the designers give it.
+        /// </summary>
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            base.OnPaint(e);
+            if (ClientSize.Height < Font.Height + 9)
+                TextRenderer.DrawText(e.Graphics, Text, Font, ClientRectangle, Enabled ? ForeColor : SystemColors.GrayText,
+                    TextFormatFlags.HorizontalCenter | TextFormatFlags.VerticalCenter | TextFormatFlags.SingleLine | TextFormatFlags.EndEllipsis);
+        }
     }
 
     /// <summary>A label.</summary>
