@@ -397,11 +397,13 @@ namespace prileno.vCCDesktop
             // 
             this.buttonItemOffline.Name = "buttonItemOffline";
             this.buttonItemOffline.Text = "Offline";
+            this.buttonItemOffline.Click += new System.EventHandler(this.buttonItemOffline_Click);
             // 
             // buttonItemTakeOffline
             // 
             this.buttonItemTakeOffline.Name = "buttonItemTakeOffline";
             this.buttonItemTakeOffline.Text = "Take Offline";
+            this.buttonItemTakeOffline.Click += new System.EventHandler(this.buttonItemOffline_Click);
             // 
             // buttonItemUSB
             // 

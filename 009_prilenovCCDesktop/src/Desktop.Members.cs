@@ -294,6 +294,20 @@ namespace prileno.vCCDesktop
             labelItemStatusDetails.Text = string.Empty;
         }
 
+        /// <summary>
+        /// Offline and Take Offline switch the modules between the database and their offline
+        /// data; offline only when every module can.
+        /// </summary>
+        private void buttonItemOffline_Click(object sender, EventArgs e)
+        {
+            bool on = !GetXmlConfiguration.OfflineMode;
+            if (on && !ModuleAccessor.CanSwitchToOfflineMode())
+                return;
+            GetXmlConfiguration.OfflineMode = on;
+            buttonItemOffline.Checked = buttonItemTakeOffline.Checked = on;
+            CustomizeOfflineMode(on, true);
+        }
+
         private void CustomizeOfflineMode(bool on, bool switchModules)
         {
             if (switchModules)

@@ -44,6 +44,7 @@ namespace prileno.vCCDesktop
         [STAThread]
         static int Main(string[] args)
         {
+            AppDomain.CurrentDomain.UnhandledException += new UnhandledExceptionEventHandler(CurrentDomain_UnhandledException);
             TD.SandDock.SandDockManager.ActivateProduct("YOUR_SANDDOCK_LICENSE_KEY");
             CmdLineArguments cmdArguments = null;
             bool executeApplication = false;

@@ -46,6 +46,10 @@ CREATE OR REPLACE PROCEDURE vConsoleRegisterModuleVersion(ModuleId INT, Version 
     ON DUPLICATE KEY UPDATE Version = VALUES(Version), InstallDate = VALUES(InstallDate)
 GO
 
+CREATE OR REPLACE PROCEDURE vConsoleSelectModuleVersion(ModuleId INT)
+    SELECT v.Version FROM vConsoleModuleVersions v WHERE v.ModuleId = ModuleId
+GO
+
 -- data items
 
 CREATE OR REPLACE PROCEDURE vConsoleSelectDataItemById(Id INT)

@@ -10,6 +10,11 @@ namespace DevComponents.DotNetBar
     {
         protected readonly ToolStrip m_Strip;
 
+        static ItemContainerControl()
+        {
+            Application.AddMessageFilter(new ShortcutFilter());
+        }
+
         protected ItemContainerControl(ToolStrip strip)
         {
             m_Strip = strip;

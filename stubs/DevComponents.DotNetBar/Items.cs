@@ -189,8 +189,8 @@ namespace DevComponents.DotNetBar
             if (menu != null)
             {
                 menu.Checked = m_Checked;
-                Keys keys = Shortcuts.Count > 0 ? Shortcuts.Keys : Keys.None;
-                menu.ShortcutKeys = ToolStripManager.IsValidShortcut(keys) ? keys : Keys.None;
+                // shown only: ShortcutFilter hands the keys to the item
+                menu.ShortcutKeyDisplayString = Shortcuts.Count > 0 ? new KeysConverter().ConvertToString(Shortcuts.Keys) : null;
             }
         }
 
@@ -294,12 +294,54 @@ namespace DevComponents.DotNetBar
         public eShortcut this[int index] { get { return (eShortcut)List[index]; } }
 
         public int Add(eShortcut shortcut) { return List.Add(shortcut); }
+        public bool Contains(eShortcut shortcut) { return List.Contains(shortcut); }
 
         protected override void OnInsertComplete(int index, object value) { m_Item.Refresh(); }
         protected override void OnClearComplete() { m_Item.Refresh(); }
 
         /// <summary>The first shortcut as WinForms keys.</summary>
         internal Keys Keys { get { return (Keys)this[0]; } }
+    }
+
+    /// <summary>
+    /// Hands a key pressed in a form to the enabled item of the form's bars that has it as a shortcut, as the library
+    /// does for its items. The key is used up, except in a text box, which keeps its editing keys.
+    /// </summary>
+    internal class ShortcutFilter : IMessageFilter
+    {
+        public bool PreFilterMessage(ref Message m)
+        {
+            // WM_KEYDOWN, WM_SYSKEYDOWN
+            if (m.Msg != 0x100 && m.Msg != 0x104) return false;
+            Control target = Control.FromChildHandle(m.HWnd);
+            if (target == null || target.TopLevelControl == null) return false;
+            ButtonItem item = Find(target.TopLevelControl.Controls, (eShortcut)((Keys)(int)m.WParam | Control.ModifierKeys));
+            if (item == null) return false;
+            item.OnViewClick();
+            return !(target is TextBoxBase);
+        }
+
+        private static ButtonItem Find(Control.ControlCollection controls, eShortcut shortcut)
+        {
+            foreach (Control control in controls)
+            {
+                ButtonItem item = control is ItemContainerControl ? Find(((ItemContainerControl)control).Items, shortcut) : Find(control.Controls, shortcut);
+                if (item != null) return item;
+            }
+            return null;
+        }
+
+        private static ButtonItem Find(SubItemsCollection items, eShortcut shortcut)
+        {
+            foreach (BaseItem item in items)
+            {
+                ButtonItem button = item as ButtonItem;
+                if (button != null && button.Enabled && button.Visible && button.Shortcuts.Contains(shortcut)) return button;
+                button = Find(item.SubItems, shortcut);
+                if (button != null) return button;
+            }
+            return null;
+        }
     }
 
     /// <summary>A control that shows items and hears their clicks.</summary>

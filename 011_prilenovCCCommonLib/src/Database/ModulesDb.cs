@@ -44,6 +44,25 @@ namespace prileno.vCCCommonLib.Database
             }
         }
 
+        /// <summary>
+        /// The version of the module that the database holds, empty when it holds none.
+        /// </summary>
+        public static string GetModuleVersion(ModuleTypes module, string connectionString)
+        {
+            IDbProvider provider = new DbProviderSql(connectionString);
+            try
+            {
+                provider.SetCommand("vConsoleSelectModuleVersion");
+                provider.AddParameter("@ModuleId", DbType.Int32, 4, (int)module);
+                provider.ExecuteReader();
+                return provider.ReadNextRow() ? provider.GetStringFromReader("Version") : string.Empty;
+            }
+            finally
+            {
+                provider.CloseConnection();
+            }
+        }
+
         private static List<ListOfValues> ReadList(string procedure, string idColumn, string textColumn)
         {
             List<ListOfValues> list = new List<ListOfValues>();

@@ -150,7 +150,7 @@ namespace prileno.vCCDesktopFrontend.Controls
             {
                 // The list is placed on the clipboard only as a marker that paste checks for;
                 // paste then reads the same field list and not the clipboard contents.
-                Clipboard.SetDataObject(m_CopyAndPaste_TreeNodeItemFrom, false);
+                Clipboard.SetDataObject(new DataObject(m_CopyAndPaste_TreeNodeItemFrom), false);
             }
             CustomizeToolbar(false);
         }
@@ -205,7 +205,7 @@ namespace prileno.vCCDesktopFrontend.Controls
             }
 
             // check exctrl+c
-            if (e.KeyValue == 67 && m_CurrentMenuData.MenuCopy)
+            if ((int)e.KeyCode == 67 && m_CurrentMenuData.MenuCopy)
             {
                 e.Handled = true;
                 e.SuppressKeyPress = true;
@@ -214,7 +214,7 @@ namespace prileno.vCCDesktopFrontend.Controls
             }
 
             // check exctrl+v
-            if (e.KeyValue == 86 && m_CurrentMenuData.MenuPaste)
+            if ((int)e.KeyCode == 86 && m_CurrentMenuData.MenuPaste)
             {
                 e.Handled = true;
                 e.SuppressKeyPress = true;
@@ -223,7 +223,7 @@ namespace prileno.vCCDesktopFrontend.Controls
             }
 
             // check exctrl+x
-            if (e.KeyValue == 88 && m_CurrentMenuData.MenuCut)
+            if ((int)e.KeyCode == 88 && m_CurrentMenuData.MenuCut)
             {
                 e.Handled = true;
                 e.SuppressKeyPress = true;
@@ -233,7 +233,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 
             // This must come before the plain value check below, because both match the same key
             // value and the plain check would otherwise take the Alt combination as well.
-            if (e.Modifiers == Keys.Alt && e.KeyValue == 13)
+            if (e.Modifiers == Keys.Alt && (int)e.KeyCode == 13)
             {
                 e.Handled = true;
                 e.SuppressKeyPress = true;

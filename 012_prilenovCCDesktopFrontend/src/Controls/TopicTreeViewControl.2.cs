@@ -237,7 +237,7 @@ namespace prileno.vCCDesktopFrontend.Controls
                     // Clearing the copy source and putting an empty list on the clipboard drops
                     // references to items that the rebuild replaces.
                     m_CopyAndPaste_TreeNodeItemFrom.Clear();
-                    Clipboard.SetDataObject(new List<TreeNodeItem>(), false);
+                    Clipboard.SetDataObject(new DataObject(new List<TreeNodeItem>()), false);
                 }
 
                 // The UI nodes and the child item list are both cleared, so the two stay in step
@@ -312,7 +312,7 @@ namespace prileno.vCCDesktopFrontend.Controls
             if (m_CopyAndPaste_TreeNodeItemFrom != null)
             {
                 m_CopyAndPaste_TreeNodeItemFrom.Clear();
-                Clipboard.SetDataObject(new List<TreeNodeItem>(), false);
+                Clipboard.SetDataObject(new DataObject(new List<TreeNodeItem>()), false);
             }
 
             NodeObjectType searchType = m_NodeObjectTypes.GetItem(search.ObjectType);

@@ -717,7 +717,7 @@ namespace prileno.vCCDesktopFrontend.Controls
             this.m_CopyAndPaste_TreeNodeItemFrom = null;
 
             // Delete name of cut and paste data item from the Clipboard
-            Clipboard.SetDataObject(new List<TreeNodeItem>(), false);
+            Clipboard.SetDataObject(new DataObject(new List<TreeNodeItem>()), false);
 
             // The worker's result is a bool; true means the delete ran to the end.
             if ((bool)e.Result)

@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using System.Windows.Forms;
 using System.Xml;
+using prileno.vCCAPI.Modules;
 using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Database;
 using prileno.vCCCommonLib.ExceptionHandler;
@@ -62,10 +63,13 @@ namespace prileno.vCCDesktopFrontend.Dialogs
         }
 
         /// <summary>
-        /// True when version checking is off or every loaded module has a supported version.
+        /// Installs or updates the tables of the loaded modules in the database; then true when
+        /// version checking is off or every loaded module has a supported version.
         /// </summary>
         public bool CheckModuleVersions()
         {
+            if (!InstallModules(GetDbProvider.GetConnectionString(), GetXmlConfiguration.GetValueAsString("AccessUser"), false))
+                return false;
             if (!CheckVersion)
                 return true;
             foreach (IModuleComplete module in ModuleAccessor.Modules)
@@ -90,14 +94,40 @@ namespace prileno.vCCDesktopFrontend.Dialogs
                     .ExecuteDbScripts(new string[] { "Schema.sql", "StoredProc.sql" }, true);
                 if (!GetDbProvider.CheckConnectionString() || !ModuleAccessor.LoadModules(true))
                     return false;
-                ModuleAccessor.CreateModuleVersions(GetDbProvider.GetConnectionString(), GetXmlConfiguration.GetValueAsString("AccessUser"));
-                return true;
+                return InstallModules(GetDbProvider.GetConnectionString(), GetXmlConfiguration.GetValueAsString("AccessUser"), true);
             }
             catch (Exception err)
             {
                 vCCException.LogError(vCCExceptionType.BasicException, err, vCCExceptionSource.Database, GetResources.ResError("DialogDatabaseManager.CreateDatabase.Error"), false);
                 return false;
             }
+        }
+
+        /// <summary>
+        /// Installs each loaded module that has an install by what it says of the version the
+        /// database holds for it; false when a module can't use that database.
+        /// </summary>
+        private static bool InstallModules(string connectionString, string accessUser, bool silent)
+        {
+            foreach (IModuleComplete module in ModuleAccessor.Modules)
+            {
+                IModuleInstall install = module.ModuleData.ModuleOriginal as IModuleInstall;
+                if (install == null)
+                    continue;
+                string installedVersion = ModulesDb.GetModuleVersion(module.ModuleData.ModuleEnum, connectionString);
+                switch (install.CheckModuleVersion(installedVersion))
+                {
+                    case InstallValidation.NotInstalled:
+                        install.InstallModule(connectionString, accessUser, string.Empty, silent);
+                        break;
+                    case InstallValidation.DatabaseUpdate:
+                        install.InstallModule(connectionString, accessUser, installedVersion, silent);
+                        break;
+                    case InstallValidation.NoUpdate:
+                        return false;
+                }
+            }
+            return true;
         }
 
         private void buttonConnect_Click(object sender, EventArgs e)

@@ -23,6 +23,7 @@ namespace prileno.vCCCommonLib.Controls.ImportExport
             listBoxFeatures.Location = new Point(12, 35);
             listBoxFeatures.Size = new Size(366, 150);
             listBoxFeatures.DisplayMember = "FeatureName";
+            listBoxFeatures.SelectedIndexChanged += delegate { ShowFeaturePages(listBoxFeatures.SelectedItem as ImportExportDataExtended); };
             Controls.AddRange(new Control[] { label, listBoxFeatures });
         }
 
@@ -77,7 +78,7 @@ namespace prileno.vCCCommonLib.Controls.ImportExport
         }
 
         /// <summary>
-        /// A feature must be chosen; its pages are shown and those of all others hidden.
+        /// A feature must be chosen.
         /// </summary>
         public bool ValidateDetails()
         {
@@ -87,20 +88,28 @@ namespace prileno.vCCCommonLib.Controls.ImportExport
                 MessageBox.Show(this, GetResources.ResError("SelectFeature.NoFeature.Text"), HeaderTitle, MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 return false;
             }
+            return true;
+        }
+
+        /// <summary>
+        /// Shows the pages of the chosen feature and hides those of all others, so the wizard's
+        /// buttons lead through them.
+        /// </summary>
+        private void ShowFeaturePages(ImportExportDataExtended selected)
+        {
             DialogWizardTemplate wizard = WizardTemplate as DialogWizardTemplate;
-            if (wizard != null)
+            if (wizard == null)
+                return;
+            foreach (ImportExportDataExtended feature in m_Features)
             {
-                foreach (ImportExportDataExtended feature in m_Features)
+                wizard.SetPageVisibleState(feature.Page, feature == selected);
+                if (feature.ExtendedPages != null)
                 {
-                    wizard.SetPageVisibleState(feature.Page, feature == SelectedFeature);
-                    if (feature.ExtendedPages != null)
-                    {
-                        foreach (int page in feature.ExtendedPages)
-                            wizard.SetPageVisibleState(page, feature == SelectedFeature);
-                    }
+                    foreach (int page in feature.ExtendedPages)
+                        wizard.SetPageVisibleState(page, feature == selected);
                 }
             }
-            return true;
+            wizard.SetButtons();
         }
 
         #endregion
