@@ -1,3 +1,4 @@
+using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.IO;
@@ -12,6 +13,7 @@ using prileno.vCCAPI.Helper;
 using prileno.vCCAPI.Modules;
 using prileno.vCCAPI.Resources;
 using prileno.vCCAPI.User;
+using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Database;
 using prileno.vCCCommonLib.ExceptionHandler;
 using prileno.vCCCommonLib.Factory;
@@ -151,6 +153,59 @@ namespace prileno.vCCDatabase.Tests
                     connection.Open();
                     new MySqlCommand("DELETE FROM vConsoleModules WHERE IsCustom", connection).ExecuteNonQuery();
                 }
+            }
+        }
+    
+
+        /// <summary>
+        /// On a new database holding the core tables (the steps of /createdb:), the database-mode
+        /// start's module check installs each loaded module by what the module says of the version
+        /// the database holds for it: the vVE tables come; at the next start the same version is
+        /// left alone; a version the module can't upgrade is refused.
+        /// </summary>
+        [Fact]
+        public void ModuleCheck_InstallsTheModuleTablesOfANewDatabase()
+        {
+            MySqlConnectionStringBuilder builder = new MySqlConnectionStringBuilder(m_Database.ConnectionString) { Database = "vcc_modules" };
+            using (MySqlConnection connection = new MySqlConnection(m_Database.ConnectionString))
+            {
+                connection.Open();
+                new MySqlCommand("DROP DATABASE IF EXISTS vcc_modules", connection).ExecuteNonQuery();
+            }
+            InstallDb.GetStandardInstallHelper("vCCCommonLib.dll", "prileno.vCCCommonLib.sql.", true, string.Empty, builder.ConnectionString)
+                .ExecuteDbScripts(DatabaseFixture.CoreScripts, true);
+            // the vVE module, loaded beside the core module from the program's folder, as the program runs there
+            string bin = Path.GetDirectoryName(typeof(AdminDialogsTests).Assembly.Location);
+            Directory.SetCurrentDirectory(bin);
+            LicenseHandler.WebAppFolder = bin;
+            ArrayList licensed = new ArrayList();
+            licensed.Add(new LicenseModule(Path.Combine(bin, "vVE.dll"), "VE", "7.0", string.Empty, null, int.MaxValue, int.MaxValue, false, ProductType.Enterprise));
+            Assert.True((bool)typeof(ModuleAccessor).GetMethod("LoadModulesByList", BindingFlags.NonPublic | BindingFlags.Static)
+                .Invoke(null, new object[] { licensed, true, ModuleAccessor.Modules, new List<IModuleComplete>() }));
+            GetXmlConfiguration.LoadConfiguration(builder.ConnectionString, "Database");
+            try
+            {
+                using (DialogDatabaseManager dialog = new DialogDatabaseManager(false))
+                {
+                    Assert.True(dialog.CheckModuleVersions());
+                    string version = ModulesDb.GetModuleVersion(ModuleTypes.VE, builder.ConnectionString);
+                    Assert.NotEqual(string.Empty, version);
+                    string vVETable = "SELECT COUNT(*) FROM information_schema.tables WHERE table_schema = 'vcc_modules' AND table_name = 'vVESettings'";
+                    using (MySqlConnection connection = new MySqlConnection(builder.ConnectionString))
+                    {
+                        connection.Open();
+                        Assert.Equal(1L, Convert.ToInt64(new MySqlCommand(vVETable, connection).ExecuteScalar()));
+                        new MySqlCommand("DROP TABLE vVESettings", connection).ExecuteNonQuery();
+                        Assert.True(dialog.CheckModuleVersions());
+                        Assert.Equal(0L, Convert.ToInt64(new MySqlCommand(vVETable, connection).ExecuteScalar()));
+                    }
+                    ModulesDb.RegisterModuleVersion(ModuleTypes.VE, "99.0.0.0", builder.ConnectionString);
+                    Assert.False(dialog.CheckModuleVersions());
+                }
+            }
+            finally
+            {
+                GetXmlConfiguration.LoadConfiguration(m_Database.ConnectionString, "Database");
             }
         }
     }

@@ -1,16 +1,25 @@
 using System;
+using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
+using System.Xml.Linq;
 using Timer = System.Windows.Forms.Timer;
 using DevComponents.DotNetBar;
 using prileno.vCCAPI;
+using prileno.vCCAPI.Common;
+using prileno.vCCAPI.Modules;
+using prileno.vCCAPI.Resources;
 using prileno.vCCCommonLib.Configuration;
+using prileno.vCCCommonLib.Dialogs;
+using prileno.vCCCommonLib.Factory;
+using prileno.vCCCommonLib.ModuleAccess;
 using prileno.vCCDesktopFrontend.Controls;
 using prileno.vCCDesktopFrontend.Dialogs;
+using prileno.vRDCommonLib.Params;
 using Xunit;
 
 namespace prileno.vCCDesktop.Tests
@@ -118,6 +127,140 @@ namespace prileno.vCCDesktop.Tests
             return File.ReadAllText(Path.Combine(GetXmlConfiguration.ConfigurationFolderUser, "vRDStore.xml"));
         }
 
+        /// <summary>
+        /// Adds an item to the remote desktop module's store as the module's own dialogs do, and
+        /// shows it in the tree.
+        /// </summary>
+        private static int Add(ObjectTypes type, int parentId, object data)
+        {
+            int id = 0;
+            string externalId = string.Empty;
+            ((IModuleDynamicDataItems)ModuleAccessor.GetModule(ModuleTypes.RemoteDesktop).ModuleData.ModuleOriginal)
+                .InsertDynamicDataItem(new TreeNodeItem { ObjectType = type, ParentId = parentId }, data, ref id, ref externalId);
+            DesktopAccessor.DesktopInterface.RefreshTreeView(TopicTypes.RemoteDesktop);
+            Tree(TopicTypes.RemoteDesktop).TreeViewDataItems.ExpandAll();
+            return id;
+        }
+
+        private static int AddFolder(string name, int parentId = 0)
+        {
+            return Add(ObjectTypes.Folder, parentId, new FolderParams { Name = name });
+        }
+
+        private static void AddConnection(string name, int parentId)
+        {
+            ConnectionParams connection = new ConnectionParams();
+            connection.GeneralParams.ConnectionName = name;
+            connection.GeneralParams.ServerName = name + ".lan";
+            Add(ObjectTypes.Connection, parentId, connection);
+        }
+
+        /// <summary>
+        /// The node of the path below Connections.
+        /// </summary>
+        private static TreeNode Node(params string[] path)
+        {
+            TreeNode node = Tree(TopicTypes.RemoteDesktop).TreeViewDataItems.Nodes[0];
+            foreach (string text in path)
+                node = Child(node, text);
+            return node;
+        }
+
+        /// <summary>
+        /// The names of the connections (or folders) the store holds below the parent.
+        /// </summary>
+        private static string[] Stored(string element, int parentId)
+        {
+            string name = element == "Connection" ? "ConnectionName" : "Name";
+            return XDocument.Parse(Store()).Descendants(element).Where(e => (int)e.Element("ParentId") == parentId)
+                .Select(e => e.Descendants(name).First().Value.Trim()).OrderBy(n => n).ToArray();
+        }
+
+        /// <summary>
+        /// Runs the action and answers each message box it shows (Yes where it asks) and the
+        /// password prompt of an export or import (with "pw"); gives the texts of the message boxes.
+        /// </summary>
+        private static List<string> Answer(Action action)
+        {
+            List<string> texts = new List<string>();
+            Timer timer = new Timer();
+            timer.Interval = 100;
+            timer.Tick += delegate
+            {
+                foreach (Form form in ToList<Form>(Application.OpenForms))
+                {
+                    if (!form.Visible)
+                        continue;
+                    if (form.GetType().Name == "MessageBoxForm")
+                    {
+                        texts.Add((string)form.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form));
+                        Button yes = ToList<Button>(form.Controls).Find(b => b.Text.Replace("&", "") == "Yes");
+                        if (yes != null)
+                            yes.PerformClick();
+                        else
+                            form.Close();
+                    }
+                    else if (form.GetType().Name == "PasswordDialog")
+                    {
+                        foreach (TextBox box in ToList<TextBox>(form.Controls))
+                            box.Text = "pw";
+                        ((Button)form.AcceptButton).PerformClick();
+                    }
+                }
+            };
+            timer.Start();
+            try
+            {
+                action();
+            }
+            finally
+            {
+                timer.Stop();
+            }
+            return texts;
+        }
+
+        /// <summary>
+        /// A key pressed in the control, as the X11 driver queues it for the window that has the
+        /// focus, then handled by the message loop.
+        /// </summary>
+        private static void Press(Control control, Keys key)
+        {
+            Type xplat = typeof(Control).Assembly.GetType("System.Windows.Forms.XplatUI");
+            Type message = typeof(Control).Assembly.GetType("System.Windows.Forms.Msg");
+            xplat.GetMethod("PostMessage", BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic, null,
+                new[] { typeof(IntPtr), message, typeof(IntPtr), typeof(IntPtr) }, null)
+                .Invoke(null, new object[] { control.Handle, Enum.ToObject(message, 0x100), (IntPtr)(int)key, IntPtr.Zero });
+            Application.DoEvents();
+        }
+
+        private static IEnumerable<T> Descendants<T>(Control parent) where T : Control
+        {
+            foreach (Control control in parent.Controls)
+            {
+                if (control is T)
+                    yield return (T)control;
+                foreach (T child in Descendants<T>(control))
+                    yield return child;
+            }
+        }
+
+        /// <summary>
+        /// The tree's mouse handlers, as the tree raises them, with the pointer on the node.
+        /// </summary>
+        private static void Mouse(string handler, TreeNode node, EventArgs e)
+        {
+            Mouse(handler, new System.Drawing.Point(node.Bounds.X + 5, node.Bounds.Y + node.Bounds.Height / 2), e);
+        }
+
+        private static void Mouse(string handler, System.Drawing.Point point, EventArgs e)
+        {
+            TreeView view = Tree(TopicTypes.RemoteDesktop).TreeViewDataItems;
+            Cursor.Position = view.PointToScreen(point);
+            typeof(TopicTreeViewControl).GetMethod("m_treeViewDataItems_" + handler, BindingFlags.Instance | BindingFlags.NonPublic)
+                .Invoke(Tree(TopicTypes.RemoteDesktop), new object[] { view, e });
+        }
+
         [Fact]
         public void Desktop_ShowsTopicsWithTreesToolbarAndMenus()
         {
@@ -208,6 +351,163 @@ namespace prileno.vCCDesktop.Tests
             typeof(TopicTreeViewControl).GetMethod("m_treeViewDataItems_DragOver", BindingFlags.Instance | BindingFlags.NonPublic)
                 .Invoke(tree, new object[] { view, drag });
             Assert.Equal(DragDropEffects.None, drag.Effect);
+        }
+
+        /// <summary>
+        /// Two connections copied and a folder with a child cut, each through the desktop's menu
+        /// and pasted into another folder: the clipboard holds the tree's mark, so Paste is
+        /// offered, and the store holds the copies and the moved folder there.
+        /// </summary>
+        [Fact]
+        public void CopyAndCut_ThenPaste_PutTheItemsIntoAnotherFolder()
+        {
+            TopicTreeViewControl tree = Tree(TopicTypes.RemoteDesktop);
+            int source = AddFolder("PasteSource");
+            AddConnection("cp1", source);
+            AddConnection("cp2", source);
+            AddConnection("cp3", AddFolder("PasteChild", source));
+            int target = AddFolder("PasteTarget");
+
+            tree.SelectedNodes = new ArrayList { Node("PasteSource", "cp1"), Node("PasteSource", "cp2") };
+            tree.SwitchMultiSelectMode(true);
+            Click("buttonItemCopy");
+            Select(tree, Node("PasteTarget"));
+            Assert.True(DesktopFixture.Field<ButtonItem>("buttonItemPaste").Enabled);
+            Click("buttonItemPaste");
+            WaitFor(() => Stored("Connection", target).Length == 2);
+            Assert.Equal(new[] { "cp1", "cp2" }, Stored("Connection", target));
+
+            Select(tree, Node("PasteSource", "PasteChild"));
+            Click("buttonItemCut");
+            Select(tree, Node("PasteTarget"));
+            Click("buttonItemPaste");
+            Assert.Equal(new[] { "PasteChild" }, Stored("Folder", target));
+            Assert.Equal(new[] { "cp1", "cp2" }, Stored("Connection", source));
+        }
+
+        /// <summary>
+        /// An empty name, for a new folder or in a rename, is refused with the program's message
+        /// by the naming rules of the remote desktop items; the store keeps no nameless folder.
+        /// </summary>
+        [Fact]
+        public void EmptyName_OfANewFolderOrARename_IsRefused()
+        {
+            TopicTreeViewControl tree = Tree(TopicTypes.RemoteDesktop);
+            int folder = AddFolder("Named");
+            string refused = string.Format(GetResources.ResError("NodeNameValidation.Min.Text"), string.Empty, 1);
+
+            Select(tree, Node("Named"));
+            Click("buttonItemRename");
+            ToList<TextBox>(tree.TreeViewDataItems.Controls)[0].Text = string.Empty;
+            Assert.Equal(new[] { refused }, Answer(() => Node("Named").EndEdit(false)));
+
+            Select(tree, Node());
+            BaseItem newFolder = ToList<BaseItem>(DesktopFixture.Field<ButtonItem>("buttonItemNew").SubItems).Find(item => item.Text == "Folder");
+            Dialog<Form>(() => ClickItem(newFolder), dialog =>
+                Assert.Equal(new[] { refused }, Answer(() => ((Button)dialog.Controls.Find("m_bOK", true)[0]).PerformClick())));
+            Assert.Contains("Named", Stored("Folder", 0));
+            Assert.DoesNotContain(string.Empty, Stored("Folder", 0));
+        }
+
+        /// <summary>
+        /// F2 pressed in the tree reaches the desktop's Rename item, whose shortcut it is: the
+        /// selected node opens for editing.
+        /// </summary>
+        [Fact]
+        public void F2_InTheTree_RenamesTheSelectedNode()
+        {
+            TopicTreeViewControl tree = Tree(TopicTypes.RemoteDesktop);
+            AddFolder("F2Folder");
+            Select(tree, Node("F2Folder"));
+            Press(tree.TreeViewDataItems, Keys.F2);
+            Assert.True(Node("F2Folder").IsEditing);
+            Node("F2Folder").EndEdit(true);
+        }
+
+        /// <summary>
+        /// The connections of a folder exported to a file through the export wizard of the
+        /// desktop's menu, then imported into another folder through the import wizard: the
+        /// feature page leads on to the file page, and the store holds the imported connections.
+        /// </summary>
+        [Fact]
+        public void ExportAndImportWizards_CopyTheConnectionsOfAFolderThroughAFile()
+        {
+            TopicTreeViewControl tree = Tree(TopicTypes.RemoteDesktop);
+            int source = AddFolder("ExportSource");
+            AddConnection("ex1", source);
+            AddConnection("ex2", source);
+            int target = AddFolder("ImportTarget");
+            string file = Path.Combine(Path.GetTempPath(), "vccdesktop-export.vre");
+            File.Delete(file);
+            Action<DialogWizardTemplate> firstFeatureToFile = wizard =>
+            {
+                Descendants<ListBox>(wizard).Single().SelectedIndex = 0;
+                Assert.NotEqual(ResourcesAccessor.StandardStrings.GetString(StandardStringTypes.Button_Finish), wizard.buttonNext.Text);
+                wizard.buttonNext.PerformClick();
+                Descendants<TextBox>(wizard).First(box => box.Visible).Text = file;
+                wizard.buttonNext.PerformClick();
+            };
+
+            Select(tree, Node("ExportSource"));
+            Answer(() => Dialog(() => Click("buttonItemExport"), firstFeatureToFile));
+            Assert.True(File.Exists(file));
+            Select(tree, Node("ImportTarget"));
+            Answer(() => Dialog(() => Click("buttonItemImport"), firstFeatureToFile));
+            Assert.Equal(new[] { "ex1", "ex2" }, Stored("Connection", target));
+        }
+
+        /// <summary>
+        /// Offline and Take Offline switch the modules to their offline data and back: offline,
+        /// both are checked and the logs are closed; online again, the logs open.
+        /// </summary>
+        [Fact]
+        public void OfflineItems_SwitchOfflineAndBackOnline()
+        {
+            ButtonItem offline = DesktopFixture.Field<ButtonItem>("buttonItemOffline");
+            ButtonItem takeOffline = DesktopFixture.Field<ButtonItem>("buttonItemTakeOffline");
+            ClickItem(offline);
+            Assert.True(GetXmlConfiguration.OfflineMode);
+            Assert.True(takeOffline.Checked);
+            Assert.False(DesktopFixture.Field<ButtonItem>("buttonItemLogs").Enabled);
+            ClickItem(takeOffline);
+            Assert.False(GetXmlConfiguration.OfflineMode);
+            Assert.False(offline.Checked);
+            Assert.True(DesktopFixture.Field<ButtonItem>("buttonItemLogs").Enabled);
+        }
+
+        /// <summary>
+        /// The program's start attaches its handler of unhandled exceptions, which reports them
+        /// with the program's message.
+        /// </summary>
+        [Fact]
+        public void Main_AttachesTheUnhandledExceptionHandler()
+        {
+            Type desktop = DesktopFixture.Desktop.GetType();
+            // the start that only shows the command line help
+            Answer(() => desktop.GetMethod("Main", BindingFlags.Static | BindingFlags.NonPublic).Invoke(null, new object[] { new[] { "/?" } }));
+            Delegate handlers = (Delegate)typeof(AppDomain).GetField("UnhandledException", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(AppDomain.CurrentDomain);
+            Delegate handler = handlers.GetInvocationList().Single(d => d.Method.DeclaringType == desktop);
+            List<string> texts = Answer(() => handler.DynamicInvoke(AppDomain.CurrentDomain, new UnhandledExceptionEventArgs(new InvalidOperationException("lost"), false)));
+            Assert.Contains(GetResources.ResError("Desktop.UnknownException.Error"), Assert.Single(texts));
+        }
+
+        /// <summary>
+        /// A folder dragged onto another folder, through the tree's mouse and drag handlers, moves
+        /// there in the store.
+        /// </summary>
+        [Fact]
+        public void DragAndDrop_OfAFolderOntoAnother_MovesIt()
+        {
+            AddFolder("Dragged");
+            int target = AddFolder("DropHere");
+            Mouse("MouseDown", Node("Dragged"), new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0));
+            DragEventArgs drag = new DragEventArgs(new DataObject(Node("Dragged")), 0, 0, 0, DragDropEffects.Move, DragDropEffects.None);
+            Mouse("DragOver", Node("DropHere"), drag);
+            Assert.Equal(DragDropEffects.Move, drag.Effect);
+            Mouse("DragDrop", Node("DropHere"), drag);
+            Assert.Equal(new[] { "Dragged" }, Stored("Folder", target));
+            // the next click lands on no node
+            Mouse("MouseDown", new System.Drawing.Point(5, Tree(TopicTypes.RemoteDesktop).TreeViewDataItems.Height - 2), new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0));
         }
 
         private static List<T> ToList<T>(System.Collections.IEnumerable items)

@@ -9,6 +9,7 @@ namespace prileno.vCCCommonLib.Factory
     /// <summary>
     /// A tab page a module declares for an object type (TabPages/TabPage).
     /// </summary>
+    [Serializable]
     public class TabPageType : ITabPageType, IComparable, ICloneable
     {
         public TabPageType(ObjectTypes objectType)
