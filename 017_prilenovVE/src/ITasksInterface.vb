@@ -58,7 +58,6 @@ Public Enum TaskSuccessEvent As Byte
   SendVMPropertiesAfterCreate = 5
   StartFollowUp = 6
   NotifyDeleted = 7
-  CloneNICScriptCreated = 8
   tseDestroyVM = 9
   StartFollowUpFinished = 10
   EnableDisableVMHA = 11
@@ -67,6 +66,7 @@ Public Enum TaskSuccessEvent As Byte
   'other spellings of the same events
   Clone = StartFollowUp
   tseCloneVM = StartFollowUp
+  CloneNICScriptCreated = StartFollowUp
   tseCloneVMComplete = SendVMPropertiesAfterClone
   tseCreateVMComplete = SendVMPropertiesAfterCreate
   tseDeleteVM = NotifyDeleted

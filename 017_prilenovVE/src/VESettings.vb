@@ -191,9 +191,6 @@ Public Enum VESettings As Integer
   GuestCustomizationUnattendSettings = 437
   GuestCustomizationUseProductKeyOffTemplate = 438
   GuestCustomizationWorkgroupToJoin = 439
-  '5xx = vMSH specials
-  vMSH_ValidatingScript = 501
-  vMSH_ValidatingScriptDescription = 502
 
   'other spellings of the same settings
   Address = EnvironmentNameAddress
@@ -228,5 +225,7 @@ Public Enum VESettings As Integer
   ssCloneVMFollowUpActionCommands = ClientServerCreateTaskFollowUpScript
   ssCloneVMFollowUpAction = ClientServerCreateTaskFollowUpID
   ssCloneVMFollowUpActionDescription = ClientServerCreateTaskFollowUpDescription
+  vMSH_ValidatingScript = ClientServerCreateTaskFollowUpScript
+  vMSH_ValidatingScriptDescription = ClientServerCreateTaskFollowUpDescription
   Copy_Params = CreateTemplateSettings
 End Enum
