@@ -10,6 +10,10 @@ Public Enum VirtualEnvironmentType As Byte
   Citrix = 2
   Microsoft = 3
   VirtualBox = 4
+  ''' <summary>
+  ''' vCloud Director: its connector lists the machines itself (the Assignments dialog keeps no pool for it).
+  ''' </summary>
+  vCloud = 5
 
   'other spellings of the same types
   Auto = None
@@ -34,8 +38,7 @@ Public Enum VirtualEnvironmentType As Byte
   vVM = VMware
   vVMHost = VMware
   VirtualMachineVMware = VMware
-  vCloud = VMware
-  vCloudDirector = VMware
+  vCloudDirector = vCloud
   Citrix_Xen = Citrix
   Xen = Citrix
   XenServer = Citrix

@@ -110,22 +110,22 @@ Public Class DataAccessTests
     ''' </summary>
     <Fact>
     Public Sub AssignmentsOffersOnlyTheMachinesNotAssignedYet()
-        Dim environment As VirtualEnvironment = VEFixture.NewHyperVEnvironment()
-        environment.DBIndex = NewItem(environment.DisplayName, prileno.vCCAPI.ObjectTypes.vVE_MSHEnvironment)
+        Dim environment As VirtualEnvironment = VEFixture.NewEsxEnvironment()
+        environment.DBIndex = NewItem(environment.DisplayName, prileno.vCCAPI.ObjectTypes.vVE_ESXEnvironment)
         environment.Index = environment.DBIndex
-        Dim connector As New MSHEnvironment(environment)
+        Dim connector As New ESXEnvironment(environment)
         Assert.True(connector.ConnectEnvironment(environment))
         Dim objects As New Dictionary(Of Integer, String) From {{NewItem("web01", prileno.vCCAPI.ObjectTypes.vRD_Connection), "web01"}, {NewItem("db01", prileno.vCCAPI.ObjectTypes.vRD_Connection), "db01"}}
         Dim db01 As Integer = objects.Keys.Last()
-        SetSetting(db01, VirtualEnvironmentType.MSH, VESettings.ClientServerEnvironmentID, environment.DBIndex.ToString())
-        SetSetting(db01, VirtualEnvironmentType.MSH, VESettings.ClientServerVMIdentifier, VEFixture.VMNamed(connector, "db01").Identifier)
+        SetSetting(db01, VirtualEnvironmentType.ESX, VESettings.ClientServerEnvironmentID, environment.DBIndex.ToString())
+        SetSetting(db01, VirtualEnvironmentType.ESX, VESettings.ClientServerVMIdentifier, VEFixture.VMNamed(connector, "db01").Identifier)
 
         Dim assigned As VirtualMachine = Assign(connector, environment, objects).Single()
         Assert.Equal({"web01", VEFixture.VMNamed(connector, "web01").Identifier}, {assigned.Name, assigned.Identifier})
         Assert.Equal(objects.Keys.First(), assigned.DBIndex)
 
-        SetSetting(assigned.DBIndex, VirtualEnvironmentType.MSH, VESettings.ClientServerEnvironmentID, environment.DBIndex.ToString())
-        SetSetting(assigned.DBIndex, VirtualEnvironmentType.MSH, VESettings.ClientServerVMIdentifier, assigned.Identifier)
+        SetSetting(assigned.DBIndex, VirtualEnvironmentType.ESX, VESettings.ClientServerEnvironmentID, environment.DBIndex.ToString())
+        SetSetting(assigned.DBIndex, VirtualEnvironmentType.ESX, VESettings.ClientServerVMIdentifier, assigned.Identifier)
         Assert.Empty(Assign(connector, environment, objects))
     End Sub
 
