@@ -30,6 +30,19 @@ namespace prileno.vRDCommonLib
         }
 
         /// <summary>
+        /// Shows the message and logs it if bShow is set (the callers that pass one flag).
+        /// </summary>
+        public static DialogResult ShowMessage(string text, MessageTypes type, Exception ex, bool bShow)
+        {
+            return ShowMessage(text, type, string.Empty, ex, bShow, bShow, MessageBoxButtons.OK);
+        }
+
+        public static DialogResult ShowMessage(string text, MessageTypes type, string detail, bool bShow)
+        {
+            return ShowMessage(text, type, detail, null, bShow, bShow, MessageBoxButtons.OK);
+        }
+
+        /// <summary>
         /// Logs the error if bLogError is set; shows the message only if bShow is set.
         /// </summary>
         public static DialogResult ShowMessage(string text, MessageTypes type, Exception ex, bool bLogError, bool bShow = false)

@@ -508,7 +508,8 @@ namespace prileno.vRDCommonLib
                     if (!appIDs.ContainsKey(oldAppId))
                         appIDs.Add(oldAppId, cRetVal);
                     toProvider.CloseConnection();
-                    ((List<NameWithID>)appNames[toParentId]).Add(new NameWithID(p.DisplayName, cRetVal));
+                    if (!overwriteData)
+                        ((List<NameWithID>)appNames[toParentId]).Add(new NameWithID(p.DisplayName, cRetVal));
                 }
                 else
                 {
@@ -594,7 +595,10 @@ namespace prileno.vRDCommonLib
                     toProvider.OpenConnection();
                     fRetVal = toProvider.AddNewFolder(toParentId, (FolderParams)p.Clone());
                     toProvider.CloseConnection();
-                    ((List<NameWithID>)folderNames[toParentId]).Add(new NameWithID(p.Name, fRetVal));
+                    // Overwriting matches only the names the target held before, so items of
+                    // the same name copied here don't overwrite each other.
+                    if (!overwriteData)
+                        ((List<NameWithID>)folderNames[toParentId]).Add(new NameWithID(p.Name, fRetVal));
                 }
                 else
                 { // set/update
@@ -675,7 +679,8 @@ namespace prileno.vRDCommonLib
                     p.FolderType = FolderTypes.CredFolder;
                     fRetVal = toProvider.AddNewFolder(toParentId, (FolderParams)p.Clone());
                     toProvider.CloseConnection();
-                    ((List<NameWithID>)folderNames[toParentId]).Add(new NameWithID(p.Name, fRetVal));
+                    if (!overwriteData)
+                        ((List<NameWithID>)folderNames[toParentId]).Add(new NameWithID(p.Name, fRetVal));
                 }
                 else
                 { // set/update
@@ -754,7 +759,8 @@ namespace prileno.vRDCommonLib
                     p.FolderType = FolderTypes.AppFolder;
                     fRetVal = toProvider.AddNewFolder(toParentId, (FolderParams)p.Clone());
                     toProvider.CloseConnection();
-                    ((List<NameWithID>)folderNames[toParentId]).Add(new NameWithID(p.Name, fRetVal));
+                    if (!overwriteData)
+                        ((List<NameWithID>)folderNames[toParentId]).Add(new NameWithID(p.Name, fRetVal));
                 }
                 else
                 { // set/update
@@ -862,7 +868,7 @@ namespace prileno.vRDCommonLib
                     toProvider.CloseConnection();
                     // -1 from AddNewConnection means the insert did not happen. Such a connection
                     // is left out of the name list, so its name does not block later names.
-                    if (cRetVal != -1)
+                    if (cRetVal != -1 && !overwriteData)
                     {
                         ((List<NameWithID>)connNames[toParentId]).Add(new NameWithID(p.GeneralParams.ConnectionName, cRetVal));
                     }
@@ -1201,6 +1207,9 @@ namespace prileno.vRDCommonLib
             Cursor.Current = Cursors.WaitCursor;
             try
             {
+                // A file that isn't there can't be opened: the store stays as it is.
+                if (!System.IO.File.Exists(fileName))
+                    return SPResult.Fail_FileFormat;
                 XMLStoreProvider xsp = new XMLStoreProvider(fileName, true, (toParentId == -100));
                 // The caching state is saved, and caching is off during the copy so the clash
                 // checks see current data. The state is restored only on the success path.

@@ -30,7 +30,7 @@ namespace prileno.vRDControls.Tests
     /// </summary>
     public static class ConnectionMenu
     {
-        private static readonly ResourceManager Strings = new ResourceManager("prileno.vRDControls.Properties.Resources", typeof(MenuHandler).Assembly);
+        public static readonly ResourceManager Strings = new ResourceManager("prileno.vRDControls.Properties.Resources", typeof(MenuHandler).Assembly);
 
         /// <summary>
         /// Opens the tree's context menu on the selected nodes and clicks the item reached through
@@ -232,7 +232,7 @@ namespace prileno.vRDControls.Tests
             Trace.Listeners.Add(listener);
             try
             {
-                ConnectionMenu.Click(tree, CONNECT, "Connection_MenuExtension_ConnectInTabView");
+                MenuTree.Messages(() => ConnectionMenu.Click(tree, CONNECT, "Connection_MenuExtension_ConnectInTabView"));
             }
             finally
             {
@@ -240,6 +240,68 @@ namespace prileno.vRDControls.Tests
             }
             Assert.Empty(MenuHandler.ConnectionManager.ConnectionDocuments);
             Assert.Contains(log, line => line.Contains("NotSupportedException"));
+        }
+
+        /// <summary>
+        /// Makes the connection a Telnet connection to a port of this machine where nothing
+        /// listens.
+        /// </summary>
+        private static void TelnetToAClosedPort(int id)
+        {
+            System.Net.Sockets.TcpListener listener = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            listener.Start();
+            ConnectionParams connection = StoreConnection(id);
+            connection.GeneralParams.ServerName = System.Net.IPAddress.Loopback.ToString();
+            connection.GeneralParams.DefaultProtocol = ConnectionProtocol.Telnet;
+            connection.TelnetParams.Port = ((System.Net.IPEndPoint)listener.LocalEndpoint).Port.ToString();
+            listener.Stop();
+            SaveConnection(connection);
+        }
+
+        private static bool AnyWindowOpen()
+        {
+            return ((SandDockManager)DesktopAccessor.DesktopInterface.SandDockManager).GetDockControls()
+                .Any(c => !c.IsDisposed && c.IsOpen && c.Controls.Cast<Control>().Any(w => w is ConnectionControl || w is ExternalAppControl));
+        }
+
+        [Fact]
+        public void Connect_ThatFailsShowsTheErrorAndLeavesNoWindow()
+        {
+            TopicTreeViewControl tree = MenuTree.Open();
+            TelnetToAClosedPort(MenuTree.ConnectionId);
+            List<string> messages = MenuTree.Messages(() => ConnectionMenu.Click(tree, VIA, "Connection_MenuExtension_ConnectViaTelnet"));
+            Assert.StartsWith(ConnectionMenu.Strings.GetString("Message_ErrorOccurredOnConnect"), Assert.Single(messages));
+            Assert.Empty(MenuHandler.ConnectionManager.ConnectionDocuments);
+            Assert.False(AnyWindowOpen());
+        }
+
+        [Fact]
+        public void ConnectAll_GoesOnPastAConnectionThatFails()
+        {
+            TopicTreeViewControl tree = MenuTree.Open();
+            TelnetToAClosedPort(MenuTree.ConnectionId);
+            ProfileData.SetValue(ProfileKeys.ConnectAllWithoutDelay, true);
+            MenuTree.Select(tree, MenuTree.FolderId);
+            Assert.Equal(2, MenuTree.Messages(() => ConnectionMenu.Click(tree, "Connection_MenuExtension_ConnectAll")).Count);
+            Assert.False(MenuHandler.ConnectionManager.IsConnectionOpened(MenuTree.ConnectionId));
+            ConnectionMenu.Opened(MenuTree.SecondConnectionId);
+            MenuHandler.ConnectionManager.DisconnectAll();
+        }
+
+        [Fact]
+        public void StartExternalApp_ThatCannotStartShowsTheError()
+        {
+            TopicTreeViewControl tree = MenuTree.Open();
+            StoreManager.StoreProvider.OpenConnection();
+            ExternalAppParams app = StoreManager.StoreProvider.GetExternalApplication(MenuTree.AppId);
+            app.FileName = "/nonexistent/editor";
+            StoreManager.StoreProvider.SetExternalApplication(app.Id, app);
+            StoreManager.StoreProvider.CloseConnection();
+            StoreManager.ClearCache();
+
+            MenuTree.Select(tree, MenuTree.AppId);
+            Assert.Single(MenuTree.Messages(() => ConnectionMenu.Click(tree, "Connection_MenuExtension_Start")));
+            Assert.False(AnyWindowOpen());
         }
 
         [Fact]

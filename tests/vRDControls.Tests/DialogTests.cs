@@ -93,6 +93,22 @@ namespace prileno.vRDControls.Tests
             Assert.Equal("false", Stored(() => StoreManager.StoreProvider.GetExternalApplication(MenuTree.AppId)).FileName);
         }
 
+        [Fact]
+        public void PropertiesDialog_StoresThePortTypedOnTheVncPage()
+        {
+            TopicTreeViewControl tree = MenuTree.Open();
+            ShowProperties<ConnectionDialog>(tree, MenuTree.ConnectionId, dialog =>
+            {
+                ConnectionPropertiesControl properties = All(dialog).OfType<ConnectionPropertiesControl>().Single();
+                System.Reflection.BindingFlags flags = System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance;
+                ((DevComponents.AdvTree.AdvTree)typeof(ConnectionPropertiesControl).GetField("treeNav", flags).GetValue(properties)).SelectedNode =
+                    (DevComponents.AdvTree.Node)typeof(ConnectionPropertiesControl).GetField("nodeVncConnection", flags).GetValue(properties);
+                Edit(dialog, "5900", "5901");
+                MenuTree.WaitForWorker(dialog, "bgMultiEdit");
+            });
+            Assert.Equal("5901", Stored(() => StoreManager.StoreProvider.GetConnection(MenuTree.ConnectionId)).VNCParams.Port);
+        }
+
         /// <summary>
         /// Opens the properties of the first of two items of a kind from the tree's menu, edits
         /// it, steps to the second with Next, edits that and presses OK.

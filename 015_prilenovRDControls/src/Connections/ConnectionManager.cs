@@ -122,11 +122,30 @@ namespace prileno.vRDCommonLib
             {
                 m_DelayedConnections.Add(control);
             }
-            else
+            else if (!Connect(control))
             {
-                control.Connect();
+                return null;
             }
             return doc;
+        }
+
+        /// <summary>
+        /// Connects the window's client; a client that fails to connect is reported and its
+        /// window closed.
+        /// </summary>
+        private static bool Connect(ConnectionControl control)
+        {
+            try
+            {
+                control.Connect();
+                return true;
+            }
+            catch (Exception ex)
+            {
+                MessageHandler.ShowMessage(prileno.vRDControls.Properties.Resources.Message_ErrorOccurredOnConnect, MessageTypes.Error, ex, true);
+                control.Close();
+                return false;
+            }
         }
 
         /// <summary>
@@ -138,7 +157,7 @@ namespace prileno.vRDCommonLib
             m_DelayedConnections.Clear();
             foreach (ConnectionControl control in delayed)
             {
-                control.Connect();
+                Connect(control);
             }
         }
 

@@ -241,15 +241,18 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.VNC
 
         private void txtPort_TextChanged(object sender, EventArgs e)
         {
+            // Mono shows the box's text with its prompt characters while the text changes; they
+            // stand for digits not typed yet.
+            string port = this.txtPort.Text.Replace(this.txtPort.PromptChar, ' ').Trim();
             // Empty text is left alone so the user can clear the field and retype.
-            if (this.txtPort.Text == null || this.txtPort.Text == string.Empty) { return; }
+            if (port == string.Empty) { return; }
 
             var tmpValue = 0;
             try
             {
                 // The mask "09999" allows one to five digits, so values up to 99999 can arrive
                 // here.
-                tmpValue = Convert.ToInt32(this.txtPort.Text);
+                tmpValue = Convert.ToInt32(port);
             }
             catch (Exception)
             {
@@ -267,7 +270,7 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.VNC
                 return;
             }
 
-            this.m_previousVNCPort = this.txtPort.Text;
+            this.m_previousVNCPort = port;
 
         }
         private void txtPort_KeyDown(object sender, KeyEventArgs e)
