@@ -302,6 +302,7 @@ namespace prileno.vRDControls.Tests
             MenuTree.Select(tree, MenuTree.AppId);
             Assert.Single(MenuTree.Messages(() => ConnectionMenu.Click(tree, "Connection_MenuExtension_Start")));
             Assert.False(AnyWindowOpen());
+            Assert.False(MenuHandler.ConnectionManager.HasOpenedConnection(true));
         }
 
         [Fact]

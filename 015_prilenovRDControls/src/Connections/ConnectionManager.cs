@@ -303,6 +303,9 @@ namespace prileno.vRDCommonLib
             control.AppStopped += delegate { m_ExtAppDocuments.Remove(doc); };
             m_ExtAppDocuments.Add(doc);
             m_ConnectionPanel.StartExtApp(doc, extappParams, noArgs, credId);
+            // an application that could not start never stops: it is not running
+            if (control.ExtAppProcess == null)
+                m_ExtAppDocuments.Remove(doc);
         }
 
         public void CloseAllExtApps()
