@@ -374,7 +374,10 @@ namespace prileno.vCCDesktop.Tests
             Select(tree, Node("PasteTarget"));
             Assert.True(DesktopFixture.Field<ButtonItem>("buttonItemPaste").Enabled);
             Click("buttonItemPaste");
-            WaitFor(() => Stored("Connection", target).Length == 2);
+            // the copies are made by the tree's worker; the tree is read again once it has ended
+            System.ComponentModel.BackgroundWorker copying = (System.ComponentModel.BackgroundWorker)typeof(TopicTreeViewControl)
+                .GetField("backgroundWorkerNewItems", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(tree);
+            WaitFor(() => !copying.IsBusy);
             Assert.Equal(new[] { "cp1", "cp2" }, Stored("Connection", target));
 
             Select(tree, Node("PasteSource", "PasteChild"));
