@@ -475,8 +475,33 @@ Partial Public Class MSHEnvironment
         Return CloneCreateResults.CannotStart
 
     End Function
+    ''' <summary>
+    ''' Moves the VM to the target's host (and its files to the target's path, when one is given).
+    ''' The move runs as a job; its completion refreshes the VM's properties.
+    ''' </summary>
     Public Overrides Function MigrateVM(ByVal VMObject As VirtualMachine, ByVal Target As PropertiesToCommit) As Boolean
-        Return True
+        If (Me.m_PowerShellHelper Is Nothing OrElse Not Me.m_PowerShellHelper.IsPowerShellAvailable) Then
+            If Not Me.ConnectEnvironment() Then Return False
+        End If
+        If VMObject Is Nothing OrElse Target Is Nothing OrElse Target.Host Is Nothing OrElse String.IsNullOrEmpty(Target.Host.Identifier) Then Return False
+
+        Dim path As String = String.Empty
+        If Not String.IsNullOrEmpty(Target.SCVMMFilePath) Then path = String.Format(" -Path '{0}'", EscapePSString(Target.SCVMMFilePath))
+        Dim commands As String() = {String.Format(My.Resources.PSSC_Get_VM_ByID, EscapePSString(VMObject.Identifier)),
+                                    String.Format(My.Resources.PSSC_Move_VM_Asynchron, EscapePSString(Target.Host.Identifier), path)}
+        Try
+            Dim result As System.Collections.ObjectModel.Collection(Of System.Management.Automation.PSObject) = Me.m_PowerShellHelper.ExecuteCommands(commands)
+            If result Is Nothing OrElse result.Count = 0 Then Return False
+            Dim jobguid As String = result(result.Count - 1).Properties("ID").Value.ToString
+            If Not String.IsNullOrEmpty(jobguid) AndAlso VEConnector.s_bSendEvents Then
+                EventCloneVMTaskIdentifier(jobguid)
+                Me.StartMonitoringJob(New TaskEntry(jobguid, VMObject.Identifier, VMObject.Name, VMObject.DBIndex, m_clsEnvironment, TaskSuccessEvent.tseFailoverComplete))
+            End If
+            Return True
+        Catch ex As Exception
+            Me.LastErrorDescription = ex.Message
+            Return False
+        End Try
     End Function
     ''' <summary>
     ''' no cluster for VM objects no function required

@@ -617,9 +617,36 @@ namespace prileno.vVE.vVM {
 			var task = start(new Vim25Api.ManagedObjectReference("VirtualMachine", VMObject.Identifier));
 			VMObject.TaskIdentifier = task.Value;
 			if (asynchron) {
+				ReportPowerStatus(VMObject.Identifier, task);
 				return VEFunctionsResult.Complete;
 			}
-			return WaitForTask(task) ? VEFunctionsResult.Complete : VEFunctionsResult.ErrorOccurred;
+			var result = WaitForTask(task) ? VEFunctionsResult.Complete : VEFunctionsResult.ErrorOccurred;
+			ReportPowerStatus(VMObject.Identifier, null);
+			return result;
+		}
+
+		/// <summary>
+		/// Once the task (if any) has ended, reads the VM anew and reports its power state
+		/// (RefreshVMPowerStatus) on the thread that started the operation, as the tabs and grids
+		/// showing the VM expect it from the monitoring of a connector.
+		/// </summary>
+		private void ReportPowerStatus(string identifier, Vim25Api.ManagedObjectReference task) {
+			if (!s_bSendEvents) {
+				return;
+			}
+			var monitor = new System.ComponentModel.BackgroundWorker();
+			monitor.DoWork += (sender, e) => {
+				if (task != null) {
+					WaitForTask(task);
+				}
+				e.Result = GetVirtualMachineOrTemplate(identifier, false);
+			};
+			monitor.RunWorkerCompleted += (sender, e) => {
+				if (e.Error == null && e.Result != null) {
+					EventRefreshVMPowerStatus((VirtualMachine)e.Result);
+				}
+			};
+			monitor.RunWorkerAsync();
 		}
 
 		public override VEFunctionsResult StartVM(VirtualMachine VMObject, bool Asynchron) {
@@ -664,6 +691,7 @@ namespace prileno.vVE.vVM {
 				} else {
 					m_service.RebootGuest(new Vim25Api.ManagedObjectReference("VirtualMachine", VMObject.Identifier));
 				}
+				ReportPowerStatus(VMObject.Identifier, null);
 				return VEFunctionsResult.Complete;
 			} catch (System.Web.Services.Protocols.SoapException ex) {
 				LastErrorDescription = ex.Message;

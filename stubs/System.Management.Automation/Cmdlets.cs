@@ -49,6 +49,7 @@ namespace ScvmmStandIn
                 ["SaveState-SCVirtualMachine"] = c => ChangeState(c, "Save state of virtual machine", new[] { "Running" }, "Saved"),
                 ["DiscardSavedState-SCVirtualMachine"] = c => ChangeState(c, "Discard saved state of virtual machine", new[] { "Saved" }, "PowerOff"),
                 ["Repair-SCVirtualMachine"] = c => ChangeState(c, "Repair virtual machine", new[] { "CreationFailed", "MigrationFailed", "UpdateFailed", "DeletionFailed", "Missing" }, "PowerOff"),
+                ["Move-SCVirtualMachine"] = MoveVM,
                 ["Remove-SCVirtualMachine"] = RemoveVM,
                 ["Remove-SCVMTemplate"] = RemoveTemplate,
 
@@ -235,6 +236,23 @@ namespace ScvmmStandIn
             }
             string[] from = c.Switch("SaveState") ? new[] { "Running" } : shutdown ? new[] { "Running" } : new[] { "Running", "Paused", "Saved" };
             return ChangeState(c, shutdown ? "Shut down virtual machine" : "Stop virtual machine", from, c.Switch("SaveState") ? "Saved" : "PowerOff").ToList();
+        }
+
+        /// <summary>Moves virtual machines to the host given, their files to -Path when given.</summary>
+        private static IEnumerable<object> MoveVM(CmdletCall c)
+        {
+            ScvmmServer server = c.Engine.Server;
+            var host = c.Arg("VMHost") as PSObject;
+            foreach (PSObject vm in Targets(c))
+            {
+                if (host == null || vm.Get("VMHost") == host)
+                {
+                    c.Error($"VMM cannot move virtual machine {vm} because no other destination host is given. (Error ID: 23763)", "23763,Microsoft.SystemCenter.VirtualMachineManager.Cmdlets.MoveVMCmdlet");
+                    continue;
+                }
+                server.StartJob(c.Name, "Move virtual machine", vm, c.Switch("RunAsynchronously"), () => server.MoveVM(vm, host, c.Text("Path")));
+                yield return vm;
+            }
         }
 
         private static IEnumerable<object> RemoveVM(CmdletCall c)

@@ -175,11 +175,18 @@ namespace ScvmmStandIn
             ((List<object>)host.Get("VMs")).Add(vm);
         }
 
+        internal void MoveVM(PSObject vm, PSObject host, string path)
+        {
+            ((List<object>)ScriptEngine.Member(vm.Get("VMHost"), "VMs"))?.Remove(vm);
+            PlaceVM(vm, host);
+            if (!string.IsNullOrEmpty(path)) vm.Set("Location", path.TrimEnd('\\') + "\\" + vm);
+        }
+
         #endregion
 
         #region Jobs
 
-        /// <summary>Starts a job; an asynchronous one completes after JobSeconds, a synchronous one at once.</summary>
+        /// <summary>Starts a job; an asynchronous one completes on its own after JobSeconds, a synchronous one at once.</summary>
         internal PSObject StartJob(string cmdlet, string name, PSObject target, bool asynchronous, Action work)
         {
             PSObject job = Entity("Job", name).Set("CmdletName", cmdlet).Set("Description", name).Set("Status", "Running").Set("StatusString", "Running")
@@ -187,10 +194,15 @@ namespace ScvmmStandIn
                 .Set("IsCompleted", false).Set("IsStoppable", true).Set("IsRestartable", false).Set("IsVisible", true)
                 .Set("Target", target?.ToString()).Set("TargetObjectID", target?.Get("ID")).Set("TargetObjectType", target?.Get("ObjectType"))
                 .Set("ResultName", target?.ToString()).Set("ResultObjectID", target?.Get("ID")).Set("ResultObjectType", target?.Get("ObjectType"))
-                .Set("Steps", new List<object>()).Set("AdditionalMessages", new List<object>()).Set("ErrorInfo", null);
+                .Set("Steps", new List<object>()).Set("AdditionalMessages", new List<object>())
+                .Set("ErrorInfo", Entity("ErrorInfo", "Success (0)").Set("Code", "Success").Set("IsSuccess", true).Set("DisplayableErrorCode", 0));
             Jobs.Add(job);
             LastJob = job;
-            if (asynchronous) m_pendingJobs[job] = work;
+            if (asynchronous)
+            {
+                m_pendingJobs[job] = work;
+                System.Threading.Tasks.Task.Delay(TimeSpan.FromSeconds(JobSeconds)).ContinueWith(_ => { lock (this) { if (m_pendingJobs.Remove(job)) Finish(job, work); } });
+            }
             else Finish(job, work);
             return job;
         }

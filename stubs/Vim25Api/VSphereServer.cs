@@ -262,7 +262,6 @@ namespace Vim25Api.StandIn
         {
             lock (this)
             {
-                CompleteTasks();
                 ManagedObject target = Object(entity);
                 ManagedObject task = Add("Task", "task-" + m_nextId++, descriptionId, null);
                 var info = new TaskInfo
@@ -273,19 +272,19 @@ namespace Vim25Api.StandIn
                 task["info"] = info;
                 Append(m_objects["TaskManager"], "recentTask", task.Ref);
                 m_pendingTasks[task.Ref.Value] = () => work(target);
+                System.Threading.Tasks.Task.Delay(TimeSpan.FromSeconds(TaskSeconds)).ContinueWith(_ => CompleteTask(info));
                 return task.Ref;
             }
         }
 
-        /// <summary>Completes the tasks whose time has come: the change is made, or the task ends in error.</summary>
-        private void CompleteTasks()
+        /// <summary>Completes a task when its time has come, as the server does on its own: the change is made, or the task ends in error.</summary>
+        private void CompleteTask(TaskInfo info)
         {
-            foreach (var pending in m_pendingTasks.ToList())
+            lock (this)
             {
-                var info = (TaskInfo)m_objects[pending.Key]["info"];
-                if ((DateTime.Now - info.startTime).TotalSeconds < TaskSeconds) continue;
-                m_pendingTasks.Remove(pending.Key);
-                try { pending.Value(); info.state = TaskInfoState.success; }
+                if (!m_pendingTasks.TryGetValue(info.key, out Action work)) return;
+                m_pendingTasks.Remove(info.key);
+                try { work(); info.state = TaskInfoState.success; }
                 catch (Exception ex) { info.state = TaskInfoState.error; info.error = new LocalizedMethodFault { localizedMessage = ex.Message }; }
                 info.progress = 100;
                 info.cancelable = false;
@@ -298,7 +297,6 @@ namespace Vim25Api.StandIn
         {
             lock (this)
             {
-                CompleteTasks();
                 var info = (TaskInfo)Object(task)["info"];
                 if (!m_pendingTasks.Remove(task.Value)) throw VimService.Fault("The operation is not allowed in the current state.", "InvalidState");
                 info.state = TaskInfoState.error;
@@ -318,7 +316,6 @@ namespace Vim25Api.StandIn
         {
             lock (this)
             {
-                CompleteTasks();
                 var result = new List<ObjectContent>();
                 foreach (PropertyFilterSpec spec in specs ?? new PropertyFilterSpec[0])
                 {

@@ -538,6 +538,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property PSSC_Move_VM_Asynchron() As String
+            Get
+                Return ResourceManager.GetString("PSSC_Move_VM_Asynchron", resourceCulture)
+            End Get
+        End Property
+
         Friend ReadOnly Property PSSC_Repair_VM_Asynchron() As String
             Get
                 Return ResourceManager.GetString("PSSC_Repair_VM_Asynchron", resourceCulture)
