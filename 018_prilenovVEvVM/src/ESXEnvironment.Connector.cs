@@ -627,11 +627,11 @@ namespace prileno.vVE.vVM {
 
 		/// <summary>
 		/// Once the task (if any) has ended, reads the VM anew and reports its power state
-		/// (RefreshVMPowerStatus) on the thread that started the operation, as the tabs and grids
-		/// showing the VM expect it from the monitoring of a connector.
+		/// (RefreshVMPowerStatus) to the window thread that started the operation, as the tabs and
+		/// grids showing the VM expect it from the monitoring of a connector.
 		/// </summary>
 		private void ReportPowerStatus(string identifier, Vim25Api.ManagedObjectReference task) {
-			if (!s_bSendEvents) {
+			if (!s_bSendEvents || !(SynchronizationContext.Current is System.Windows.Forms.WindowsFormsSynchronizationContext)) {
 				return;
 			}
 			var monitor = new System.ComponentModel.BackgroundWorker();

@@ -207,8 +207,8 @@ namespace prileno.vCCCommonLib.Database
         }
 
         /// <summary>
-        /// Those of the given tab pages (TabPageType) the item has assigned; with null, all it has
-        /// assigned as ExtendedTabPageParameter.
+        /// Those of the given tab pages (TabPageType) the item shows: the object type's own pages, and
+        /// the dynamic ones it has assigned; with null, all it has assigned as ExtendedTabPageParameter.
         /// </summary>
         public static ArrayList SelectDataItemTabPages(ArrayList tabPages, int id)
         {
@@ -220,7 +220,7 @@ namespace prileno.vCCCommonLib.Database
             ArrayList result = new ArrayList();
             foreach (TabPageType tabPage in tabPages)
             {
-                if (assigned.Exists(p => p.TabPageType == tabPage.Id))
+                if (!tabPage.IsDynamic || assigned.Exists(p => p.TabPageType == tabPage.Id))
                 {
                     result.Add(tabPage);
                 }

@@ -57,7 +57,7 @@ namespace prileno.vCCCommonLib.Factory
             m_TreeViewControl = treeViewControl;
             m_TreeNodeHelper = treeNodeHelper;
             m_NodeObjectTypes = nodeObjectTypes;
-            m_TabPageTypes = tabPageTypes ?? new ArrayList();
+            m_TabPageTypes = tabPageTypes ?? ModuleAccessor.GetObjectTypeTabPages(nodeObjectType.ObjectType);
             DetailUserControl = new DetailUserControl();
 
             foreach (TabPageType tabPageType in m_TabPageTypes)

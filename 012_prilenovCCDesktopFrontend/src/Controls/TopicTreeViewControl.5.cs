@@ -738,7 +738,13 @@ namespace prileno.vCCDesktopFrontend.Controls
                         // Silent creation builds the form without loading tab data and without
                         // docking it or selecting a tab.
                         if (!CreateItemSilent)
+                        {
                             m_DetailFormTemplate.DetailUserControl.Dock = DockStyle.Fill;    // Enable resize
+                            // the new form takes the place of the old one in the detail panel
+                            m_DetailPanel.Controls.Clear();
+                            m_DetailPanel.Controls.Add(m_DetailFormTemplate.DetailUserControl);
+                            m_DetailPanel.Visible = true;
+                        }
 
                         m_PreSelectTabPageType.Id = m_PreSelectTabPage;
                         if (!CreateItemSilent)

@@ -123,7 +123,16 @@ Namespace Dialogs
             m_SummitPage = Nothing
         End Sub
 
+        ''' <summary>
+        ''' Created by the tree for a new template below an environment node, the wizard works on the
+        ''' connector and environment of that node.
+        ''' </summary>
         Public Overrides Sub Initialize()
+            If EnvironmentConnector Is Nothing AndAlso CurrentTreeNodeItem IsNot Nothing Then
+                Dim environmentNode As vCCAPI.ITreeNodeItem = TabPages.VETabPage.EnvironmentNode(CurrentTreeNodeItem)
+                CurrentEnvironment = TabPages.VETabPage.LoadEnvironment(environmentNode, Owner)
+                EnvironmentConnector = TabPages.VETabPage.NewConnector(environmentNode, CurrentEnvironment)
+            End If
             DisposeWizardPages()
             m_EditedClone = Nothing
         End Sub

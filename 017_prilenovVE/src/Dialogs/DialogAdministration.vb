@@ -141,7 +141,7 @@ Public MustInherit Class DialogAdministration
         End Set
     End Property
 
-    Private Property MyConnector() As VEConnector
+    Friend Property MyConnector() As VEConnector
         Get
             Return m_clsConnector
         End Get
