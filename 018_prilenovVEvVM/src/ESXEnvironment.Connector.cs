@@ -118,17 +118,18 @@ namespace prileno.vVE.vVM {
 			return property?.val;
 		}
 
-		/// <summary>Objects of one type found below the start object, through folders, datacenters and compute resources.</summary>
+		/// <summary>Objects of one type found below the start object, through folders, datacenters, compute resources and hosts.</summary>
 		private Vim25Api.ObjectContent[] FindObjects(Vim25Api.ManagedObjectReference start, string type, string[] pathSet) {
 			var visitFolders = new Vim25Api.TraversalSpec { name = "visitFolders", type = "Folder", path = "childEntity",
 				selectSet = new[] { new Vim25Api.SelectionSpec { name = "visitFolders" }, new Vim25Api.SelectionSpec { name = "dcToVmf" },
 					new Vim25Api.SelectionSpec { name = "dcToHf" }, new Vim25Api.SelectionSpec { name = "crToH" } } };
 			var dcToVmf = new Vim25Api.TraversalSpec { name = "dcToVmf", type = "Datacenter", path = "vmFolder", selectSet = new[] { new Vim25Api.SelectionSpec { name = "visitFolders" } } };
 			var dcToHf = new Vim25Api.TraversalSpec { name = "dcToHf", type = "Datacenter", path = "hostFolder", selectSet = new[] { new Vim25Api.SelectionSpec { name = "visitFolders" } } };
-			var crToH = new Vim25Api.TraversalSpec { name = "crToH", type = "ComputeResource", path = "host" };
+			var crToH = new Vim25Api.TraversalSpec { name = "crToH", type = "ComputeResource", path = "host", selectSet = new[] { new Vim25Api.SelectionSpec { name = "hToVm" } } };
+			var hToVm = new Vim25Api.TraversalSpec { name = "hToVm", type = "HostSystem", path = "vm" };
 			var spec = new Vim25Api.PropertyFilterSpec {
 				propSet = new[] { new Vim25Api.PropertySpec { type = type, pathSet = pathSet } },
-				objectSet = new[] { new Vim25Api.ObjectSpec { obj = start, selectSet = new Vim25Api.SelectionSpec[] { visitFolders, dcToVmf, dcToHf, crToH } } }
+				objectSet = new[] { new Vim25Api.ObjectSpec { obj = start, selectSet = new Vim25Api.SelectionSpec[] { visitFolders, dcToVmf, dcToHf, crToH, hToVm } } }
 			};
 			return RetrieveProperties(m_sic.propertyCollector, new[] { spec }) ?? new Vim25Api.ObjectContent[0];
 		}
@@ -508,7 +509,8 @@ namespace prileno.vVE.vVM {
 			item.TaskIdentifier = info.key;
 			item.TaskDescription = info.descriptionId;
 			item.EntityName = info.entityName;
-			item.EntityIdentifier = info.entity?.Value;
+			// the machine a task made (create, clone), else the one it worked on
+			item.EntityIdentifier = (info.result as Vim25Api.ManagedObjectReference)?.Value ?? info.entity?.Value;
 			item.Progress = info.progress;
 			item.QueuedTime = info.queueTime;
 			item.StartTime = info.startTime;
@@ -720,7 +722,11 @@ namespace prileno.vVE.vVM {
 					? ReferenceOf(CreateProperties.ResourcePool.Identifier)
 					: (Vim25Api.ManagedObjectReference)Value(GetProperties(GetManagedObject(CreateProperties.Cluster), "resourcePool"), "resourcePool");
 				var host = CreateProperties.Host != null && !string.IsNullOrEmpty(CreateProperties.Host.Identifier) ? ReferenceOf(CreateProperties.Host.Identifier) : null;
-				if (!WaitForTask(m_service.CreateVM_Task(folder, config, pool, host))) {
+				var task = m_service.CreateVM_Task(folder, config, pool, host);
+				if (s_bSendEvents) {
+					EventCreateVMTaskIdentifier(CreateProperties.VMName, task.Value);
+				}
+				if (!WaitForTask(task)) {
 					return false;
 				}
 				var created = GetVirtualMachineOrTemplateByName(CreateProperties.VMName, false);

@@ -212,7 +212,7 @@ namespace Vim25Api.StandIn
             m_objects.Remove(vm.Ref.Value);
         }
 
-        internal void Clone(ManagedObject source, ManagedObjectReference folder, string name, VirtualMachineCloneSpec spec)
+        internal ManagedObject Clone(ManagedObject source, ManagedObjectReference folder, string name, VirtualMachineCloneSpec spec)
         {
             ManagedObject target = Object(folder);
             if (m_objects.Values.Any(o => o.Ref.type == "VirtualMachine" && Equals(o["name"], name)))
@@ -223,6 +223,7 @@ namespace Vim25Api.StandIn
             ManagedObject clone = AddVM(name, target, template ? null : pool, host,
                 spec?.powerOn == true && !template ? VirtualMachinePowerState.poweredOn : VirtualMachinePowerState.poweredOff, template);
             foreach (string path in new[] { "config.guestFullName", "config.hardware.numCPU", "config.hardware.memoryMB", "config.annotation" }) clone[path] = source[path];
+            return clone;
         }
 
         /// <summary>Moves a virtual machine to another host and/or resource pool.</summary>
@@ -240,7 +241,7 @@ namespace Vim25Api.StandIn
             }
         }
 
-        internal void Create(ManagedObject folder, VirtualMachineConfigSpec config, ManagedObjectReference pool, ManagedObjectReference host)
+        internal ManagedObject Create(ManagedObject folder, VirtualMachineConfigSpec config, ManagedObjectReference pool, ManagedObjectReference host)
         {
             if (string.IsNullOrEmpty(config?.name)) throw new InvalidOperationException("A specified parameter was not correct: spec.name");
             if (m_objects.Values.Any(o => o.Ref.type == "VirtualMachine" && Equals(o["name"], config.name)))
@@ -252,13 +253,18 @@ namespace Vim25Api.StandIn
             vm["config.annotation"] = config.annotation ?? string.Empty;
             if (config.numCPUsSpecified) vm["config.hardware.numCPU"] = config.numCPUs;
             if (config.memoryMBSpecified) vm["config.hardware.memoryMB"] = (int)config.memoryMB;
+            return vm;
         }
 
         #endregion
 
         #region Tasks
 
-        internal ManagedObjectReference RunTask(string descriptionId, ManagedObjectReference entity, Action<ManagedObject> work)
+        internal ManagedObjectReference RunTask(string descriptionId, ManagedObjectReference entity, Action<ManagedObject> work) =>
+            RunTask(descriptionId, entity, o => { work(o); return null; });
+
+        /// <summary>Starts a task whose work makes an object: the task's result once it has succeeded.</summary>
+        internal ManagedObjectReference RunTask(string descriptionId, ManagedObjectReference entity, Func<ManagedObject, ManagedObject> work)
         {
             lock (this)
             {
@@ -271,7 +277,7 @@ namespace Vim25Api.StandIn
                 };
                 task["info"] = info;
                 Append(m_objects["TaskManager"], "recentTask", task.Ref);
-                m_pendingTasks[task.Ref.Value] = () => work(target);
+                m_pendingTasks[task.Ref.Value] = () => info.result = work(target)?.Ref;
                 System.Threading.Tasks.Task.Delay(TimeSpan.FromSeconds(TaskSeconds)).ContinueWith(_ => CompleteTask(info));
                 return task.Ref;
             }

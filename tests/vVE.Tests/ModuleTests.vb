@@ -13,6 +13,10 @@ Public Class ModuleTests
 
     <Fact>
     Public Sub TheModuleRegistersItsTopicAndInitializes()
+        VEFixture.OnWindowThread(AddressOf RegistersItsTopicAndInitializes)
+    End Sub
+
+    Private Shared Sub RegistersItsTopicAndInitializes()
         Dim ve As IModuleComplete = VEFixture.LoadModule()
 
         Assert.IsType(Of vVEModuleConstructor)(ve.ModuleData.ModuleOriginal)
@@ -27,6 +31,10 @@ Public Class ModuleTests
     ''' </summary>
     <Fact>
     Public Sub TheModuleInstallsItsDatabaseAndThenCountsAsInstalled()
+        VEFixture.OnWindowThread(AddressOf InstallsItsDatabaseAndThenCountsAsInstalled)
+    End Sub
+
+    Private Shared Sub InstallsItsDatabaseAndThenCountsAsInstalled()
         Dim ve As vVEModuleConstructor = DirectCast(VEFixture.LoadModule().ModuleData.ModuleOriginal, vVEModuleConstructor)
         Dim server As New MySqlConnectionStringBuilder(Environment.GetEnvironmentVariable("PRILENO_TEST_DB")) With {.Database = String.Empty}
         Using connection As New MySqlConnection(server.ConnectionString)

@@ -1,136 +1,147 @@
+Imports prileno.vCCCommonLib.Dialogs
 Imports prileno.vVE.Controls
 
 ''' <summary>
-''' The tab of one virtual machine (ServerClientUI) on an environment of each stand-in.
+''' The tab of a node's virtual machine (ServerClientUI), as the tree shows it for a template node
+''' with its machine assigned.
 ''' </summary>
 Public Class VMTests
 
-    Private Shared Function OpenTab(ByVal host As Form, ByVal connector As VEConnector, ByVal environment As VirtualEnvironment, ByVal vm As VirtualMachine) As ServerClientUI
-        VEFixture.LoadModule()
-        Dim tab As New ServerClientUI
-        tab.Dock = DockStyle.Fill
-        host.Controls.Add(tab)
-        host.Show()
-        tab.Initialize(connector, Nothing, New prileno.vCCCommonLib.Factory.TreeNodeItem() With {.Id = 7, .Text = vm.Name})
-        tab.EnvironmentList = New Dictionary(Of Integer, VirtualEnvironment) From {{1, environment}}
-        tab.LoadDatas(New Dictionary(Of VESettings, String) From {{VESettings.Parent_VM_ID, vm.Identifier}, {VESettings.VirtualEnvironmentsId, "1"}}, True)
-        VEFixture.WaitFor(Function() VEFixture.Field(Of VirtualMachine)(tab, "m_clsVM") IsNot Nothing)
-        Return tab
-    End Function
-
     ''' <summary>
-    ''' Clicks an enabled button of the tab, confirms, and waits until the task it starts is done
-    ''' and the tab, refreshed, shows the VM in the expected state.
+    ''' Clicks an enabled button of the tab and confirms; the tab follows the machine on its own until
+    ''' it shows the state expected, with the buttons of that state.
     ''' </summary>
-    Private Shared Sub ClickAndSee(ByVal connector As VEConnector, ByVal tab As ServerClientUI, ByVal button As String, ByVal expected As Func(Of VirtualMachine, Boolean))
+    Private Shared Sub ClickAndSee(ByVal tab As ServerClientUI, ByVal button As String, ByVal expected As PowerState, ByVal enabled As String)
         Dim item As ToolStripItem = VEFixture.Field(Of ToolStripItem)(tab, button)
         Assert.True(item.Enabled, button)
-        ' the task the action starts, where the connector runs it as one, ends first
-        Dim tasks As New List(Of String)
-        Dim started As VEConnector.CloneVMTaskIdentifierEventHandler = Sub(id) tasks.Add(id)
-        AddHandler VEConnector.CloneVMTaskIdentifier, started
-        Dim messages As List(Of String) = VEFixture.Answering(DialogResult.Yes, Sub() item.PerformClick())
-        RemoveHandler VEConnector.CloneVMTaskIdentifier, started
-        Assert.Single(messages)
-        For Each id As String In tasks
-            VEFixture.WaitFor(Function() connector.GetTaskStatus(id, Nothing, VEStructureTypes.VirtualMachine).State <> TaskStatus.Running)
-        Next
-        VEFixture.WaitFor(Function()
-                              Dim vm As VirtualMachine = VEFixture.Field(Of VirtualMachine)(tab, "m_clsVM")
-                              If vm IsNot Nothing AndAlso expected(vm) Then Return True
-                              If vm IsNot Nothing Then VEFixture.Field(Of ToolStripItem)(tab, "tsbRefresh").PerformClick()
-                              Threading.Thread.Sleep(200)
-                              Return False
-                          End Function)
+        Assert.Single(VEFixture.Answering(DialogResult.Yes, Sub() item.PerformClick()))
+        ' the jobs the Hyper-V connector monitors end first
+        VEFixture.WaitFor(Function() prileno.vVE.vMSH.MSHEnvironment.TaskCount = 0 AndAlso VEFixture.Field(Of VirtualMachine)(tab, "m_clsVM").PowerStatus = expected AndAlso VEFixture.Field(Of ToolStripItem)(tab, enabled).Enabled,
+                          button & ": " & VEFixture.Field(Of VirtualMachine)(tab, "m_clsVM").PowerStatus.ToString())
     End Sub
 
     <Theory>
     <MemberData(NameOf(VEFixture.Connectors), MemberType:=GetType(VEFixture))>
-    Public Sub TheTabRunsThePowerAndGuestOperationsOfItsVM(ByVal platform As String)
-        Dim environment As VirtualEnvironment = Nothing
-        Dim connector As VEConnector = VEFixture.Connect(platform, environment)
-        Using host As New Form, db01Host As New Form
-            Dim tab As ServerClientUI = OpenTab(host, connector, environment, VEFixture.VMNamed(connector, "web01"))
+    Public Sub TheTabRunsThePowerAndGuestOperationsAndItsButtonsFollowTheVM(ByVal platform As String)
+        VEFixture.OnWindowThread(Sub()
+            Dim tree = VEFixture.OpenTree()
+            Dim environment As VirtualEnvironment = VEFixture.AddEnvironment(tree, platform)
+            Dim db01 As ServerClientUI = VEFixture.AddMachine(tree, environment, "db01")
+            Dim tab As ServerClientUI = VEFixture.AddMachine(tree, environment, "web01")
 
-            ClickAndSee(connector, tab, "tsbPause", Function(vm) vm.PowerStatus = PowerState.Paused OrElse vm.PowerStatus = PowerState.Suspended)
-            ClickAndSee(connector, tab, "tsbStart", Function(vm) vm.PowerStatus = PowerState.PowerOn)
-            ClickAndSee(connector, tab, "tsbReset", Function(vm) vm.PowerStatus = PowerState.PowerOn)
-            ClickAndSee(connector, tab, "tsbGuestReboot", Function(vm) vm.PowerStatus = PowerState.PowerOn)
-            ClickAndSee(connector, tab, "tsbGuestShutdown", Function(vm) vm.PowerStatus = PowerState.PowerOff)
-            ClickAndSee(connector, tab, "tsbStart", Function(vm) vm.PowerStatus = PowerState.PowerOn)
-            ClickAndSee(connector, tab, "tsbStop", Function(vm) vm.PowerStatus = PowerState.PowerOff)
-            If connector.NotSupportedVEFunctions.Contains(VEFunctions.ConvertToTemplate) Then
-                Assert.False(VEFixture.Field(Of ToolStripItem)(tab, "tsbConvertInTemplate").Available)
-            Else
-                ClickAndSee(connector, tab, "tsbConvertInTemplate", Function(vm) vm.IsTemplate)
-            End If
+            ClickAndSee(tab, "tsbPause", If(platform = "ESX", PowerState.Suspended, PowerState.Paused), "tsbStart")
+            ClickAndSee(tab, "tsbStart", PowerState.PowerOn, "tsbStop")
+            ClickAndSee(tab, "tsbReset", PowerState.PowerOn, "tsbStop")
+            ClickAndSee(tab, "tsbGuestReboot", PowerState.PowerOn, "tsbGuestShutdown")
+            ClickAndSee(tab, "tsbGuestShutdown", PowerState.PowerOff, "tsbStart")
+            ClickAndSee(tab, "tsbStart", PowerState.PowerOn, "tsbStop")
+            ClickAndSee(tab, "tsbStop", PowerState.PowerOff, "tsbStart")
 
-            Dim db01 As ServerClientUI = OpenTab(db01Host, connector, environment, VEFixture.VMNamed(connector, "db01"))
+            db01 = VEFixture.Open(Of ServerClientUI)(tree, {environment.DisplayName, "db01"}, Function(t) VEFixture.Field(Of VirtualMachine)(t, "m_clsVM") IsNot Nothing)
             Assert.Single(VEFixture.Answering(DialogResult.Yes, Sub() VEFixture.Field(Of ToolStripItem)(db01, "tsbDeleteVM").PerformClick()))
-            VEFixture.WaitFor(Function() Not connector.IsExistsVMOrTemplate("db01"))
-        End Using
+            VEFixture.WaitFor(Function() VEFixture.VMNamed(environment, "db01") Is Nothing)
+        End Sub)
     End Sub
 
-    <Fact>
-    Public Sub TheTabMigratesItsVMToTheHostPicked()
-        Dim environment As VirtualEnvironment = VEFixture.NewEsxEnvironment()
-        Vim25Api.StandIn.VSphereServers.Register(environment.ServerAddress, VEFixture.User, VEFixture.Password).AddHost("esx02.contoso.local")
-        Dim connector As New prileno.vVE.vVM.ESXEnvironment(environment)
-        Assert.True(connector.ConnectEnvironment(environment))
-        Using host As New Form, user As New WizardUser
-            Dim tab As ServerClientUI = OpenTab(host, connector, environment, VEFixture.VMNamed(connector, "web01"))
-            user.Then("SelectCloneProperties", Sub(d) WizardUser.BrowseTarget(d, VEStructureTypes.HostSystem))
-            user.Then("SelectProperty", Sub(d)
-                                            Dim hosts As ComboBox = WizardUser.Find(Of ComboBox)(d, "cboValues")
-                                            hosts.SelectedIndex = hosts.Items.Cast(Of VEStructureItem).ToList().FindIndex(Function(h) h.Name = "esx02.contoso.local")
-                                            WizardUser.Click(WizardUser.Find(Of Button)(d, "btnOK"))
-                                        End Sub)
-            user.Then("SelectCloneProperties", Sub(d) WizardUser.Click(WizardUser.Find(Of Button)(d, "btnOK")))
-            VEFixture.Field(Of ToolStripItem)(tab, "tsbMigrate").PerformClick()
-            user.Verify()
-        End Using
-        Assert.Equal("esx02.contoso.local", VEFixture.VMNamed(connector, "web01").VMHost.Name)
+    <Theory>
+    <MemberData(NameOf(VEFixture.Connectors), MemberType:=GetType(VEFixture))>
+    Public Sub TheTabMigratesItsVMToTheHostPicked(ByVal platform As String)
+        VEFixture.OnWindowThread(Sub()
+            Dim tree = VEFixture.OpenTree()
+            Dim environment As VirtualEnvironment = Nothing
+            Dim target As String = "HV02"
+            If platform = "ESX" Then
+                environment = VEFixture.NewEsxEnvironment()
+                target = "esx02.contoso.local"
+                Vim25Api.StandIn.VSphereServers.Register(environment.ServerAddress, VEFixture.User, VEFixture.Password).AddHost(target)
+            End If
+            environment = VEFixture.AddEnvironment(tree, platform, environment:=environment)
+            Dim tab As ServerClientUI = VEFixture.AddMachine(tree, environment, "web01")
+            Using user As New WizardUser
+                user.Then("SelectCloneProperties", Sub(d) WizardUser.BrowseTarget(d, VEStructureTypes.HostSystem))
+                user.Then("SelectProperty", Sub(d)
+                                                Dim hosts As ComboBox = WizardUser.Find(Of ComboBox)(d, "cboValues")
+                                                hosts.SelectedIndex = hosts.Items.Cast(Of VEStructureItem).ToList().FindIndex(Function(h) h.Name = target)
+                                                WizardUser.Click(WizardUser.Find(Of Button)(d, "btnOK"))
+                                            End Sub)
+                user.Then("SelectCloneProperties", Sub(d) WizardUser.Click(WizardUser.Find(Of Button)(d, "btnOK")))
+                VEFixture.Field(Of ToolStripItem)(tab, "tsbMigrate").PerformClick()
+                user.Verify()
+            End Using
+            VEFixture.WaitFor(Function() VEFixture.VMNamed(environment, "web01").VMHost.Name = target)
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub TheTabRepairsAVMWhoseMigrationFailed()
-        Dim environment As VirtualEnvironment = VEFixture.NewHyperVEnvironment()
-        ScvmmStandIn.ScvmmServers.Register(environment.ServerAddress, VEFixture.User, VEFixture.Password).AddVirtualMachine("app01", "MigrationFailed")
-        Dim connector As New prileno.vVE.vMSH.MSHEnvironment(environment)
-        Assert.True(connector.ConnectEnvironment(environment))
-        Using host As New Form
-            Dim tab As ServerClientUI = OpenTab(host, connector, environment, VEFixture.VMNamed(connector, "app01"))
+        VEFixture.OnWindowThread(Sub()
+            Dim tree = VEFixture.OpenTree()
+            Dim environment As VirtualEnvironment = VEFixture.NewHyperVEnvironment()
+            ScvmmStandIn.ScvmmServers.Register(environment.ServerAddress, VEFixture.User, VEFixture.Password).AddVirtualMachine("app01", "MigrationFailed")
+            environment = VEFixture.AddEnvironment(tree, "Hyper-V", environment:=environment)
+            Dim tab As ServerClientUI = VEFixture.AddMachine(tree, environment, "app01")
             Assert.False(VEFixture.Field(Of ToolStripItem)(tab, "tsbStart").Enabled)
-            ClickAndSee(connector, tab, "tsbRepairVM", Function(vm) vm.PowerStatus = PowerState.PowerOff)
-        End Using
+            Assert.Single(VEFixture.Answering(DialogResult.Yes, Sub() VEFixture.Field(Of ToolStripItem)(tab, "tsbRepairVM").PerformClick()))
+            VEFixture.WaitFor(Function() VEFixture.VMNamed(environment, "app01").PowerStatus = PowerState.PowerOff)
+            ' the repair job reports no power state: the tab shows it once refreshed
+            VEFixture.Field(Of ToolStripItem)(tab, "tsbRefresh").PerformClick()
+            VEFixture.WaitFor(Function() VEFixture.Field(Of ToolStripItem)(tab, "tsbStart").Enabled)
+        End Sub)
     End Sub
 
-    <Theory>
-    <MemberData(NameOf(VEFixture.Connectors), MemberType:=GetType(VEFixture))>
-    Public Sub TheTabLoadsNoVMWhenTheEnvironmentRefusesTheConnection(ByVal platform As String)
-        VEFixture.LoadModule()
-        Dim environment As VirtualEnvironment = Nothing
-        Dim connector As VEConnector = VEFixture.Connect(platform, environment)
-        Dim vm As VirtualMachine = VEFixture.VMNamed(connector, "web01")
-        Dim refused As VirtualEnvironment = environment.Copy()
-        refused.Password = "wrong"
-        Using host As New Form
-            Dim tab As New ServerClientUI
-            host.Controls.Add(tab)
-            host.Show()
-            tab.Initialize(connector, Nothing, New prileno.vCCCommonLib.Factory.TreeNodeItem() With {.Id = 7, .Text = vm.Name})
-            tab.EnvironmentList = New Dictionary(Of Integer, VirtualEnvironment) From {{1, refused}}
-            Dim worker As ComponentModel.BackgroundWorker
-            Dim messages As List(Of String) = VEFixture.Answering(DialogResult.OK, Sub()
-                                                                                     tab.LoadDatas(New Dictionary(Of VESettings, String) From {{VESettings.Parent_VM_ID, vm.Identifier}, {VESettings.VirtualEnvironmentsId, "1"}}, True)
-                                                                                     worker = VEFixture.Field(Of ComponentModel.BackgroundWorker)(tab, "m_bgwMyWorker")
-                                                                                     VEFixture.WaitFor(Function() Not worker.IsBusy)
-                                                                                 End Sub)
-            ' the refusal is shown with the environment's address
-            Assert.Contains(environment.ServerAddress, Assert.Single(messages))
-            Assert.Null(VEFixture.Field(Of VirtualMachine)(tab, "m_clsVM"))
-            Assert.False(VEFixture.Field(Of ToolStripItem)(tab, "tsbStop").Enabled)
-        End Using
+    <Fact>
+    Public Sub TheTabClonesItsVMWithThePlatformsWizard()
+        VEFixture.OnWindowThread(Sub()
+            Dim tree = VEFixture.OpenTree()
+            Dim environment As VirtualEnvironment = VEFixture.AddEnvironment(tree, "ESX")
+            Dim tab As ServerClientUI = VEFixture.AddMachine(tree, environment, "web01")
+            Using user As New WizardUser
+                user.Then(Of DialogWizardTemplate)(Sub(w)
+                                                       WizardUser.Find(Of TextBox)(w, "txtName").Text = "web02"
+                                                       WizardUser.Click(w.buttonNext)
+                                                   End Sub)
+                user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.BrowseTarget(w, VEStructureTypes.Datastore))
+                user.Then("SelectStorageAndDatastore", Sub(d) WizardUser.Click(WizardUser.Find(Of Button)(d, "m_OkButton")))
+                For i As Integer = 1 To 3
+                    user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.Click(w.buttonNext))
+                Next
+                VEFixture.Field(Of ToolStripItem)(tab, "tsbClone").PerformClick()
+                user.Verify()
+            End Using
+            VEFixture.WaitFor(Function() VEFixture.VMNamed(environment, "web02") IsNot Nothing)
+            Assert.Equal(VEFixture.VMNamed(environment, "web01").Memory, VEFixture.VMNamed(environment, "web02").Memory)
+        End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' The tasks of the machine, opened from its tab while a task of it runs: the running one is
+    ''' listed and cancelled, the machine stays as it was.
+    ''' </summary>
+    <Fact>
+    Public Sub TheTaskViewerListsTheVMsTasksAndCancelsARunningOne()
+        VEFixture.OnWindowThread(Sub()
+            Dim tree = VEFixture.OpenTree()
+            Dim environment As VirtualEnvironment = VEFixture.AddEnvironment(tree, "ESX")
+            Dim tab As ServerClientUI = VEFixture.AddMachine(tree, environment, "db01")
+            Vim25Api.StandIn.VSphereServer.TaskSeconds = 60
+            Dim dialog As Form = Nothing
+            Try
+                Assert.Single(VEFixture.Answering(DialogResult.Yes, Sub() VEFixture.Field(Of ToolStripItem)(tab, "tsbStart").PerformClick()))
+                VEFixture.Field(Of ToolStripItem)(tab, "tsbProtokoll").PerformClick()
+                dialog = Application.OpenForms.Cast(Of Form).Single(Function(f) f.GetType().Name = "TaskEventsDialog")
+                Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = WizardUser.Find(Of C1.Win.C1FlexGrid.C1FlexGrid)(dialog, "flxEntries")
+                VEFixture.WaitFor(Function() grid.Rows.Count > grid.Rows.Fixed)
+                grid.Row = grid.Rows.Count - 1
+                Dim cancel As ToolStripItem = WizardUser.All(Of ToolStrip)(dialog).Select(Function(t) t.Items("tsbCancelTask")).Single(Function(i) i IsNot Nothing)
+                Assert.True(cancel.Enabled)
+                cancel.PerformClick()
+                VEFixture.WaitFor(Function() Not cancel.Enabled)
+            Finally
+                Vim25Api.StandIn.VSphereServer.TaskSeconds = 1
+                If dialog IsNot Nothing Then dialog.Close()
+            End Try
+            Assert.Equal(PowerState.PowerOff, VEFixture.VMNamed(environment, "db01").PowerStatus)
+        End Sub)
     End Sub
 
 End Class

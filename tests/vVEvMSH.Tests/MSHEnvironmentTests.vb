@@ -111,6 +111,21 @@ Public Class MSHEnvironmentTests
     End Sub
 
     <Fact>
+    Public Sub TheTaskListShowsTheFinishedJobsOfTheVM()
+        Dim connector As MSHEnvironment = Connect()
+        Dim db01 As VirtualMachine = VMNamed(connector, "db01")
+        Assert.Equal(VEFunctionsResult.Complete, connector.StartVM(db01, False))
+
+        Dim filter As New Dictionary(Of SearchOptions, String) From {
+            {SearchOptions.Flags, CStr(GetTasksFlag.ShowLastEntries20)},
+            {SearchOptions.ShowAfterDate, DateTime.Now.AddHours(-1).ToFileTime().ToString()},
+            {SearchOptions.TaskEntityId, db01.Identifier}}
+        Dim task As TaskItemComplete = connector.GetTasks(filter).Values.Single()
+        Assert.Equal(TaskStatus.TaskDone, task.State)
+        Assert.Equal("db01", task.EntityName)
+    End Sub
+
+    <Fact>
     Public Sub ReadsHostsWithDatastoresAndNetworksAndTheLibrary()
         Dim connector As MSHEnvironment = Connect()
 

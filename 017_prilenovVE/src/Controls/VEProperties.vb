@@ -529,6 +529,13 @@ Namespace Controls
                 Case VEStructureTypes.DataCenter
                     Dim datacenters As New SortedList(Of String, VEStructureItem)
                     CollectItems(m_Infrastructure, datacenters, VEStructureTypes.DataCenter)
+                    ' an infrastructure of hosts only: the datacenters of its hosts
+                    If datacenters.Count = 0 Then
+                        For Each host As VEStructureItem In GetHosts().Values
+                            Dim datacenter As VEStructureItem = m_Connector.GetObjectDatacenter(host)
+                            If datacenter IsNot Nothing AndAlso Not String.IsNullOrEmpty(datacenter.Identifier) Then datacenters(datacenter.Identifier) = datacenter
+                        Next
+                    End If
                     picked = SelectItem(itemType, datacenters, False)
                     If picked IsNot Nothing Then m_Properties.Datacenter = picked
                 Case VEStructureTypes.HostSystem

@@ -36,8 +36,8 @@ Namespace TabPages
 
         ''' <summary>
         ''' Keeps the new environment's address and port, and its account as the account chosen says:
-        ''' the environment's account for every user, the session account of this user, or, when every
-        ''' user gives his own, none (this user's is held for this run).
+        ''' the environment's account for every user, the session account of this user, or none when
+        ''' every user gives his own.
         ''' </summary>
         Public Overrides Function TreeNodeItemCreate(ByVal newExtension As Object) As Boolean
             Dim added As VirtualEnvironment = TryCast(newExtension, VirtualEnvironment)
@@ -51,8 +51,6 @@ Namespace TabPages
                     Using data As IDataAccess = VEDataAccessFactorySQL.GetInstance.GetDataAccess()
                         data.SetEnvironmentSessionAccount(Node.Id, vCCUser.GetUserIdentity().FullName, added.Username, vSecureIT.Encrypt(added.Password))
                     End Using
-                Case Else
-                    VEHelperClass.HoldEnvironmentAccount(Node.Id, added.Username, added.Password)
             End Select
             SaveSettings(settings)
             Return True

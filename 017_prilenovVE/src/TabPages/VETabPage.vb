@@ -163,10 +163,13 @@ Namespace TabPages
             Dim wizard As CreateVMWizard = NewWizard(environmentNode, Connector, Environment)
             Dim settings As DataSet = GetSettings()
             isCloneTemplate = settings.Tables(0).Select("SettingID = " & CInt(VESettings.CreateTemplateSettings)).Length = 0
+            ' the template's machine has the node's name
             If isCloneTemplate Then
                 wizard.Properties4Clone.LoadProperties(settings.Tables(0).Select())
+                wizard.Properties4Clone.VMName = Node.Text
             Else
                 wizard.Properties4Create.LoadProperties(settings)
+                wizard.Properties4Create.VMName = Node.Text
             End If
             Return wizard
         End Function
@@ -236,6 +239,12 @@ Namespace TabPages
             Catch ex As Exception
                 vCCException.LogError(vCCExceptionType.Error, ex, vCCExceptionSource.vVEGeneral, String.Format(New System.Resources.ResourceManager("prileno.vVEResources.MainStringResources", Assembly.Load("vVEResources")).GetString("ErrorOnEnvironment"), Node.Text, ex.Message), True)
             End Try
+        End Sub
+
+        ''' <summary>The screen lets go of the connector's shared events with the page.</summary>
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing Then ClearScreen()
+            MyBase.Dispose(disposing)
         End Sub
 
         Public Sub TabPageShow() Implements ITabPageBase.TabPageShow
