@@ -259,7 +259,11 @@ namespace CloudAdminCommon.Access
                         Stamp(c);
                         return s.AddNewConnection(parentId, c);
                     case ObjectTypes.vRD_CredentialsPublic:
-                        return s.AddNewCredential(parentId, new CredentialsParams { Name = item.Text, Description = item.Description, Private = item.Private, LastUpdate = DateTime.Now, LastUpdateBy = ConfigDb.CurrentUserName });
+                        // a new item has the default properties: an empty password, no prompt for it
+                        return s.AddNewCredential(parentId, new CredentialsParams
+                        {
+                            Name = item.Text, Description = item.Description, Private = item.Private, PasswordPrompt = false, Password = new byte[0], LastUpdate = DateTime.Now, LastUpdateBy = ConfigDb.CurrentUserName
+                        });
                     case ObjectTypes.vRD_ExternalApplications:
                         return s.AddNewExternalApplication(parentId, new ExternalAppParams { DisplayName = item.Text, ImageId = Image(item.ImageId, ImageIds.Application), LastUpdateBy = ConfigDb.CurrentUserName });
                     default:
@@ -308,18 +312,16 @@ namespace CloudAdminCommon.Access
         }
 
         /// <summary>
-        /// The protocol of the same name; None is the store's Default.
+        /// The protocol of the same value; None is the store's Default.
         /// </summary>
         private static ConnectionProtocol ToProtocol(ConnectionProtocols protocol)
         {
-            ConnectionProtocol value;
-            return Enum.TryParse(protocol.ToString(), out value) ? value : ConnectionProtocol.Default;
+            return (ConnectionProtocol)(int)protocol;
         }
 
         private static ConnectionProtocols ToProtocols(ConnectionProtocol protocol)
         {
-            ConnectionProtocols value;
-            return Enum.TryParse(protocol.ToString(), out value) ? value : ConnectionProtocols.None;
+            return Enum.IsDefined(typeof(ConnectionProtocols), (int)protocol) ? (ConnectionProtocols)(int)protocol : ConnectionProtocols.None;
         }
 
         public string PropertiesGet(Guid itemId, Guid propertiesId, string xmlData)
@@ -379,6 +381,12 @@ namespace CloudAdminCommon.Access
                     c.GeneralParams.DefaultProtocol = ToProtocol(p.Protocol);
                     c.GeneralParams.MACAddress = p.MacAddress;
                     c.GeneralParams.MgmtBoardUrl = p.Url;
+                    if (p.Port > 0)
+                    {
+                        // The store keeps a port per protocol: this one is the connection's own protocol's.
+                        c.ConnProtocol = c.GeneralParams.DefaultProtocol;
+                        c.Port = p.Port;
+                    }
                     Stamp(c);
                     s.SetConnection(id, c);
                     return Write(new ConnectionProperties { IpAddress = p.IpAddress });
@@ -427,6 +435,51 @@ namespace CloudAdminCommon.Access
                 });
             }
             return null;
+        }
+
+        #endregion
+
+        #region Logs
+
+        /// <summary>
+        /// The database store keeps the history of the connections opened and closed, and a logbook of each
+        /// server; the XML store keeps neither.
+        /// </summary>
+        public List<LogItem> LogsGet(LogTypes logType, Guid itemId)
+        {
+            var logs = new List<LogItem>();
+            SQLStoreProvider store = Store as SQLStoreProvider;
+            if (store != null && logType == LogTypes.History)
+                foreach (HistoryParams h in Call(s => store.GetHistory()))
+                    logs.Add(new LogItem
+                    {
+                        LogType = logType, LogId = Guid.NewGuid(), Timestamp = h.ConnectionDate, Username = h.ConsoleUser, Computer = h.ClientName,
+                        ItemId = DataAccessor.ToItemId(h.Id, (int)ObjectTypes.vRD_Connection), ItemName = h.ConnectionName,
+                        Action = h.Disconnect ? "Disconnect" : "Connect", Protocol = h.Protocol.ToString(), Destination = h.ServerName, UsedCred = h.UserName
+                    });
+            else if (store != null)
+                AddLogbook(logs, store, Get(itemId == Guid.Empty ? ConnectionManager.ID_CONNECTIONS_ROOT : itemId));
+            return logs;
+        }
+
+        /// <summary>
+        /// Adds the logbook of the connection, or of every connection below the folder.
+        /// </summary>
+        private void AddLogbook(List<LogItem> logs, SQLStoreProvider store, IBaseItem item)
+        {
+            int id;
+            ObjectTypes type;
+            if (item == null || !DataAccessor.FromItemId(item.ItemId, out id, out type))
+                return;
+            if (type != ObjectTypes.vRD_Connection)
+                GetChilds(item.ItemId).ForEach(child => AddLogbook(logs, store, child));
+            else
+                foreach (ServerLogData l in store.GetServerLogEntries(id))
+                    logs.Add(new LogItem
+                    {
+                        LogType = LogTypes.Computer, LogId = DataAccessor.ToItemId(l.LogId, 0), Timestamp = l.ServerLogDate, Username = l.Username, Details = l.Details,
+                        ItemId = item.ItemId, ItemName = item.Text
+                    });
         }
 
         #endregion

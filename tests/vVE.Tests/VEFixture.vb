@@ -50,6 +50,9 @@ Public NotInheritable Class VEFixture
     ''' <summary>The detail panel of the tree opened last.</summary>
     Public Shared Details As Panel
 
+    ''' <summary>The connection string of the run's database.</summary>
+    Public Shared ConnectionString As String
+
     Shared Sub New()
         Directory.SetCurrentDirectory(Bin)
         LicenseHandler.WebAppFolder = Bin
@@ -82,6 +85,7 @@ Public NotInheritable Class VEFixture
                 Call New MySqlCommand("DROP DATABASE IF EXISTS vve_desktop", connection).ExecuteNonQuery()
             End Using
             server.Database = "vve_desktop"
+            ConnectionString = server.ConnectionString
             InstallDb.GetStandardInstallHelper("vCCCommonLib.dll", "prileno.vCCCommonLib.sql.", True, String.Empty, server.ConnectionString).ExecuteDbScripts({"Schema.sql", "StoredProc.sql"}, True)
             GetXmlConfiguration.LoadConfiguration(server.ConnectionString, "Database")
 
@@ -351,7 +355,12 @@ Public NotInheritable Class VEFixture
 
     ''' <summary>A virtual machine or template of the environment's server, read anew.</summary>
     Public Shared Function VMNamed(ByVal environment As VirtualEnvironment, ByVal name As String) As VirtualMachine
-        Return Connect(environment).GetVirtualMachinesAndTemplates(True).Values.SingleOrDefault(Function(vm) vm.Name = name)
+        Return VMNamed(Connect(environment), name)
+    End Function
+
+    ''' <summary>A virtual machine or template of the connector's server, read anew.</summary>
+    Public Shared Function VMNamed(ByVal connector As VEConnector, ByVal name As String) As VirtualMachine
+        Return connector.GetVirtualMachinesAndTemplates(True).Values.SingleOrDefault(Function(vm) vm.Name = name)
     End Function
 
 #End Region
