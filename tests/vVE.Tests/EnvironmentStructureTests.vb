@@ -12,13 +12,8 @@ Public Class EnvironmentStructureTests
     Public Sub TheViewListsTheMachinesAndImportsTheHostsIntoTheTree(ByVal platform As String)
         VEFixture.OnWindowThread(Sub()
             Dim tree = VEFixture.OpenTree()
-            Dim environment As VirtualEnvironment = VEFixture.AddEnvironment(tree, platform)
-            Dim view As StructureObjectUI = VEFixture.Open(Of StructureObjectUI)(tree, {environment.DisplayName}, Function(v) VEFixture.Column(v, "ObjectName").Contains("web01"))
-
-            Assert.Single(VEFixture.Answering(DialogResult.Yes, Sub() VEFixture.Field(Of ToolStripItem)(view, "tsbImportStructure").PerformClick()))
-
-            Dim host As String = VEFixture.VMNamed(environment, "web01").VMHost.Name
-            VEFixture.WaitFor(Function() VEFixture.Node(tree, environment.DisplayName, host) IsNot Nothing)
+            ' the view lists the machines, its import adds their hosts to the tree
+            VEFixture.ImportHosts(tree, VEFixture.AddEnvironment(tree, platform))
         End Sub)
     End Sub
 
@@ -55,12 +50,7 @@ Public Class EnvironmentStructureTests
             ' the user ticks the machine's box
             DirectCast(flex, DataGridView).Rows(row - flex.Rows.Fixed).Cells(flex.Cols("SelectCol").Index - flex.Cols.Fixed).Value = True
             Using user As New WizardUser
-                user.Then(Of DialogWizardTemplate)(Sub(w)
-                                                       WizardUser.Find(Of TextBox)(w, "txtName").Text = "db02"
-                                                       WizardUser.Click(w.buttonNext)
-                                                   End Sub)
-                user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.BrowseTarget(w, VEStructureTypes.Datastore))
-                user.Then("SelectStorageAndDatastore", Sub(d) WizardUser.Click(WizardUser.Find(Of Button)(d, "m_OkButton")))
+                user.CloneNamed("db02")
                 For i As Integer = 1 To 3
                     user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.Click(w.buttonNext))
                 Next

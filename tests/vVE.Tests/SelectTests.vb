@@ -105,13 +105,7 @@ Public Class SelectTests
                                             End Sub)
                 user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.BrowseTarget(w, VEStructureTypes.Datastore))
                 user.Then("SelectStorageAndDatastore", Sub(d) WizardUser.Click(WizardUser.Find(Of Button)(d, "m_OkButton")))
-                user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.BrowseTarget(w, VEStructureTypes.Volume))
-                user.Then(Of prileno.vVE.Dialogs.SelectDiskVolumeAndPath)(Sub(d)
-                                                                               Dim folders As TreeView = WizardUser.Find(Of TreeView)(d, "m_FolderPathTreeView")
-                                                                               folders.Nodes(0).Expand()
-                                                                               folders.SelectedNode = folders.Nodes(0).Nodes(0)
-                                                                               WizardUser.Click(WizardUser.Find(Of Button)(d, "m_OkButton"))
-                                                                           End Sub)
+                user.PickVolumeFolder()
                 For i As Integer = 1 To 3
                     user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.Click(w.buttonNext))
                 Next

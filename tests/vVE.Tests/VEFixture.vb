@@ -243,6 +243,18 @@ Public NotInheritable Class VEFixture
         Return environment
     End Function
 
+    ''' <summary>
+    ''' The environment's infrastructure view, once it lists web01, imports the structure into the
+    ''' tree; gives the name of web01's host once its node is below the environment's.
+    ''' </summary>
+    Public Shared Function ImportHosts(ByVal tree As TopicTreeViewControl, ByVal environment As VirtualEnvironment) As String
+        Dim view As StructureObjectUI = Open(Of StructureObjectUI)(tree, {environment.DisplayName}, Function(v) Column(v, "ObjectName").Contains("web01"))
+        Assert.Single(Answering(DialogResult.Yes, Sub() Field(Of ToolStripItem)(view, "tsbImportStructure").PerformClick()))
+        Dim host As String = VMNamed(environment, "web01").VMHost.Name
+        WaitFor(Function() Node(tree, environment.DisplayName, host) IsNot Nothing)
+        Return host
+    End Function
+
     ''' <summary>Selects the node and runs the tree's command for a new item of that kind.</summary>
     Public Shared Sub NewItem(ByVal tree As TopicTreeViewControl, ByVal parent As String, ByVal kind As String)
         tree.TreeViewDataItems.SelectedNode = Node(tree, parent)
@@ -267,13 +279,7 @@ Public NotInheritable Class VEFixture
             user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.BrowseTarget(w, VEStructureTypes.Datastore))
             user.Then("SelectStorageAndDatastore", Sub(d) WizardUser.Click(WizardUser.Find(Of Button)(d, "m_OkButton")))
             If hyperV Then
-                user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.BrowseTarget(w, VEStructureTypes.Volume))
-                user.Then(Of prileno.vVE.Dialogs.SelectDiskVolumeAndPath)(Sub(d)
-                                                                               Dim folders As TreeView = WizardUser.Find(Of TreeView)(d, "m_FolderPathTreeView")
-                                                                               folders.Nodes(0).Expand()
-                                                                               folders.SelectedNode = folders.Nodes(0).Nodes(0)
-                                                                               WizardUser.Click(WizardUser.Find(Of Button)(d, "m_OkButton"))
-                                                                           End Sub)
+                user.PickVolumeFolder()
             End If
             user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.Click(w.buttonNext))
             user.Then(Of DialogWizardTemplate)(Sub(w)

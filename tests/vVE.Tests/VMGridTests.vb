@@ -12,10 +12,7 @@ Public Class VMGridTests
         VEFixture.OnWindowThread(Sub()
             Dim tree = VEFixture.OpenTree()
             Dim environment As VirtualEnvironment = VEFixture.AddEnvironment(tree, platform)
-            Dim view As StructureObjectUI = VEFixture.Open(Of StructureObjectUI)(tree, {environment.DisplayName}, Function(v) VEFixture.Column(v, "ObjectName").Contains("web01"))
-            Assert.Single(VEFixture.Answering(DialogResult.Yes, Sub() VEFixture.Field(Of ToolStripItem)(view, "tsbImportStructure").PerformClick()))
-            Dim host As String = VEFixture.VMNamed(environment, "web01").VMHost.Name
-            VEFixture.WaitFor(Function() VEFixture.Node(tree, environment.DisplayName, host) IsNot Nothing)
+            Dim host As String = VEFixture.ImportHosts(tree, environment)
             ' the machines of an ESX host; every machine of a Hyper-V environment
             Dim machines As List(Of VirtualMachine) = VEFixture.Connect(environment).GetVirtualMachines(True).Values.Where(Function(vm) platform = "Hyper-V" OrElse vm.VMHost.Name = host).ToList()
 

@@ -96,12 +96,7 @@ Public Class VMTests
             Dim environment As VirtualEnvironment = VEFixture.AddEnvironment(tree, "ESX")
             Dim tab As ServerClientUI = VEFixture.AddMachine(tree, environment, "web01")
             Using user As New WizardUser
-                user.Then(Of DialogWizardTemplate)(Sub(w)
-                                                       WizardUser.Find(Of TextBox)(w, "txtName").Text = "web02"
-                                                       WizardUser.Click(w.buttonNext)
-                                                   End Sub)
-                user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.BrowseTarget(w, VEStructureTypes.Datastore))
-                user.Then("SelectStorageAndDatastore", Sub(d) WizardUser.Click(WizardUser.Find(Of Button)(d, "m_OkButton")))
+                user.CloneNamed("web02")
                 For i As Integer = 1 To 3
                     user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.Click(w.buttonNext))
                 Next

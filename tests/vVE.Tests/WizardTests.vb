@@ -69,12 +69,7 @@ Public Class WizardTests
             Dim outOfRange As List(Of String) = Nothing
             Dim clamped As String = Nothing
             Using user As New WizardUser
-                user.Then(Of DialogWizardTemplate)(Sub(w)
-                                                       WizardUser.Find(Of TextBox)(w, "txtName").Text = "db02"
-                                                       WizardUser.Click(w.buttonNext)
-                                                   End Sub)
-                user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.BrowseTarget(w, VEStructureTypes.Datastore))
-                user.Then("SelectStorageAndDatastore", Sub(d) WizardUser.Click(WizardUser.Find(Of Button)(d, "m_OkButton")))
+                user.CloneNamed("db02")
                 user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.Click(w.buttonNext))
                 user.Then(Of DialogWizardTemplate)(Sub(w)
                                                        Dim page As WindowsGuestIPv4SettingsPage = WizardUser.Page(Of WindowsGuestIPv4SettingsPage)(w)

@@ -87,6 +87,27 @@ Public NotInheritable Class WizardUser
         Return found
     End Function
 
+    ''' <summary>The first steps of a clone wizard: the new machine's name, then the first datastore picked.</summary>
+    Public Function CloneNamed(ByVal name As String) As WizardUser
+        [Then](Of prileno.vCCCommonLib.Dialogs.DialogWizardTemplate)(Sub(w)
+                                                                          Find(Of TextBox)(w, "txtName").Text = name
+                                                                          Click(w.buttonNext)
+                                                                      End Sub)
+        [Then](Of prileno.vCCCommonLib.Dialogs.DialogWizardTemplate)(Sub(w) BrowseTarget(w, prileno.vVE.VEStructureTypes.Datastore))
+        Return [Then]("SelectStorageAndDatastore", Sub(d) Click(Find(Of Button)(d, "m_OkButton")))
+    End Function
+
+    ''' <summary>The Hyper-V volume of the target: the first folder of the host's first volume.</summary>
+    Public Function PickVolumeFolder() As WizardUser
+        [Then](Of prileno.vCCCommonLib.Dialogs.DialogWizardTemplate)(Sub(w) BrowseTarget(w, prileno.vVE.VEStructureTypes.Volume))
+        Return [Then](Of prileno.vVE.Dialogs.SelectDiskVolumeAndPath)(Sub(d)
+                                                                           Dim folders As TreeView = Find(Of TreeView)(d, "m_FolderPathTreeView")
+                                                                           folders.Nodes(0).Expand()
+                                                                           folders.SelectedNode = folders.Nodes(0).Nodes(0)
+                                                                           Click(Find(Of Button)(d, "m_OkButton"))
+                                                                       End Sub)
+    End Function
+
     ''' <summary>Clicks the browse button of that row of the target (VEProperties) shown on the form.</summary>
     Public Shared Sub BrowseTarget(ByVal form As Form, ByVal row As prileno.vVE.VEStructureTypes)
         Click(All(Of Button)(Page(Of prileno.vVE.Controls.VEProperties)(form)).First(Function(b) row.Equals(b.Tag)))
