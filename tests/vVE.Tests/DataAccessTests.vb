@@ -14,15 +14,20 @@ Imports prileno.vVE.vVM
 ''' The vVE module's data in database mode: the program on a new database (the MariaDB of
 ''' PRILENO_TEST_DB, database vve_data_test) with the core tables and the module's own install. The
 ''' vVE data access (004, System.Data.SqlClient) reaches it on the same connection string through the
-''' SQL Server stand-in (stubs/SqlServer), which .ci/run starts beside MariaDB.
+''' SQL Server stand-in (stubs/SqlServer), which .ci/run starts beside MariaDB. Each test runs on
+''' the run's window thread, where the connectors report.
 ''' </summary>
 Public Class DataAccessTests
     Implements IDisposable
 
-    Private ReadOnly m_Module As vVEModuleConstructor
-    Private ReadOnly m_ConnectionString As String
+    Private m_Module As vVEModuleConstructor
+    Private m_ConnectionString As String
 
     Public Sub New()
+        VEFixture.OnWindowThread(AddressOf NewDatabase)
+    End Sub
+
+    Private Sub NewDatabase()
         m_Module = DirectCast(VEFixture.LoadModule().ModuleData.ModuleOriginal, vVEModuleConstructor)
         Dim server As New MySqlConnectionStringBuilder(Environment.GetEnvironmentVariable("PRILENO_TEST_DB")) With {.Database = String.Empty}
         Using connection As New MySqlConnection(server.ConnectionString)
@@ -43,11 +48,9 @@ Public Class DataAccessTests
         Assert.True(m_Module.InitializeModule())
     End Sub
 
-    ''' <summary>Back to file mode, where the other tests run.</summary>
+    ''' <summary>Back to the run's database, where the other tests run.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        GetXmlConfiguration.LoadConfiguration(String.Empty)
-        GetXmlConfiguration.FileMode = True
-        m_Module.InitializeModule()
+        VEFixture.OnWindowThread(Sub() UseDatabase(VEFixture.ConnectionString))
     End Sub
 
     Private Shared Function NewItem(ByVal name As String, ByVal type As prileno.vCCAPI.ObjectTypes) As Integer
@@ -70,38 +73,44 @@ Public Class DataAccessTests
 
     <Fact>
     Public Sub ASettingWrittenIsReadBackUnderItsEnvironmentType()
-        Dim environment As Integer = NewItem("esx01", prileno.vCCAPI.ObjectTypes.vVE_ESXEnvironment)
-        SetSetting(environment, VirtualEnvironmentType.ESX, VESettings.ServerAddress, "esx01")
-        SetSetting(environment, VirtualEnvironmentType.ESX, VESettings.Port, "443")
-        SetSetting(environment, VirtualEnvironmentType.ESX, VESettings.ServerAddress, "esx02.contoso.com")
+        VEFixture.OnWindowThread(Sub()
+            Dim environment As Integer = NewItem("esx01", prileno.vCCAPI.ObjectTypes.vVE_ESXEnvironment)
+            SetSetting(environment, VirtualEnvironmentType.ESX, VESettings.ServerAddress, "esx01")
+            SetSetting(environment, VirtualEnvironmentType.ESX, VESettings.Port, "443")
+            SetSetting(environment, VirtualEnvironmentType.ESX, VESettings.ServerAddress, "esx02.contoso.com")
 
-        Assert.Equal(New Dictionary(Of VESettings, String) From {{VESettings.ServerAddress, "esx02.contoso.com"}, {VESettings.Port, "443"}}, Settings(environment, VirtualEnvironmentType.ESX))
-        Assert.Empty(Settings(environment, VirtualEnvironmentType.MSH))
+            Assert.Equal(New Dictionary(Of VESettings, String) From {{VESettings.ServerAddress, "esx02.contoso.com"}, {VESettings.Port, "443"}}, Settings(environment, VirtualEnvironmentType.ESX))
+            Assert.Empty(Settings(environment, VirtualEnvironmentType.MSH))
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub TheEsxModuleIsInUseOnceAnEsxEnvironmentIsKept()
-        Dim esx As New vVEESXModuleConstructor
-        Assert.False(esx.IsInUse())
+        VEFixture.OnWindowThread(Sub()
+            Dim esx As New vVEESXModuleConstructor
+            Assert.False(esx.IsInUse())
 
-        SetSetting(NewItem("vmm01", prileno.vCCAPI.ObjectTypes.vVE_MSHEnvironment), VirtualEnvironmentType.MSH, VESettings.ServerAddress, "vmm01")
-        Assert.False(esx.IsInUse())
-        SetSetting(NewItem("esx01", prileno.vCCAPI.ObjectTypes.vVE_ESXEnvironment), VirtualEnvironmentType.ESX, VESettings.ServerAddress, "esx01")
-        Assert.True(esx.IsInUse())
+            SetSetting(NewItem("vmm01", prileno.vCCAPI.ObjectTypes.vVE_MSHEnvironment), VirtualEnvironmentType.MSH, VESettings.ServerAddress, "vmm01")
+            Assert.False(esx.IsInUse())
+            SetSetting(NewItem("esx01", prileno.vCCAPI.ObjectTypes.vVE_ESXEnvironment), VirtualEnvironmentType.ESX, VESettings.ServerAddress, "esx01")
+            Assert.True(esx.IsInUse())
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub TheSessionAccountIsKeptPerUser()
-        Using data As IDataAccess = VEDataAccessFactorySQL.GetInstance().GetDataAccess()
-            Assert.Null(data.GetEnvironmentSessionAccount(7, "CONTOSO\alice"))
-            Assert.True(data.SetEnvironmentSessionAccount(7, "CONTOSO\alice", "alice", "first"))
-            Assert.True(data.SetEnvironmentSessionAccount(7, "CONTOSO\alice", "alice.admin", "Pa55word"))
+        VEFixture.OnWindowThread(Sub()
+            Using data As IDataAccess = VEDataAccessFactorySQL.GetInstance().GetDataAccess()
+                Assert.Null(data.GetEnvironmentSessionAccount(7, "CONTOSO\alice"))
+                Assert.True(data.SetEnvironmentSessionAccount(7, "CONTOSO\alice", "alice", "first"))
+                Assert.True(data.SetEnvironmentSessionAccount(7, "CONTOSO\alice", "alice.admin", "Pa55word"))
 
-            Dim account As VirtualEnvironment = data.GetEnvironmentSessionAccount(7, "CONTOSO\alice")
-            Assert.Equal({7, 7}, {account.DBIndex, account.Index})
-            Assert.Equal({"alice.admin", "Pa55word"}, {account.Username, account.Password})
-            Assert.Null(data.GetEnvironmentSessionAccount(7, "CONTOSO\bob"))
-        End Using
+                Dim account As VirtualEnvironment = data.GetEnvironmentSessionAccount(7, "CONTOSO\alice")
+                Assert.Equal({7, 7}, {account.DBIndex, account.Index})
+                Assert.Equal({"alice.admin", "Pa55word"}, {account.Username, account.Password})
+                Assert.Null(data.GetEnvironmentSessionAccount(7, "CONTOSO\bob"))
+            End Using
+        End Sub)
     End Sub
 
     ''' <summary>
@@ -110,23 +119,25 @@ Public Class DataAccessTests
     ''' </summary>
     <Fact>
     Public Sub AssignmentsOffersOnlyTheMachinesNotAssignedYet()
-        Dim environment As VirtualEnvironment = VEFixture.NewEsxEnvironment()
-        environment.DBIndex = NewItem(environment.DisplayName, prileno.vCCAPI.ObjectTypes.vVE_ESXEnvironment)
-        environment.Index = environment.DBIndex
-        Dim connector As New ESXEnvironment(environment)
-        Assert.True(connector.ConnectEnvironment(environment))
-        Dim objects As New Dictionary(Of Integer, String) From {{NewItem("web01", prileno.vCCAPI.ObjectTypes.vRD_Connection), "web01"}, {NewItem("db01", prileno.vCCAPI.ObjectTypes.vRD_Connection), "db01"}}
-        Dim db01 As Integer = objects.Keys.Last()
-        SetSetting(db01, VirtualEnvironmentType.ESX, VESettings.ClientServerEnvironmentID, environment.DBIndex.ToString())
-        SetSetting(db01, VirtualEnvironmentType.ESX, VESettings.ClientServerVMIdentifier, VEFixture.VMNamed(connector, "db01").Identifier)
+        VEFixture.OnWindowThread(Sub()
+            Dim environment As VirtualEnvironment = VEFixture.NewEsxEnvironment()
+            environment.DBIndex = NewItem(environment.DisplayName, prileno.vCCAPI.ObjectTypes.vVE_ESXEnvironment)
+            environment.Index = environment.DBIndex
+            Dim connector As New ESXEnvironment(environment)
+            Assert.True(connector.ConnectEnvironment(environment))
+            Dim objects As New Dictionary(Of Integer, String) From {{NewItem("web01", prileno.vCCAPI.ObjectTypes.vRD_Connection), "web01"}, {NewItem("db01", prileno.vCCAPI.ObjectTypes.vRD_Connection), "db01"}}
+            Dim db01 As Integer = objects.Keys.Last()
+            SetSetting(db01, VirtualEnvironmentType.ESX, VESettings.ClientServerEnvironmentID, environment.DBIndex.ToString())
+            SetSetting(db01, VirtualEnvironmentType.ESX, VESettings.ClientServerVMIdentifier, VEFixture.VMNamed(connector, "db01").Identifier)
 
-        Dim assigned As VirtualMachine = Assign(connector, environment, objects).Single()
-        Assert.Equal({"web01", VEFixture.VMNamed(connector, "web01").Identifier}, {assigned.Name, assigned.Identifier})
-        Assert.Equal(objects.Keys.First(), assigned.DBIndex)
+            Dim assigned As VirtualMachine = Assign(connector, environment, objects).Single()
+            Assert.Equal({"web01", VEFixture.VMNamed(connector, "web01").Identifier}, {assigned.Name, assigned.Identifier})
+            Assert.Equal(objects.Keys.First(), assigned.DBIndex)
 
-        SetSetting(assigned.DBIndex, VirtualEnvironmentType.ESX, VESettings.ClientServerEnvironmentID, environment.DBIndex.ToString())
-        SetSetting(assigned.DBIndex, VirtualEnvironmentType.ESX, VESettings.ClientServerVMIdentifier, assigned.Identifier)
-        Assert.Empty(Assign(connector, environment, objects))
+            SetSetting(assigned.DBIndex, VirtualEnvironmentType.ESX, VESettings.ClientServerEnvironmentID, environment.DBIndex.ToString())
+            SetSetting(assigned.DBIndex, VirtualEnvironmentType.ESX, VESettings.ClientServerVMIdentifier, assigned.Identifier)
+            Assert.Empty(Assign(connector, environment, objects))
+        End Sub)
     End Sub
 
     ''' <summary>
@@ -150,36 +161,37 @@ Public Class DataAccessTests
     ''' </summary>
     <Fact>
     Public Sub AHyperVCloneKeepsItsNetworkScriptAndTheFollowUpRunsIt()
-        Dim environment As VirtualEnvironment = Nothing
-        Dim connector As VEConnector = VEFixture.Connect("Hyper-V", environment)
-        Dim hv01 As VEHost = VEFixture.VMNamed(connector, "web01").VMHost
-        Dim sources As New PropertiesToCommit(VirtualEnvironmentType.MSH)
-        sources.VirtualMachineItem = New VEStructureItem("db01", VEFixture.VMNamed(connector, "db01").Identifier, VEStructureTypes.VirtualMachine)
-        sources.Host = New VEStructureItem(hv01.Name, hv01.HostIdentifier, VEStructureTypes.VMHost)
-        sources.VMName = "db02"
-        sources.SCVMMFilePath = "C:\VMs"
-        sources.TreenodeItemID = NewItem("db02", prileno.vCCAPI.ObjectTypes.vRD_Connection)
-        Dim production As VEStructureItem = connector.GetEnvironmentInfrastructure().Values.Single(Function(h) h.Name = "HV01").Networks.Values.Single(Function(n) n.Name = "Production")
-        sources.Networks.Add(0, New NetworkAdapterOptions With {.Network = production, .UseMACAddress = True, .MACAddress = "00:1D:D8:B7:1C:05"})
-        Dim taskIdentifier As String = Nothing
+        VEFixture.OnWindowThread(Sub()
+            Dim connector As VEConnector = VEFixture.Connect(VEFixture.NewHyperVEnvironment())
+            Dim hv01 As VEHost = VEFixture.VMNamed(connector, "web01").VMHost
+            Dim sources As New PropertiesToCommit(VirtualEnvironmentType.MSH)
+            sources.VirtualMachineItem = New VEStructureItem("db01", VEFixture.VMNamed(connector, "db01").Identifier, VEStructureTypes.VirtualMachine)
+            sources.Host = New VEStructureItem(hv01.Name, hv01.HostIdentifier, VEStructureTypes.VMHost)
+            sources.VMName = "db02"
+            sources.SCVMMFilePath = "C:\VMs"
+            sources.TreenodeItemID = NewItem("db02", prileno.vCCAPI.ObjectTypes.vRD_Connection)
+            Dim production As VEStructureItem = connector.GetEnvironmentInfrastructure().Values.Single(Function(h) h.Name = "HV01").Networks.Values.Single(Function(n) n.Name = "Production")
+            sources.Networks.Add(0, New NetworkAdapterOptions With {.Network = production, .UseMACAddress = True, .MACAddress = "00:1D:D8:B7:1C:05"})
+            Dim taskIdentifier As String = Nothing
 
-        Assert.Equal(CloneCreateResults.Complete, connector.CloneVM(sources, taskIdentifier))
-        Assert.Contains("New-SCVirtualNetworkAdapter", Settings(sources.TreenodeItemID, VirtualEnvironmentType.MSH)(VESettings.ssCloneVMFollowUpActionCommands))
+            Assert.Equal(CloneCreateResults.Complete, connector.CloneVM(sources, taskIdentifier))
+            Assert.Contains("New-SCVirtualNetworkAdapter", Settings(sources.TreenodeItemID, VirtualEnvironmentType.MSH)(VESettings.ssCloneVMFollowUpActionCommands))
 
-        ' the jobs' monitoring runs the follow-up and ends with the last job
-        Dim monitoring As FieldInfo = GetType(MSHEnvironment).GetField("m_bgwMonitoringJob", BindingFlags.NonPublic Or BindingFlags.Static)
-        VEFixture.WaitFor(Function() Not DirectCast(monitoring.GetValue(Nothing), ComponentModel.BackgroundWorker).IsBusy)
-        Assert.Contains(VEFixture.VMNamed(connector, "db02").NetworkAdapter.Values, Function(nic) nic.MACAddress = "00:1D:D8:B7:1C:05")
+            ' the jobs' monitoring runs the follow-up once the clone job is done: the machine gets its card
+            VEFixture.WaitFor(Function() If(VEFixture.VMNamed(connector, "db02")?.NetworkAdapter.Values.Any(Function(nic) nic.MACAddress = "00:1D:D8:B7:1C:05"), False), "the card of the follow-up")
+        End Sub)
     End Sub
 
     <Fact>
     Public Sub AWrongPasswordEndsInTheLoginFailureWithoutWaiting()
-        UseDatabase(New MySqlConnectionStringBuilder(m_ConnectionString) With {.Password = "wrong"}.ConnectionString)
-        Dim watch As Stopwatch = Stopwatch.StartNew()
+        VEFixture.OnWindowThread(Sub()
+            UseDatabase(New MySqlConnectionStringBuilder(m_ConnectionString) With {.Password = "wrong"}.ConnectionString)
+            Dim watch As Stopwatch = Stopwatch.StartNew()
 
-        Dim failure As SqlException = Assert.Throws(Of SqlException)(Function() New vVEESXModuleConstructor().IsInUse())
-        Assert.Equal(18456, failure.Number)
-        Assert.InRange(watch.Elapsed.TotalSeconds, 0, 10)
+            Dim failure As SqlException = Assert.Throws(Of SqlException)(Function() New vVEESXModuleConstructor().IsInUse())
+            Assert.Equal(18456, failure.Number)
+            Assert.InRange(watch.Elapsed.TotalSeconds, 0, 10)
+        End Sub)
     End Sub
 
 End Class
