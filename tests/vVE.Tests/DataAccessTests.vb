@@ -29,14 +29,7 @@ Public Class DataAccessTests
 
     Private Sub NewDatabase()
         m_Module = DirectCast(VEFixture.LoadModule().ModuleData.ModuleOriginal, vVEModuleConstructor)
-        Dim server As New MySqlConnectionStringBuilder(Environment.GetEnvironmentVariable("PRILENO_TEST_DB")) With {.Database = String.Empty}
-        Using connection As New MySqlConnection(server.ConnectionString)
-            connection.Open()
-            Call New MySqlCommand("DROP DATABASE IF EXISTS vve_data_test", connection).ExecuteNonQuery()
-        End Using
-        server.Database = "vve_data_test"
-        m_ConnectionString = server.ConnectionString
-        InstallDb.GetStandardInstallHelper("vCCCommonLib.dll", "prileno.vCCCommonLib.sql.", True, String.Empty, m_ConnectionString).ExecuteDbScripts({"Schema.sql", "StoredProc.sql"}, True)
+        m_ConnectionString = VEFixture.NewCoreDatabase("vve_data_test")
         Assert.True(m_Module.InstallModule(m_ConnectionString, String.Empty, DatabaseVersions.None, True))
         UseDatabase(m_ConnectionString)
     End Sub

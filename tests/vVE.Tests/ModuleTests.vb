@@ -36,24 +36,18 @@ Public Class ModuleTests
 
     Private Shared Sub InstallsItsDatabaseAndThenCountsAsInstalled()
         Dim ve As vVEModuleConstructor = DirectCast(VEFixture.LoadModule().ModuleData.ModuleOriginal, vVEModuleConstructor)
-        Dim server As New MySqlConnectionStringBuilder(Environment.GetEnvironmentVariable("PRILENO_TEST_DB")) With {.Database = String.Empty}
-        Using connection As New MySqlConnection(server.ConnectionString)
-            connection.Open()
-            Call New MySqlCommand("DROP DATABASE IF EXISTS vve_test", connection).ExecuteNonQuery()
-        End Using
-        server.Database = "vve_test"
-        InstallDb.GetStandardInstallHelper("vCCCommonLib.dll", "prileno.vCCCommonLib.sql.", True, String.Empty, server.ConnectionString).ExecuteDbScripts({"Schema.sql", "StoredProc.sql"}, True)
+        Dim connectionString As String = VEFixture.NewCoreDatabase("vve_test")
 
         Assert.Equal(InstallValidation.NotInstalled, ve.CheckModuleVersion(DatabaseVersions.None))
-        Assert.True(ve.InstallModule(server.ConnectionString, String.Empty, DatabaseVersions.None, True))
+        Assert.True(ve.InstallModule(connectionString, String.Empty, DatabaseVersions.None, True))
 
         Dim installed As String
-        Using connection As New MySqlConnection(server.ConnectionString)
+        Using connection As New MySqlConnection(connectionString)
             connection.Open()
             installed = CStr(New MySqlCommand("SELECT Version FROM vConsoleModuleVersions WHERE ModuleId = " & CInt(ModuleTypes.VE), connection).ExecuteScalar())
         End Using
         Assert.Equal(InstallValidation.SameVersion, ve.CheckModuleVersion(installed))
-        Dim provider As New DbProviderSql(server.ConnectionString)
+        Dim provider As New DbProviderSql(connectionString)
         provider.SetCommand("vVEGetSettings")
         provider.AddParameter("@ObjectID", DbType.Int32, 4, 1)
         provider.AddParameter("@Type", DbType.Int32, 4, CInt(VirtualEnvironmentType.VMware))

@@ -79,15 +79,8 @@ Public NotInheritable Class VEFixture
     Public Shared Function LoadModule() As IModuleComplete
         If s_Module Is Nothing Then
             prileno.vCCAPI.Common.DesktopAccessor.DesktopInterface = New TestDesktop()
-            Dim server As New MySqlConnectionStringBuilder(Environment.GetEnvironmentVariable("PRILENO_TEST_DB")) With {.Database = String.Empty}
-            Using connection As New MySqlConnection(server.ConnectionString)
-                connection.Open()
-                Call New MySqlCommand("DROP DATABASE IF EXISTS vve_desktop", connection).ExecuteNonQuery()
-            End Using
-            server.Database = "vve_desktop"
-            ConnectionString = server.ConnectionString
-            InstallDb.GetStandardInstallHelper("vCCCommonLib.dll", "prileno.vCCCommonLib.sql.", True, String.Empty, server.ConnectionString).ExecuteDbScripts({"Schema.sql", "StoredProc.sql"}, True)
-            GetXmlConfiguration.LoadConfiguration(server.ConnectionString, "Database")
+            ConnectionString = NewCoreDatabase("vve_desktop")
+            GetXmlConfiguration.LoadConfiguration(ConnectionString, "Database")
 
             Dim modules As New List(Of IModuleComplete)
             SetModuleAccessorField("m_Modules", modules)
@@ -100,7 +93,7 @@ Public NotInheritable Class VEFixture
             Next
             Assert.True(CBool(GetType(ModuleAccessor).GetMethod("LoadModulesByList", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, New Object() {licensed, True, modules, New List(Of IModuleComplete)})))
             Dim ve As IModuleComplete = ModuleAccessor.GetModule(ModuleTypes.VE)
-            Assert.True(DirectCast(ve.ModuleData.ModuleOriginal, IModuleInstall).InstallModule(server.ConnectionString, String.Empty, DatabaseVersions.None, True))
+            Assert.True(DirectCast(ve.ModuleData.ModuleOriginal, IModuleInstall).InstallModule(ConnectionString, String.Empty, DatabaseVersions.None, True))
 
             SecurityDb.AddSecurityGroupUser(New SecurityGroupUser With {.GroupId = -1, .Username = "tester", .UserType = SecurityGroupUserTypes.InternalUsername})
             s_Tester = New vCCPrincipal(New vCCIdentity(vCCAuthType.StandaloneUsernamePassword, True, "tester", String.Empty, String.Empty))
@@ -112,6 +105,18 @@ Public NotInheritable Class VEFixture
         ' each test runs on a thread of its own
         Thread.CurrentPrincipal = s_Tester
         Return s_Module
+    End Function
+
+    ''' <summary>A new database of that name on the run's server with the core's tables and procedures; gives its connection string.</summary>
+    Public Shared Function NewCoreDatabase(ByVal name As String) As String
+        Dim server As New MySqlConnectionStringBuilder(Environment.GetEnvironmentVariable("PRILENO_TEST_DB")) With {.Database = String.Empty}
+        Using connection As New MySqlConnection(server.ConnectionString)
+            connection.Open()
+            Call New MySqlCommand("DROP DATABASE IF EXISTS " & name, connection).ExecuteNonQuery()
+        End Using
+        server.Database = name
+        InstallDb.GetStandardInstallHelper("vCCCommonLib.dll", "prileno.vCCCommonLib.sql.", True, String.Empty, server.ConnectionString).ExecuteDbScripts({"Schema.sql", "StoredProc.sql"}, True)
+        Return server.ConnectionString
     End Function
 
     ''' <summary>
