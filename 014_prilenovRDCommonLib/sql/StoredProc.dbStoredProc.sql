@@ -1,7 +1,8 @@
 -- Stored procedures of the vRD store (MariaDB). InstallDb runs this file batch by batch; a line
 -- holding only GO ends a batch. Parameters carry the names the code binds (@Name -> Name), so
 -- columns are always written with their table alias. UserN is the logged-on user: his private
--- credentials, his default connection and his sorting. Dates are kept in UTC.
+-- credentials, his default connection and his sorting. Dates are kept in UTC, a server's logbook
+-- in local time (its reader shows the time as it is).
 
 -- index table and tree
 
@@ -485,7 +486,7 @@ GO
 
 -- LogId 0: a new entry.
 CREATE OR REPLACE PROCEDURE vRDSaveServerLogEntry(ServerId INT, LogId INT, Username VARCHAR(100), Details VARCHAR(500))
-    INSERT INTO vRDLogbook (LogId, ServerId, Username, Details, LogDateTime) VALUES (NULLIF(LogId, 0), ServerId, Username, Details, UTC_TIMESTAMP())
+    INSERT INTO vRDLogbook (LogId, ServerId, Username, Details, LogDateTime) VALUES (NULLIF(LogId, 0), ServerId, Username, Details, NOW())
     ON DUPLICATE KEY UPDATE Username = VALUES(Username), Details = VALUES(Details)
 GO
 

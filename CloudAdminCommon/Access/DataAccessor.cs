@@ -464,7 +464,8 @@ namespace CloudAdminCommon.Access
                 else
                     logs = Items.LogsGet(logType, itemId);
             }
-            return logs.FindAll(l => l.LogType == logType && (itemId == Guid.Empty || l.ItemId == itemId)
+            // The store hands back the logbooks of a folder's connections for the folder's id.
+            return logs.FindAll(l => l.LogType == logType && (itemId == Guid.Empty || l.ItemId == itemId || logType == LogTypes.Computer)
                 && l.Timestamp >= from && l.Timestamp <= to
                 && Matches(itemName, l.ItemName) && Matches(username, l.Username) && Matches(computer, l.Computer));
         }

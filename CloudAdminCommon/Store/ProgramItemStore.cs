@@ -341,6 +341,8 @@ namespace CloudAdminCommon.Access
                 p.Protocol = ToProtocols(c.GeneralParams.DefaultProtocol);
                 p.MacAddress = c.GeneralParams.MACAddress;
                 p.Url = c.GeneralParams.MgmtBoardUrl;
+                c.ConnProtocol = c.GeneralParams.DefaultProtocol;
+                p.Port = c.Port;
                 return Write(p);
             }
             if (propertiesId == NodeRolePropertyIds.CredentialProperties && type == ObjectTypes.vRD_CredentialsPublic)
@@ -377,11 +379,14 @@ namespace CloudAdminCommon.Access
                     ConnectionParams c = s.GetConnection(id);
                     if (c == null)
                         return null;
+                    // The port read with the properties is the one of the protocol before a change.
+                    c.ConnProtocol = c.GeneralParams.DefaultProtocol;
+                    int port = c.Port;
                     c.GeneralParams.ServerName = p.Destination;
                     c.GeneralParams.DefaultProtocol = ToProtocol(p.Protocol);
                     c.GeneralParams.MACAddress = p.MacAddress;
                     c.GeneralParams.MgmtBoardUrl = p.Url;
-                    if (p.Port > 0)
+                    if (p.Port > 0 && p.Port != port)
                     {
                         // The store keeps a port per protocol: this one is the connection's own protocol's.
                         c.ConnProtocol = c.GeneralParams.DefaultProtocol;

@@ -59,11 +59,38 @@ namespace CloudAdminPSModule.Tests
         {
             string output = RunOnDatabase("$s = [prileno.vRDCommonLib.StoreManager]::StoreProvider\n$id = [BitConverter]::ToInt32($c.ItemId.ToByteArray(), 0)\n" +
                 "[void]$s.OpenConnection(); $s.AddNewHistoryItem($s.GetConnection($id), $false, 'pc1'); [void]$s.CloseConnection()\n$s.SaveServerLogEntry($id, 0, 'bob', 'disk replaced')\n" +
+                "$c2 = New-RDBaseItem -ParentItem $f -Text srv2 -ItemType connection\n$id2 = [BitConverter]::ToInt32($c2.ItemId.ToByteArray(), 0)\n" +
+                "$s.SaveServerLogEntry($id2, 0, 'eve', 'patched'); $s.SaveServerLogEntry($id2, 0, 'eve', 'rebooted')\n" +
                 "Get-RDLogs -LogType Session | % { 'session:' + $_.ItemName + '|' + $_.Computername + '|' + $_.Action }\n" +
-                "Get-RDLogs -LogType Logbook -ItemId $c.ItemId | % { 'logbook:' + $_.Username + '|' + $_.Details }\nGet-RDLogs -LogType Logbook | % { 'all:' + $_.Details }");
+                "Get-RDLogs -LogType Logbook -ItemId $c.ItemId | % { 'logbook:' + $_.Username + '|' + $_.Details }\nGet-RDLogs -LogType Logbook | % { 'all:' + $_.Details }\n" +
+                "'folder:' + (Get-RDLogs -LogType Logbook -ItemId $f.ItemId).Count + '|' + (Get-RDLogs -LogType Logbook -ItemId $c.ItemId).Count");
             Assert.Contains("session:srv1|pc1|Connect", output);
             Assert.Contains("logbook:bob|disk replaced", output);
             Assert.Contains("all:disk replaced", output);
+            Assert.Contains("folder:3|1", output);
+        }
+
+        [Fact]
+        public void GetRDLogs_ShowsALogbookEntryAtTheLocalTimeItWasMade()
+        {
+            // The database server and the console in one time zone other than UTC: UTC+3 (Etc/GMT-3).
+            var server = new MySqlConnectionStringBuilder(Environment.GetEnvironmentVariable("PRILENO_TEST_DB")) { Database = string.Empty };
+            using (var connection = new MySqlConnection(server.ConnectionString))
+            {
+                connection.Open();
+                new MySqlCommand("SET GLOBAL time_zone = '+03:00'", connection).ExecuteNonQuery();
+                try
+                {
+                    string output = RunOnDatabase("$env:TZ = 'Etc/GMT-3'; [TimeZoneInfo]::ClearCachedData()\n" +
+                        "[prileno.vRDCommonLib.StoreManager]::StoreProvider.SaveServerLogEntry([BitConverter]::ToInt32($c.ItemId.ToByteArray(), 0), 0, 'bob', 'x')\n" +
+                        "Get-RDLogs -LogType Logbook -ItemId $c.ItemId | % { 'minutes:' + [Math]::Round(((Get-Date) - $_.Timestamp).TotalMinutes) }");
+                    Assert.Contains("minutes:0", output);
+                }
+                finally
+                {
+                    new MySqlCommand("SET GLOBAL time_zone = 'SYSTEM'", connection).ExecuteNonQuery();
+                }
+            }
         }
 
         [Fact]

@@ -1,6 +1,9 @@
 using System;
 using System.Collections.Generic;
+using System.Diagnostics;
+using System.IO;
 using System.Linq;
+using System.Threading;
 using System.Windows.Forms;
 using CloudAdminAPI.Interfaces;
 using CloudAdminCommon.Access;
@@ -56,6 +59,39 @@ namespace CloudAdminPlugIns.Tests
                 Assert.Equal("99", merged.Port);
                 Assert.Equal(string.Empty, merged.Logfile);
                 Assert.Null(page.CustomizePropertiesWithMultiEditTags(new SSHConnectionProperties(), new object(), new List<string>()));
+            }
+        }
+
+        [Fact]
+        public void SshPageConfigureStartsPuttyAndRefillsTheSessionsOnceItIsClosed()
+        {
+            string session = "lab " + Guid.NewGuid().ToString("N");
+            string key = "Software\\SimonTatham\\PuTTY\\Sessions\\" + session.Replace(" ", "%20");
+            var page = new SSHConnectionPropertiesControl();
+            using (Host(page))
+            {
+                page.Properties = new SSHConnectionProperties();
+                // While PuTTY (a child of this process) is open a session is saved, then PuTTY is closed.
+                var closer = new Thread(() =>
+                {
+                    Process putty = null;
+                    for (int i = 0; i < 200 && putty == null; i++, Thread.Sleep(100))
+                        putty = Process.GetProcessesByName("putty").FirstOrDefault(p =>
+                            int.Parse(File.ReadAllText("/proc/" + p.Id + "/stat").Split(')')[1].Split(' ')[2]) == Process.GetCurrentProcess().Id);
+                    Registry.CurrentUser.CreateSubKey(key).Close();
+                    putty?.Kill();
+                });
+                closer.Start();
+                try
+                {
+                    TestEnvironment.Click(page, "buttonXConfigure");
+                }
+                finally
+                {
+                    closer.Join();
+                    Registry.CurrentUser.DeleteSubKey(key, false);
+                }
+                Assert.Contains(TestEnvironment.Field<ComboBox>(page, "comboBoxExSession").Items.Cast<PlugInSSHTelnet.Helper.PuttySessionComboItem>(), i => i.Value == session);
             }
         }
 

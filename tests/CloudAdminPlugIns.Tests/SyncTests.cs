@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Windows.Forms;
 using CloudAdminAPI.DataObjects;
 using CloudAdminAPI.Interfaces;
@@ -83,28 +84,21 @@ namespace CloudAdminPlugIns.Tests
         }
 
         [Fact]
-        public void CsvSyncGivesTheProgramsConnectionTheTelnetProtocolAndPortOfTheFile()
+        public void CsvSyncGivesTheProgramsConnectionsTheProtocolAndPortOfTheFile()
         {
             TestEnvironment.Open();
             IBaseItem target = TestEnvironment.AddFolder(ConnectionManager.ID_CONNECTIONS_ROOT, "Imported");
             string file = Path.GetTempFileName();
-            File.WriteAllLines(file, new[] { "ConnectionName;ConnectionDestination;ConnectionProtocol;ConnectionPort", "switch;10.0.0.9;Telnet;2323" });
+            File.WriteAllLines(file, new[] { "ConnectionName;ConnectionDestination;ConnectionProtocol;ConnectionPort", "switch;10.0.0.9;Telnet;2323",
+                "srv;10.0.0.1;RDP;3390", "nas;10.0.0.2;SSH;2222" });
 
             Assert.True(SyncHelper.SyncCsv(null, target.ItemId, new CsvProperties { SourceFile = file }));
 
             IBaseItem item = TestEnvironment.Child(target.ItemId, "switch");
             Assert.Equal(ConnectionProtocols.Telnet, ConnectionOf(item).Protocol);
-            DataAccessor.FromItemId(item.ItemId, out int id, out _);
-            prileno.vRDCommonLib.Interfaces.IStoreProvider store = prileno.vRDCommonLib.StoreManager.StoreProvider;
-            store.OpenConnection();
-            try
-            {
-                Assert.Equal("2323", store.GetConnection(id).TelnetParams.Port);
-            }
-            finally
-            {
-                store.CloseConnection();
-            }
+            Assert.Equal(2323, ConnectionOf(item).Port);
+            Assert.Equal(3390, ConnectionOf(TestEnvironment.Child(target.ItemId, "srv")).Port);
+            Assert.Equal(2222, ConnectionOf(TestEnvironment.Child(target.ItemId, "nas")).Port);
         }
 
         [Fact]
@@ -150,6 +144,15 @@ namespace CloudAdminPlugIns.Tests
             Assert.Null(TestEnvironment.Child(target.ItemId, "OLD01"));
             Assert.NotNull(TestEnvironment.Child(TestEnvironment.Child(target.ItemId, "Web").ItemId, "WEB01"));
             Assert.NotEqual(DateTime.MinValue, props.LastSync);
+
+            // Each OU once, with the computers of its own level; an excluded OU is left out with its computers.
+            Func<Guid, string> names = id => string.Join(",", DataAccessor.BaseItemGetChilds(id).ConvertAll(i => i.Text).OrderBy(n => n));
+            Assert.Equal("SRV01 (File server),Web", names(target.ItemId));
+            Assert.Equal("WEB01", names(TestEnvironment.Child(target.ItemId, "Web").ItemId));
+            IBaseItem excluded = TestEnvironment.AddFolder(ConnectionManager.ID_CONNECTIONS_ROOT, "AD without Web");
+            props.ExcludeOU = "OU=Web,OU=Servers,DC=lab,DC=test";
+            Assert.True(SyncHelper.SyncAD(null, excluded.ItemId, props));
+            Assert.Equal("SRV01 (File server)", names(excluded.ItemId));
         }
 
         [Fact]

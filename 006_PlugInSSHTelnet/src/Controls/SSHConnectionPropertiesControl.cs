@@ -143,7 +143,7 @@ namespace PlugInSSHTelnet.Controls
         private void buttonXConfigure_Click(object sender, EventArgs e)
         {
             var pro = new ProcessStartInfo();
-            pro.FileName = Path.Combine(Application.StartupPath, "putty.exe");
+            pro.FileName = "putty";
             // Read before PuTTY runs, because refilling the combo afterwards drops the selection.
             // This value lets the same session be selected again.
             string selectedSession = ((PuttySessionComboItem) comboBoxExSession.SelectedItem).Value;

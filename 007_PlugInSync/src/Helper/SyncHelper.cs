@@ -605,9 +605,9 @@ namespace PlugInSync.Helper
 
 
         /// <summary>
-        /// Walks the tree from props.OU. Each OU or container found gets its own recursive call
-        /// with a cloned props whose OU is the child path. After that, the computers found by a
-        /// subtree search of props.OU are added. Excluded paths are skipped entirely.
+        /// Walks the tree from props.OU. Each OU or container directly below it gets its own recursive
+        /// call with a cloned props whose OU is the child path. After that, the computers of props.OU are
+        /// added (with the structure only those of its own level). Excluded paths are skipped entirely.
         /// </summary>
         public static bool CreateADSourceStructureList_OU(ActiveDirectoryProperties props, ref List<SyncParameter> syncList)
         {
@@ -643,7 +643,7 @@ namespace PlugInSync.Helper
 
                     // Builtin domain containers are included as well, so they can be recursed into
                     // like any other container.
-                    Int32 foundOUs = dp.SearchDirObject("(|(objectClass=organizationalUnit)(objectClass=Container)(objectClass=builtInDomain))", props.OU, DirSearchType.SubTree, new string[] { "Name", "objectGuid", "Description", "objectClass" }, true);
+                    Int32 foundOUs = dp.SearchDirObject("(|(objectClass=organizationalUnit)(objectClass=Container)(objectClass=builtInDomain))", props.OU, DirSearchType.OneLevel, new string[] { "Name", "objectGuid", "Description", "objectClass" }, true);
                     if (foundOUs > 0)
                     {
                         do
@@ -741,7 +741,7 @@ namespace PlugInSync.Helper
                     }
 
 
-                    Int32 foundDevices = dp.SearchDirObject("objectCategory=computer", props.OU, DirSearchType.SubTree, new string[] { "Name", "dNSHostName", "objectSid", "Description", "userAccountControl" }, true);
+                    Int32 foundDevices = dp.SearchDirObject("objectCategory=computer", props.OU, props.IncludeStructure ? DirSearchType.OneLevel : DirSearchType.SubTree, new string[] { "Name", "dNSHostName", "objectSid", "Description", "userAccountControl" }, true);
 
                     if (foundDevices > 0)
                     {
