@@ -63,7 +63,11 @@ namespace prileno.vRDCommonLib
             return ShowMessage(text, type, detail, null, bLogError, true, buttons);
         }
 
-        public static DialogResult ShowMessage(string text, MessageTypes type, string detail, Exception ex, bool bLogError, bool bShow)
+        /// <summary>
+        /// Shows the message with its detail (such as a command's output) if bShow is set; logs it
+        /// if bLogError is set.
+        /// </summary>
+        public static DialogResult ShowMessage(string text, MessageTypes type, string detail, Exception ex, bool bShow, bool bLogError)
         {
             return ShowMessage(text, type, detail, ex, bLogError, bShow, MessageBoxButtons.OK);
         }

@@ -144,6 +144,25 @@ namespace prileno.vRDControls.Tests
         }
 
         [Fact]
+        public void RestartLinux_WithNothingOnTheSshPort_ShowsTheError()
+        {
+            TopicTreeViewControl tree = OpenWithCredentials("127.0.0.1");
+            TcpListener free = new TcpListener(IPAddress.Loopback, 0);
+            free.Start();
+            int port = ((IPEndPoint)free.LocalEndpoint).Port;
+            free.Stop();
+            StoreManager.StoreProvider.OpenConnection();
+            ConnectionParams connection = StoreManager.StoreProvider.GetConnection(MenuTree.ConnectionId);
+            connection.SSHParams.Port = port.ToString();
+            StoreManager.StoreProvider.SetConnection(connection.Id, connection);
+            StoreManager.StoreProvider.CloseConnection();
+            StoreManager.ClearCache();
+
+            string message = Assert.Single(MenuTree.Messages(() => ConnectionMenu.Click(tree, "Connection_MenuExtension_AdminLinux", "Connection_MenuExtension_Restart")));
+            Assert.StartsWith(string.Format(ConnectionMenu.Strings.GetString("MessageBox_ErrorOnShutdownOrRestartLinux"), connection.GeneralParams.ConnectionName), message);
+        }
+
+        [Fact]
         public void SendMessageAll_ReachesTheSessionsOfTheHost()
         {
             // the session watcher knows the connection from its creation
