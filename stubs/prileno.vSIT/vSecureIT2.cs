@@ -10,11 +10,13 @@ namespace prileno.vSIT2
     /// (Initialize), a standard key (InitializeWithStandardPwd), a password
     /// (InitializeWithPwd) or a user name with its password (InitializeWithUserPwd). Until one
     /// of them is called the standard key is used. A cipher text decrypts only under the key it
-    /// was made with; any other key throws or gives another text.
+    /// was made with; any other key throws or gives another text. Encrypt and Decrypt (the
+    /// stores' shared passwords) use this library's own key, whoever is logged on.
     /// </summary>
     public static class vSecureIT2
     {
         private static byte[] s_Key = AesText.DeriveKey("prileno.vSIT2.Standard");
+        private static readonly byte[] s_SharedKey = AesText.DeriveKey("prileno.vSIT2.Shared");
 
         #region Key selection
 
@@ -68,12 +70,12 @@ namespace prileno.vSIT2
         /// <summary>Encrypts a clear text password into Base64 text for the database.</summary>
         public static string Encrypt(string clearText)
         {
-            return Convert.ToBase64String(SetClearTextPassword(clearText));
+            return Convert.ToBase64String(AesText.Encrypt(s_SharedKey, clearText));
         }
 
         public static string Decrypt(string cipherText)
         {
-            return string.IsNullOrEmpty(cipherText) ? string.Empty : GetClearTextPassword(Convert.FromBase64String(cipherText));
+            return string.IsNullOrEmpty(cipherText) ? string.Empty : AesText.Decrypt(s_SharedKey, Convert.FromBase64String(cipherText));
         }
 
         #endregion

@@ -4,6 +4,7 @@ using System.IO;
 using System.Linq;
 using System.Threading;
 using prileno.vCCAPI.Helper;
+using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Helper;
 using prileno.vRDCommonLib.Helper;
 using prileno.vRDCommonLib.Params;
@@ -143,6 +144,42 @@ namespace prileno.vRDCommonLib.Tests
             Assert.Equal(new[] { "db01", "web01" }, StoreManager.GetSubConnectionsSorted(host.Id).Select(c => c.GeneralParams.ConnectionName).OrderBy(n => n));
         }
     
+        [Fact]
+        public void AfterTheLoginPasswordChangesThePrivateAndSharedCredentialsStillServe()
+        {
+            string server = "esx" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            Vim25Api.StandIn.VSphereServers.Register(server, "root", "Pa55word");
+            int mine = Call(() => StoreManager.StoreProvider.AddNewFolder(-1, new FolderParams { Name = "Mine", FolderType = FolderTypes.CredFolder }));
+            int own = Call(() => StoreManager.StoreProvider.AddNewCredential(mine, new CredentialsParams { Name = "own", UserName = "me", PasswordPrompt = false, Private = true, Password = vSecureIT2.SetClearTextPassword("private") }));
+            int shared = Call(() => StoreManager.StoreProvider.AddNewCredential(-1, new CredentialsParams { Name = "esx", UserName = "root", PasswordPrompt = false, Private = false, Password = vSecureIT2.SetClearTextPassword("Pa55word") }));
+            FolderParams folder = AddSyncFolder(FolderSyncType.ESXSync, server, FolderVMSyncField.moID.ToString());
+
+            // the change of the logon password, its dialog answered as the user would; a message
+            // box (a failed login of the sync) is closed
+            GetXmlConfiguration.CustomizedSettingsFilePath = Path.Combine(m_Dir, "settings.xml");
+            File.WriteAllText(GetXmlConfiguration.CustomizedSettingsFilePath, "<vCCSettings />");
+            using (System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 50 })
+            {
+                timer.Tick += delegate
+                {
+                    foreach (System.Windows.Forms.Form box in System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Where(f => f.Visible && f.GetType().Name == "MessageBoxForm").ToList())
+                        box.Close();
+                    System.Windows.Forms.Form dialog = System.Windows.Forms.Application.OpenForms.OfType<prileno.vCCCommonLib.Dialogs.DialogChangePwd>().FirstOrDefault(f => f.Visible);
+                    if (dialog == null)
+                        return;
+                    foreach (System.Windows.Forms.TextBox box in dialog.Controls.OfType<System.Windows.Forms.TextBox>())
+                        box.Text = "new password";
+                    ((System.Windows.Forms.Button)dialog.AcceptButton).PerformClick();
+                };
+                timer.Start();
+                try { prileno.vCCCommonLib.User.UserLogin.ChangePasswordLocal(null, string.Empty); }
+                finally { GetXmlConfiguration.CustomizedSettingsFilePath = string.Empty; }
+
+                Assert.Equal("private", vSecureIT2.GetClearTextPassword(Call(() => StoreManager.StoreProvider.GetCredentials(own)).Password));
+                Assert.True(FolderSyncHelper.SyncVMWareFolder(folder, Call(() => StoreManager.StoreProvider.GetCredentials(shared))));
+            }
+        }
+
         [Fact]
         public void AFreeLicenceRunsNoSync()
         {
