@@ -9,6 +9,11 @@ CREATE TABLE IF NOT EXISTS vConsoleConfig (
 )
 GO
 
+-- A new database shows the security groups and keeps the security log.
+INSERT IGNORE INTO vConsoleConfig (ConfigKey, Username, ConfigValue) VALUES
+    ('GeneralUi_ShowOverviewGroup', '', 'True'), ('CoreActivateSecurityLog', '', 'True')
+GO
+
 CREATE TABLE IF NOT EXISTS vConsoleModules (
     ModuleId INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
     ModuleName VARCHAR(255) NOT NULL DEFAULT '',

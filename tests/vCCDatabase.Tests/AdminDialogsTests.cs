@@ -4,8 +4,10 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Resources;
 using System.Threading;
 using System.Windows.Forms;
+using DevComponents.DotNetBar;
 using MySqlConnector;
 using prileno.CommonLib.License;
 using prileno.vCCAPI;
@@ -17,6 +19,7 @@ using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Database;
 using prileno.vCCCommonLib.ExceptionHandler;
 using prileno.vCCCommonLib.Factory;
+using prileno.vCCCommonLib.Factory.Preferences;
 using prileno.vCCCommonLib.Helper;
 using prileno.vCCCommonLib.ModuleAccess;
 using prileno.vCCCommonLib.Security;
@@ -34,6 +37,7 @@ namespace prileno.vCCDatabase.Tests
     [Collection("Database")]
     public class AdminDialogsTests
     {
+        private static readonly string Bin = Path.GetDirectoryName(typeof(AdminDialogsTests).Assembly.Location);
         private readonly DatabaseFixture m_Database;
 
         public AdminDialogsTests(DatabaseFixture database)
@@ -44,14 +48,22 @@ namespace prileno.vCCDatabase.Tests
             ResourcesAccessor.StandardStrings = new StandardResources();
             ResourcesAccessor.StandardImages = new StandardImages();
             // the core module, loaded as the program loads it once the licence is verified
-            List<IModuleComplete> modules = new List<IModuleComplete>();
-            typeof(ModuleAccessor).GetField("m_Modules", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, modules);
+            typeof(ModuleAccessor).GetField("m_Modules", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, new List<IModuleComplete>());
             typeof(ModuleAccessor).GetField("m_AllModules", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, new List<IModuleComplete>());
             ModuleAccessor.ClearCache();
+            LoadModule("vCCResources.dll", "Core");
+        }
+
+        /// <summary>
+        /// A module of the program's folder, loaded beside the others as the program loads the
+        /// modules of its licence.
+        /// </summary>
+        private static void LoadModule(string dllName, string uniqueName)
+        {
             ArrayList licensed = new ArrayList();
-            licensed.Add(new LicenseModule(Path.Combine(Path.GetDirectoryName(typeof(AdminDialogsTests).Assembly.Location), "vCCResources.dll"), "Core", "7.0", string.Empty, null, int.MaxValue, int.MaxValue, false, ProductType.Enterprise));
+            licensed.Add(new LicenseModule(Path.Combine(Bin, dllName), uniqueName, "7.0", string.Empty, null, int.MaxValue, int.MaxValue, false, ProductType.Enterprise));
             Assert.True((bool)typeof(ModuleAccessor).GetMethod("LoadModulesByList", BindingFlags.NonPublic | BindingFlags.Static)
-                .Invoke(null, new object[] { licensed, true, modules, new List<IModuleComplete>() }));
+                .Invoke(null, new object[] { licensed, true, ModuleAccessor.Modules, new List<IModuleComplete>() }));
         }
 
         private static T Show<T>(T dialog) where T : Form
@@ -175,13 +187,9 @@ namespace prileno.vCCDatabase.Tests
             InstallDb.GetStandardInstallHelper("vCCCommonLib.dll", "prileno.vCCCommonLib.sql.", true, string.Empty, builder.ConnectionString)
                 .ExecuteDbScripts(DatabaseFixture.CoreScripts, true);
             // the vVE module, loaded beside the core module from the program's folder, as the program runs there
-            string bin = Path.GetDirectoryName(typeof(AdminDialogsTests).Assembly.Location);
-            Directory.SetCurrentDirectory(bin);
-            LicenseHandler.WebAppFolder = bin;
-            ArrayList licensed = new ArrayList();
-            licensed.Add(new LicenseModule(Path.Combine(bin, "vVE.dll"), "VE", "7.0", string.Empty, null, int.MaxValue, int.MaxValue, false, ProductType.Enterprise));
-            Assert.True((bool)typeof(ModuleAccessor).GetMethod("LoadModulesByList", BindingFlags.NonPublic | BindingFlags.Static)
-                .Invoke(null, new object[] { licensed, true, ModuleAccessor.Modules, new List<IModuleComplete>() }));
+            Directory.SetCurrentDirectory(Bin);
+            LicenseHandler.WebAppFolder = Bin;
+            LoadModule("vVE.dll", "VE");
             GetXmlConfiguration.LoadConfiguration(builder.ConnectionString, "Database");
             try
             {
@@ -206,6 +214,109 @@ namespace prileno.vCCDatabase.Tests
             finally
             {
                 GetXmlConfiguration.LoadConfiguration(m_Database.ConnectionString, "Database");
+            }
+        }
+
+        private static IEnumerable<Control> Descendants(Control parent)
+        {
+            return parent.Controls.Cast<Control>().SelectMany(child => new[] { child }.Concat(Descendants(child)));
+        }
+
+        /// <summary>
+        /// Runs the action, which opens a modal dialog of type T, and hands the dialog to the
+        /// drive, then closes it; gives the texts of the message boxes shown meanwhile, closed.
+        /// </summary>
+        private static List<string> Answer<T>(Action open, Action<T> drive) where T : Form
+        {
+            List<string> messages = new List<string>();
+            bool seen = false;
+            System.Windows.Forms.Timer boxes = new System.Windows.Forms.Timer { Interval = 100 }, dialogs = new System.Windows.Forms.Timer { Interval = 100 };
+            boxes.Tick += delegate
+            {
+                foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.GetType().Name == "MessageBoxForm").ToList())
+                {
+                    messages.Add((string)box.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(box));
+                    box.Close();
+                }
+            };
+            dialogs.Tick += delegate
+            {
+                T dialog = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
+                if (dialog == null)
+                    return;
+                dialogs.Stop();
+                seen = true;
+                drive(dialog);
+                dialog.Close();
+            };
+            boxes.Start();
+            dialogs.Start();
+            open();
+            boxes.Stop();
+            dialogs.Stop();
+            Assert.True(seen, typeof(T).Name + " opened");
+            return messages;
+        }
+
+        /// <summary>
+        /// The desktop of a new database (the core install), opened as the database-mode start
+        /// opens it behind the licence check, for a user who holds every right: Administration >
+        /// Security groups adds a group, and a second group of that name gets the program's
+        /// message; Security log shows the user's start.
+        /// </summary>
+        [Fact]
+        public void SecurityMenu_OfANewDatabase_AddsAGroupAndShowsTheStart()
+        {
+            // the remote desktop module beside the core module, with its tables; then the start
+            // (Desktop.Main): the preferences, the user, the security log of the start, the desktop
+            Directory.SetCurrentDirectory(Bin);
+            LicenseHandler.WebAppFolder = Bin;
+            LoadModule("vRDResources.dll", "RemoteDesktop");
+            Assembly.LoadFrom(Path.Combine(Bin, "vRDInstall.dll"));
+            InstallDb.GetStandardInstallHelper("vRDInstall.dll", "prileno.vRDInstall.", true, string.Empty, m_Database.ConnectionString)
+                .ExecuteDbScripts(new[] { "Schema.dbSchema.sql", "StoredProc.dbStoredProc.sql" }, true);
+            TraceLogAccessor.TraceLog = new TraceLogHelper(string.Empty);
+            GetXmlConfiguration.RemoteDesktop = true;
+            GetPreferences.LoadConfigurationFromDatabase();
+            UserLogin.InitPassThrough();
+            string user = vCCUser.GetUserIdentity().FullName;
+            if (GetPreferences.GetValueAsBoolean(PreferencesTypes.LOGGING, false))
+                LogsDb.InsertSecurityLog(user, SecurityLogActions.StartDesktop, true);
+            Type type = Type.GetType("prileno.vCCDesktop.Desktop, vCCDesktop", true);
+            Form desktop = (Form)Activator.CreateInstance(type, BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic, null, new object[] { null }, null);
+            FieldInfo loaded = type.GetField("m_DesktopLoaded", BindingFlags.Instance | BindingFlags.NonPublic);
+            desktop.Show();
+            for (DateTime end = DateTime.Now.AddSeconds(60); !(bool)loaded.GetValue(desktop) && DateTime.Now < end; Thread.Sleep(50))
+                Application.DoEvents();
+            Func<object, string, BaseItem> item = (owner, name) => (BaseItem)owner.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(owner);
+            MethodInfo raiseClick = typeof(BaseItem).GetMethod("RaiseClick", BindingFlags.Instance | BindingFlags.NonPublic);
+            Action<object, string> click = (owner, name) => raiseClick.Invoke(item(owner, name), null);
+            string group = "Operators" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            // a new group named in its row of the tree, which the user then leaves
+            Action<DialogSecurityGroups> addGroup = dialog =>
+            {
+                click(dialog, "buttonItemAddSecurityGroup");
+                TextBox editor = Descendants(dialog).OfType<TextBox>().Single(box => box.Focused);
+                editor.Text = group;
+                editor.Parent.Focus();
+                Application.DoEvents();
+            };
+            try
+            {
+                Assert.True(item(desktop, "buttonItemSecurityGroups").Enabled);
+                Assert.Empty(Answer(() => click(desktop, "buttonItemSecurityGroups"), addGroup));
+                Assert.Single(SecurityDb.GetAllSecurityGroups(), g => g.Groupname == group);
+                ResourceManager strings = new ResourceManager("prileno.vCCDesktopFrontend.Properties.Resources", typeof(DialogSecurityGroups).Assembly);
+                Assert.Equal(new[] { strings.GetString("DialogSecurityGroups_GroupNameAlreadyExists") }, Answer(() => click(desktop, "buttonItemSecurityGroups"), addGroup));
+                Assert.Single(SecurityDb.GetAllSecurityGroups(), g => g.Groupname == group);
+
+                Assert.True(item(desktop, "buttonItemSecurityLog").Enabled);
+                Answer<DialogLogs>(() => click(desktop, "buttonItemSecurityLog"), dialog => Assert.Contains(user, Column(dialog, "Username")));
+            }
+            finally
+            {
+                desktop.Dispose();
+                GetXmlConfiguration.RemoteDesktop = false;
             }
         }
     }

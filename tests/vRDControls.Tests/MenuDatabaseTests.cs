@@ -9,11 +9,13 @@ using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Database;
 using prileno.vCCCommonLib.Factory.Preferences;
 using prileno.vCCCommonLib.ModuleAccess;
+using prileno.vCCDesktopFrontend.Controls;
 using prileno.vCCDesktopFrontend.Dialogs;
 using prileno.vRDCommonLib;
 using prileno.vRDCommonLib.Params;
 using prileno.vRDCommonLib.Providers;
 using prileno.vRDControls.Dialogs;
+using prileno.vRDControls.DockControls;
 using prileno.vRDControls.SettingsTabs;
 using prileno.vRDControls.TabPages;
 using prileno.vRDResources;
@@ -41,6 +43,8 @@ namespace prileno.vRDControls.Tests
             InstallDb.GetStandardInstallHelper("vRDInstall.dll", "prileno.vRDInstall.", true, string.Empty, builder.ConnectionString)
                 .ExecuteDbScripts(new[] { "Schema.dbSchema.sql", "StoredProc.dbStoredProc.sql" }, true);
             GetXmlConfiguration.LoadConfiguration(builder.ConnectionString, "Database");
+            // as the program's start (Desktop.Main) sets it
+            GetXmlConfiguration.RemoteDesktop = true;
             vSecureIT2.InitializeWithStandardPwd();
             Assert.True(RemoteDesktopModule.Load(false));
             StoreManager.StoreProvider = null;
@@ -118,6 +122,67 @@ namespace prileno.vRDControls.Tests
             Assert.True(GetPreferences.GetValueAsBoolean(PreferencesTypes.AllowParsePublicPwd, false));
             using (DialogPreferences again = new DialogPreferences())
                 Assert.True(((CheckBox)DialogTests.All(again).OfType<PermissionSettings>().Single().Controls.Find("checkBoxParsePublicPwd", true).Single()).Checked);
+        }
+
+        /// <summary>
+        /// Two connections of the database store, connected from the tree, are both listed in the
+        /// history window that the administration menu opens.
+        /// </summary>
+        [Fact]
+        public void History_ListsTheConnectionsConnectedFromTheTree()
+        {
+            string name = "hist" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            int[] ids = { AddConnection(0, name + "a"), AddConnection(0, name + "b") };
+            TopicTreeViewControl tree = MenuTree.Show();
+            foreach (int id in ids)
+            {
+                MenuTree.Select(tree, id);
+                ConnectionMenu.Click(tree, "Connection_MenuExtension_Connect_Root", "Connection_MenuExtension_ConnectInTabView");
+                MenuHandler.OnDisconnectFromServer(id);
+            }
+            ToolWindowTests.Menu("ShowHistory");
+            ListView list = DialogTests.All(ToolWindowTests.Window<HistoryControl>()).OfType<ListView>().Single();
+            string[] names = list.Items.Cast<ListViewItem>().Select(i => i.SubItems[1].Text).ToArray();
+            Assert.Contains(name + "a", names);
+            Assert.Contains(name + "b", names);
+        }
+
+        /// <summary>
+        /// Offline, the program's close saves the data of the store; the next offline start shows
+        /// that data in the tree, not what the database has been changed to since.
+        /// </summary>
+        [Fact]
+        public void OfflineStart_ShowsTheDataSavedWhenGoingOffline()
+        {
+            string name = "offline" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            int id = AddConnection(0, name);
+            // the tree shows it, read into the store's cache
+            MenuTree.Show();
+            ModuleStructure module = (ModuleStructure)ModuleAccessor.GetModule(prileno.vCCAPI.Modules.ModuleTypes.RemoteDesktop).ModuleData.ModuleOriginal;
+            try
+            {
+                // the desktop's Offline item, then the program's close
+                GetXmlConfiguration.OfflineMode = true;
+                ModuleAccessor.SwitchOfflineMode(true);
+                Assert.True(module.ExitModule());
+
+                GetXmlConfiguration.OfflineMode = false;
+                StoreManager.StoreProvider.OpenConnection();
+                ConnectionParams connection = StoreManager.StoreProvider.GetConnection(id);
+                connection.GeneralParams.ConnectionName = "renamed" + name;
+                StoreManager.StoreProvider.SetConnection(id, connection);
+                StoreManager.StoreProvider.CloseConnection();
+
+                // the offline start
+                GetXmlConfiguration.OfflineMode = true;
+                StoreManager.StoreProvider = null;
+                Assert.Empty(MenuTree.Messages(() => module.InitializeModule()));
+                Assert.Equal(name, MenuTree.Select(MenuTree.Show(), id).Text);
+            }
+            finally
+            {
+                GetXmlConfiguration.OfflineMode = false;
+            }
         }
     }
 }

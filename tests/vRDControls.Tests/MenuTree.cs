@@ -25,7 +25,7 @@ namespace prileno.vRDControls.Tests
     /// </summary>
     public static class MenuTree
     {
-        private static Form m_Form;
+        private static readonly List<Form> m_Forms = new List<Form>();
         public static int FolderId, ConnectionId, SecondConnectionId, CredentialId, CredFolderId, AppFolderId, AppId;
 
         public static TopicTreeViewControl Open()
@@ -42,17 +42,27 @@ namespace prileno.vRDControls.Tests
             module.InsertDynamicDataItem(new TreeNodeItem { ObjectType = ObjectTypes.TN_Folder_App, ParentId = -2 }, new FolderParams { Name = "Tools" }, ref AppFolderId, ref externalId);
             module.InsertDynamicDataItem(new TreeNodeItem { ObjectType = ObjectTypes.ExternalApp, ParentId = -2 }, new ExternalAppParams { DisplayName = "editor", FileName = "true" }, ref AppId, ref externalId);
 
-            // the window of the last start closes
-            if (m_Form != null)
-                m_Form.Dispose();
-            Form form = m_Form = new Form();
+            // the windows of the last start close
+            m_Forms.ForEach(f => f.Dispose());
+            m_Forms.Clear();
+            TopicTreeViewControl tree = Show();
+            Select(tree, ConnectionId);
+            Assert.Same(tree, MenuHandler.TopicTreeViewControl);
+            return tree;
+        }
+
+        /// <summary>
+        /// The module's tree of its store, in a window of its own.
+        /// </summary>
+        public static TopicTreeViewControl Show()
+        {
+            Form form = new Form();
+            m_Forms.Add(form);
             Panel details = new Panel { Dock = DockStyle.Fill };
             TopicTreeViewControl tree = new TopicTreeViewControl((Topic)ModuleAccessor.GetTopics(new TopicCollection())[0], details, new ToolbarCaller(delegate { })) { Dock = DockStyle.Left };
             form.Controls.Add(details);
             form.Controls.Add(tree);
             form.Show();
-            Select(tree, ConnectionId);
-            Assert.Same(tree, MenuHandler.TopicTreeViewControl);
             return tree;
         }
 

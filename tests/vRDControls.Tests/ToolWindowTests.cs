@@ -25,7 +25,7 @@ namespace prileno.vRDControls.Tests
     /// </summary>
     public class ToolWindowTests
     {
-        private static T Window<T>() where T : Control
+        public static T Window<T>() where T : Control
         {
             return ((SandDockManager)DesktopAccessor.DesktopInterface.SandDockManager).GetDockControls()
                 .Where(c => c.IsOpen).SelectMany(c => c.Controls.OfType<T>()).Single();
@@ -44,7 +44,7 @@ namespace prileno.vRDControls.Tests
         /// <summary>
         /// Runs the remote desktop administration menu function as the desktop's menu item does.
         /// </summary>
-        private static void Menu(string startFunction)
+        public static void Menu(string startFunction)
         {
             AdministrationMenuItem item = ModuleAccessor.GetAdministrationMenuItems(TopicTypes.RemoteDesktop).Cast<AdministrationMenuItem>()
                 .Single(i => i.FromModule == prileno.vCCAPI.Modules.ModuleTypes.RemoteDesktop && i.StartFunction == startFunction);

@@ -2806,9 +2806,7 @@ namespace prileno.vRDCommonLib.Providers
 				{
 					try
 					{
-						// Serialized straight to the file stream; the writer above is not used for
-						// output.
-						new XmlSerializer(typeof(OfflineData)).Serialize(fileStream, offlineData);
+						new XmlSerializer(typeof(OfflineData)).Serialize(stream, offlineData);
 					}
 					catch (Exception exception)
 					{

@@ -42,12 +42,14 @@ namespace prileno.vRDControls.DockControls
             SQLStoreProvider store = StoreManager.StoreProvider as SQLStoreProvider;
             if (store == null)
                 return;
+            store.OpenConnection();
             foreach (HistoryParams entry in store.GetHistory())
             {
                 string[] row = new string[] { entry.ConnectionDate.ToString("G"), entry.ConnectionName, entry.ServerName, entry.UserName, entry.Protocol.ToString(), entry.ClientName };
                 if (Array.Exists(row, s => s.IndexOf(m_Filter.Text, StringComparison.OrdinalIgnoreCase) >= 0))
                     m_List.Items.Add(new ListViewItem(row));
             }
+            store.CloseConnection();
         }
     }
 }
