@@ -60,7 +60,6 @@ Public Enum TaskSuccessEvent As Byte
   NotifyDeleted = 7
   tseDestroyVM = 9
   StartFollowUpFinished = 10
-  EnableDisableVMHA = 11
   RemoveObjectFromStorage = 12
 
   'other spellings of the same events
@@ -72,4 +71,5 @@ Public Enum TaskSuccessEvent As Byte
   tseDeleteVM = NotifyDeleted
   tsePoweredon = PowerStateRefresh
   tseFailoverComplete = RefreshVMProperties
+  EnableDisableVMHA = RefreshVMProperties
 End Enum

@@ -436,9 +436,9 @@ Public Class VEHelperClass
                                         ByVal StructureItem As VEStructureItem,
                                         ByVal UILocked As Boolean)
 
-     ' Only VMware and Xen connectors open a dialog; other types do nothing.
+     ' Only VMware, Xen and Microsoft connectors open a dialog; other types do nothing.
      Select Case VEClass.MyType
-        Case VirtualEnvironmentType.VMWARE, VirtualEnvironmentType.Xen
+        Case VirtualEnvironmentType.VMWARE, VirtualEnvironmentType.Xen, VirtualEnvironmentType.Microsoft
            ShowVMwareProtokoll(VEClass, CurrentEnvironment, StructureItem, UILocked)
 
      End Select

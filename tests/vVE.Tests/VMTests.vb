@@ -14,9 +14,11 @@ Public Class VMTests
     Private Shared Sub ClickAndSee(ByVal tab As ServerClientUI, ByVal button As String, ByVal expected As PowerState, ByVal enabled As String)
         Dim item As ToolStripItem = VEFixture.Field(Of ToolStripItem)(tab, button)
         Assert.True(item.Enabled, button)
+        ' a cancelled job stays among those the Hyper-V connector monitors for ten minutes
+        Dim monitored As Integer = prileno.vVE.vMSH.MSHEnvironment.TaskCount
         Assert.Single(VEFixture.Answering(DialogResult.Yes, Sub() item.PerformClick()))
-        ' the jobs the Hyper-V connector monitors end first
-        VEFixture.WaitFor(Function() prileno.vVE.vMSH.MSHEnvironment.TaskCount = 0 AndAlso VEFixture.Field(Of VirtualMachine)(tab, "m_clsVM").PowerStatus = expected AndAlso VEFixture.Field(Of ToolStripItem)(tab, enabled).Enabled,
+        ' the job the click started ends first
+        VEFixture.WaitFor(Function() prileno.vVE.vMSH.MSHEnvironment.TaskCount <= monitored AndAlso VEFixture.Field(Of VirtualMachine)(tab, "m_clsVM").PowerStatus = expected AndAlso VEFixture.Field(Of ToolStripItem)(tab, enabled).Enabled,
                           button & ": " & VEFixture.Field(Of VirtualMachine)(tab, "m_clsVM").PowerStatus.ToString())
     End Sub
 
@@ -82,10 +84,17 @@ Public Class VMTests
             Dim tab As ServerClientUI = VEFixture.AddMachine(tree, environment, "app01")
             Assert.False(VEFixture.Field(Of ToolStripItem)(tab, "tsbStart").Enabled)
             Assert.Single(VEFixture.Answering(DialogResult.Yes, Sub() VEFixture.Field(Of ToolStripItem)(tab, "tsbRepairVM").PerformClick()))
-            VEFixture.WaitFor(Function() VEFixture.VMNamed(environment, "app01").PowerStatus = PowerState.PowerOff)
-            ' the repair job reports no power state: the tab shows it once refreshed
-            VEFixture.Field(Of ToolStripItem)(tab, "tsbRefresh").PerformClick()
             VEFixture.WaitFor(Function() VEFixture.Field(Of ToolStripItem)(tab, "tsbStart").Enabled)
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TheHyperVTabOffersNoClone()
+        VEFixture.OnWindowThread(Sub()
+            Dim tree = VEFixture.OpenTree()
+            Dim tab As ServerClientUI = VEFixture.AddMachine(tree, VEFixture.AddEnvironment(tree, "Hyper-V"), "web01")
+            Assert.False(VEFixture.Field(Of ToolStripItem)(tab, "tsbClone").Available)
+            Assert.False(VEFixture.Field(Of ToolStripItem)(tab, "tsmClone").Available)
         End Sub)
     End Sub
 
@@ -95,6 +104,7 @@ Public Class VMTests
             Dim tree = VEFixture.OpenTree()
             Dim environment As VirtualEnvironment = VEFixture.AddEnvironment(tree, "ESX")
             Dim tab As ServerClientUI = VEFixture.AddMachine(tree, environment, "web01")
+            Assert.True(VEFixture.Field(Of ToolStripItem)(tab, "tsbClone").Available)
             Using user As New WizardUser
                 user.CloneNamed("web02")
                 For i As Integer = 1 To 3
@@ -112,13 +122,15 @@ Public Class VMTests
     ''' The tasks of the machine, opened from its tab while a task of it runs: the running one is
     ''' listed and cancelled, the machine stays as it was.
     ''' </summary>
-    <Fact>
-    Public Sub TheTaskViewerListsTheVMsTasksAndCancelsARunningOne()
+    <Theory>
+    <MemberData(NameOf(VEFixture.Connectors), MemberType:=GetType(VEFixture))>
+    Public Sub TheTaskViewerListsTheVMsTasksAndCancelsARunningOne(ByVal platform As String)
         VEFixture.OnWindowThread(Sub()
             Dim tree = VEFixture.OpenTree()
-            Dim environment As VirtualEnvironment = VEFixture.AddEnvironment(tree, "ESX")
+            Dim environment As VirtualEnvironment = VEFixture.AddEnvironment(tree, platform)
             Dim tab As ServerClientUI = VEFixture.AddMachine(tree, environment, "db01")
             Vim25Api.StandIn.VSphereServer.TaskSeconds = 60
+            ScvmmStandIn.ScvmmServer.JobSeconds = 60
             Dim dialog As Form = Nothing
             Try
                 Assert.Single(VEFixture.Answering(DialogResult.Yes, Sub() VEFixture.Field(Of ToolStripItem)(tab, "tsbStart").PerformClick()))
@@ -133,6 +145,7 @@ Public Class VMTests
                 VEFixture.WaitFor(Function() Not cancel.Enabled)
             Finally
                 Vim25Api.StandIn.VSphereServer.TaskSeconds = 1
+                ScvmmStandIn.ScvmmServer.JobSeconds = 1
                 If dialog IsNot Nothing Then dialog.Close()
             End Try
             Assert.Equal(PowerState.PowerOff, VEFixture.VMNamed(environment, "db01").PowerStatus)

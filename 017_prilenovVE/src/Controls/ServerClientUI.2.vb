@@ -296,8 +296,8 @@ Namespace Controls
                 tssCinque.Visible = tsbProtokoll.Visible
                 tssFive.Visible = tsmProtokoll.Visible
 
-                tsbClone.Visible = pSecurityAdminFunction And Not m_clsVEConnector.NotSupportedVEFunctions.Contains(VEFunctions.Create)
-                tsmClone.Visible = pSecurityAdminFunction And Not m_clsVEConnector.NotSupportedVEFunctions.Contains(VEFunctions.Create)
+                tsbClone.Visible = pSecurityAdminFunction And Not m_clsVEConnector.NotSupportedVEFunctions.Contains(VEFunctions.Clone)
+                tsmClone.Visible = pSecurityAdminFunction And Not m_clsVEConnector.NotSupportedVEFunctions.Contains(VEFunctions.Clone)
 
                 tsbCloneToTemplate.Visible = pSecurityAdminFunction And Not m_clsVEConnector.NotSupportedVEFunctions.Contains(VEFunctions.CloneToTemplate)
                 tsmCloneToTemplate.Visible = pSecurityAdminFunction And Not m_clsVEConnector.NotSupportedVEFunctions.Contains(VEFunctions.CloneToTemplate)

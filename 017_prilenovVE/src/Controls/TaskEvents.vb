@@ -110,6 +110,8 @@ Friend Class TaskEvents
                     Return Factory.UserSettingTypes.VMwareVMWareVIestructureOptions
                 Case VirtualEnvironmentType.XenServer
                     Return Factory.UserSettingTypes.VMwareXenServerestructureOptions
+                Case VirtualEnvironmentType.Microsoft
+                    Return Factory.UserSettingTypes.vMSHTasksEventsDialog
             End Select
         End Get
     End Property
