@@ -62,8 +62,12 @@ namespace prileno.vVE.vVM {
 			return true;
 		}
 
+		/// <summary>
+		/// The service at the server's SDK address, https://address/sdk; another port only when one is
+		/// given other than 443 and the add dialog's default 80 (its port box is hidden for ESX).
+		/// </summary>
 		private static Vim25Api.VimService CreateService(string address, int port) {
-			string authority = port > 0 && port != 443 ? address + ":" + port : address;
+			string authority = port > 0 && port != 443 && port != 80 ? address + ":" + port : address;
 			return new Vim25Api.VimService { Url = "https://" + authority + "/sdk", CookieContainer = new System.Net.CookieContainer() };
 		}
 

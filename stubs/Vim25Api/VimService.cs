@@ -12,13 +12,13 @@ namespace Vim25Api
     {
         private bool m_loggedIn;
 
-        /// <summary>The endpoint, e.g. https://server/sdk; its host names the server.</summary>
+        /// <summary>The endpoint: its host names the server, which answers only at https://server/sdk (port 443).</summary>
         public string Url { get; set; }
         public System.Net.CookieContainer CookieContainer { get; set; }
 
         private VSphereServer Server(bool needsLogin = true)
         {
-            VSphereServer server = Uri.TryCreate(Url, UriKind.Absolute, out Uri uri) ? VSphereServers.Find(uri.Host) : null;
+            VSphereServer server = Uri.TryCreate(Url, UriKind.Absolute, out Uri uri) && uri.Port == 443 ? VSphereServers.Find(uri.Host) : null;
             if (server == null) throw new System.Net.WebException($"Unable to connect to the remote server {Url}", System.Net.WebExceptionStatus.ConnectFailure);
             if (needsLogin && !m_loggedIn) throw Fault("The session is not authenticated.", "NotAuthenticated");
             return server;

@@ -49,6 +49,37 @@ Public Class EnvironmentTests
         End Sub)
     End Sub
 
+    ''' <summary>
+    ''' The ESX dialog's hidden port (80) reaches the server's SDK address; an address with a port
+    ''' nothing serves gets the connect error.
+    ''' </summary>
+    <Fact>
+    Public Sub AnEsxEnvironmentWithTheDialogsPortConnectsAndOneOnAPortNothingServesIsRefused()
+        VEFixture.OnWindowThread(Sub()
+            Dim tree = VEFixture.OpenTree()
+            Dim environment As VirtualEnvironment = VEFixture.NewEsxEnvironment()
+            Using user As New WizardUser
+                user.Then(Of DialogWizardTemplate)(Sub(w)
+                                                       WizardUser.Find(Of TextBox)(w, "tbxDisplayName").Text = environment.DisplayName
+                                                       WizardUser.Find(Of TextBox)(w, "tbxServerAddress").Text = environment.ServerAddress & ":9443"
+                                                       WizardUser.Click(w.buttonNext)
+                                                   End Sub)
+                user.Then(Of DialogWizardTemplate)(Sub(w)
+                                                       WizardUser.Find(Of TextBox)(w, "tbxUserNameShare").Text = VEFixture.User
+                                                       WizardUser.Find(Of TextBox)(w, "tbxPasswordShare").Text = VEFixture.Password
+                                                       Assert.Contains(environment.ServerAddress & ":9443", Assert.Single(VEFixture.Answering(DialogResult.OK, Sub() WizardUser.Click(w.buttonNext))))
+                                                       WizardUser.Click(w.buttonBack)
+                                                       WizardUser.Find(Of TextBox)(w, "tbxServerAddress").Text = environment.ServerAddress
+                                                       WizardUser.Click(w.buttonNext)
+                                                       Assert.Empty(VEFixture.Answering(DialogResult.OK, Sub() WizardUser.Click(w.buttonNext)))
+                                                   End Sub)
+                VEFixture.NewItem(tree, "VMware ESX", "VMware ESX environment")
+                user.Verify()
+            End Using
+            VEFixture.WaitFor(Function() VEFixture.Node(tree, environment.DisplayName) IsNot Nothing)
+        End Sub)
+    End Sub
+
     <Fact>
     Public Sub TheEsxDialogImportsTheEnvironmentsHostsIntoTheTree()
         VEFixture.OnWindowThread(Sub()

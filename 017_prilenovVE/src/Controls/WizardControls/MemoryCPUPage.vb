@@ -229,7 +229,7 @@ Public Class MemoryCPUPage
                 Return Convert.ToInt64(Me.nudMemorySize.Value)
 
             Case "GB"
-                Return Convert.ToInt64(Me.nudMemorySize.Value) * 1024
+                Return Convert.ToInt64(Me.nudMemorySize.Value * 1024)
 
         End Select
 
@@ -522,7 +522,7 @@ Public Class MemoryCPUPage
             If DirectCast(Me.cboUnit.SelectedItem, KeyValuePair(Of String, String)).Key = "GB" Then
                 ' Keeps the size in MB whatever unit is shown, so a unit switch can convert it
                 ' back, e.g. 2 GB is stored as 2048.
-                Me.m_MemoryValueMB = Convert.ToInt64(Me.nudMemorySize.Value) * 1024
+                Me.m_MemoryValueMB = Convert.ToInt64(Me.nudMemorySize.Value * 1024)
             Else
                 Me.m_MemoryValueMB = Convert.ToInt64(Me.nudMemorySize.Value)
             End If
