@@ -73,24 +73,11 @@ namespace CloudAdminPSModule.Tests
         [Fact]
         public void GetRDLogs_ShowsALogbookEntryAtTheLocalTimeItWasMade()
         {
-            // The database server and the console in one time zone other than UTC: UTC+3 (Etc/GMT-3).
-            var server = new MySqlConnectionStringBuilder(Environment.GetEnvironmentVariable("PRILENO_TEST_DB")) { Database = string.Empty };
-            using (var connection = new MySqlConnection(server.ConnectionString))
-            {
-                connection.Open();
-                new MySqlCommand("SET GLOBAL time_zone = '+03:00'", connection).ExecuteNonQuery();
-                try
-                {
-                    string output = RunOnDatabase("$env:TZ = 'Etc/GMT-3'; [TimeZoneInfo]::ClearCachedData()\n" +
-                        "[prileno.vRDCommonLib.StoreManager]::StoreProvider.SaveServerLogEntry([BitConverter]::ToInt32($c.ItemId.ToByteArray(), 0), 0, 'bob', 'x')\n" +
-                        "Get-RDLogs -LogType Logbook -ItemId $c.ItemId | % { 'minutes:' + [Math]::Round(((Get-Date) - $_.Timestamp).TotalMinutes) }");
-                    Assert.Contains("minutes:0", output);
-                }
-                finally
-                {
-                    new MySqlCommand("SET GLOBAL time_zone = 'SYSTEM'", connection).ExecuteNonQuery();
-                }
-            }
+            // The console in a time zone other than the database server's (UTC+3, Etc/GMT-3).
+            string output = RunOnDatabase("$env:TZ = 'Etc/GMT-3'; [TimeZoneInfo]::ClearCachedData()\n" +
+                "[prileno.vRDCommonLib.StoreManager]::StoreProvider.SaveServerLogEntry([BitConverter]::ToInt32($c.ItemId.ToByteArray(), 0), 0, 'bob', 'x')\n" +
+                "Get-RDLogs -LogType Logbook -ItemId $c.ItemId | % { 'minutes:' + [Math]::Round(((Get-Date) - $_.Timestamp).TotalMinutes) }");
+            Assert.Contains("minutes:0", output);
         }
 
         [Fact]

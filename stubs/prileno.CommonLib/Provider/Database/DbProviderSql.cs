@@ -175,6 +175,11 @@ namespace prileno.CommonLib.Provider.Database
             {
                 m_Connection = new MySqlConnection(m_ConnectionString);
                 m_Connection.Open();
+                // SQL Server's GETDATE() is the local time of a server in the program's time zone: so is NOW() here.
+                TimeSpan offset = TimeZoneInfo.Local.GetUtcOffset(DateTime.Now);
+                var zone = new MySqlCommand("SET time_zone = @zone", m_Connection);
+                zone.Parameters.AddWithValue("@zone", (offset < TimeSpan.Zero ? "-" : "+") + offset.ToString(@"hh\:mm"));
+                zone.ExecuteNonQuery();
             }
             return m_Connection;
         }
