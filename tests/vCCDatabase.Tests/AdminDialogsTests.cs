@@ -260,7 +260,8 @@ namespace prileno.vCCDatabase.Tests
 
         /// <summary>
         /// The desktop of a new database (the core install), opened as the database-mode start
-        /// opens it behind the licence check, for a user who holds every right: Administration >
+        /// with /passthrough:false opens it behind the licence check (the login dialog, an
+        /// integrated login), for a user who holds every right: Administration >
         /// Security groups adds a group, and a second group of that name gets the program's
         /// message; Security log shows the user's start.
         /// </summary>
@@ -276,9 +277,24 @@ namespace prileno.vCCDatabase.Tests
             InstallDb.GetStandardInstallHelper("vRDInstall.dll", "prileno.vRDInstall.", true, string.Empty, m_Database.ConnectionString)
                 .ExecuteDbScripts(new[] { "Schema.dbSchema.sql", "StoredProc.dbStoredProc.sql" }, true);
             TraceLogAccessor.TraceLog = new TraceLogHelper(string.Empty);
+            GetResources.LoadResourceManager(new ResourceManager("prileno.vCCResources.vCCStrings", Assembly.Load("vCCResources")),
+                new ResourceManager("prileno.vCCResources.vCCErrors", Assembly.Load("vCCResources")));
             GetXmlConfiguration.RemoteDesktop = true;
             GetPreferences.LoadConfigurationFromDatabase();
-            UserLogin.InitPassThrough();
+            // the /passthrough:false start: the login dialog, modal, and an integrated login
+            Type loginType = Type.GetType("prileno.vCCDesktop.Dialogs.DialogLogin, vCCDesktop", true);
+            Form login = (Form)Activator.CreateInstance(loginType, Enum.ToObject(Type.GetType("prileno.vCCDesktop.LoginState, vCCDesktop", true), 0));
+            Func<string, object> control = name => loginType.GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(login);
+            DialogResult result = DialogResult.None;
+            Assert.Empty(Answer<Form>(() => result = login.ShowDialog(), dialog =>
+            {
+                ((ComboBox)control("comboBoxLogonMethod")).SelectedIndex = 0;
+                ((CheckBox)control("checkBoxIntegrated")).Checked = true;
+                ((Button)control("buttonLogin")).PerformClick();
+            }));
+            Assert.Equal(DialogResult.OK, result);
+            GetPreferences.LoadConfigurationFromDatabase();
+            Assert.True(UserLogin.VerifyUserAccess((vCCPrincipal)Thread.CurrentPrincipal));
             string user = vCCUser.GetUserIdentity().FullName;
             if (GetPreferences.GetValueAsBoolean(PreferencesTypes.LOGGING, false))
                 LogsDb.InsertSecurityLog(user, SecurityLogActions.StartDesktop, true);
