@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data.Common;
 using System.IO;
 using System.Linq;
@@ -148,8 +149,10 @@ namespace prileno.vRDControls.Tests
         }
 
         /// <summary>
-        /// Offline, the program's close saves the data of the store; the next offline start shows
-        /// that data in the tree, not what the database has been changed to since.
+        /// Offline, the program's close saves the data of the store and the licence in force; the
+        /// next start (Desktop.Main) asks once whether to start offline: Yes starts on that data
+        /// with that licence, not on what the database has been changed to since, and No after
+        /// another offline close starts on the database.
         /// </summary>
         [Fact]
         public void OfflineStart_ShowsTheDataSavedWhenGoingOffline()
@@ -158,13 +161,16 @@ namespace prileno.vRDControls.Tests
             int id = AddConnection(0, name);
             // the tree shows it, read into the store's cache
             MenuTree.Show();
-            ModuleStructure module = (ModuleStructure)ModuleAccessor.GetModule(prileno.vCCAPI.Modules.ModuleTypes.RemoteDesktop).ModuleData.ModuleOriginal;
+            MethodInfo main = Assembly.LoadFrom(Path.Combine(Path.GetDirectoryName(typeof(MenuDatabaseTests).Assembly.Location), "vCCDesktop.exe"))
+                .GetType("prileno.vCCDesktop.Desktop").GetMethod("Main", BindingFlags.Static | BindingFlags.NonPublic);
+            string[] args = { "/dcs:" + GetXmlConfiguration.GetValueAsString("vCCDbConnection") };
             try
             {
                 // the desktop's Offline item, then the program's close
+                GetPreferences.UpdateConfigValue(PreferencesTypes.LICENSE_KEY.ToString(), "licence " + name);
                 GetXmlConfiguration.OfflineMode = true;
                 ModuleAccessor.SwitchOfflineMode(true);
-                Assert.True(module.ExitModule());
+                Assert.True(ModuleAccessor.ExitModules());
 
                 GetXmlConfiguration.OfflineMode = false;
                 StoreManager.StoreProvider.OpenConnection();
@@ -173,16 +179,41 @@ namespace prileno.vRDControls.Tests
                 StoreManager.StoreProvider.SetConnection(id, connection);
                 StoreManager.StoreProvider.CloseConnection();
 
-                // the offline start
-                GetXmlConfiguration.OfflineMode = true;
-                StoreManager.StoreProvider = null;
-                Assert.Empty(MenuTree.Messages(() => module.InitializeModule()));
-                Assert.Equal(name, MenuTree.Select(MenuTree.Show(), id).Text);
+                // the next start (a new process: no preferences loaded), answered Yes, ends at the
+                // licence check of the offline licence
+                GetPreferences.ConfigValues = new System.Collections.Hashtable();
+                List<string> texts = MenuTree.Messages(() => main.Invoke(null, new object[] { args }));
+                Assert.Equal(GetResources.Res("OfflineStart_Continue"), texts[0]);
+                Assert.Contains("Error reading license file", Assert.Single(texts.Skip(1)));
+                Assert.True(GetXmlConfiguration.OfflineMode);
+                Assert.Equal("licence " + name, GetPreferences.GetValueAsString(PreferencesTypes.LICENSE_KEY));
+                Assert.False(ProfileData.GetValueAsBoolean(ProfileKeys.offlineStart));
+                // behind the check
+                Assert.Equal(name, Start(id).Text);
+
+                // closed offline again, the next start answered No is on the database
+                Assert.True(ModuleAccessor.ExitModules());
+                GetXmlConfiguration.OfflineMode = false;
+                Assert.Equal(2, MenuTree.Messages(() => main.Invoke(null, new object[] { args }), "No").Count);
+                Assert.False(GetXmlConfiguration.OfflineMode);
+                Assert.Equal("renamed" + name, Start(id).Text);
             }
             finally
             {
                 GetXmlConfiguration.OfflineMode = false;
             }
+        }
+
+        /// <summary>
+        /// The modules loaded and the tree of the store shown, as the start goes on behind the
+        /// licence check; gives the node of the connection.
+        /// </summary>
+        private ITreeNodeItem Start(int id)
+        {
+            Assert.True(RemoteDesktopModule.Load(false));
+            StoreManager.StoreProvider = null;
+            Assert.Empty(MenuTree.Messages(() => ((ModuleStructure)ModuleAccessor.GetModule(prileno.vCCAPI.Modules.ModuleTypes.RemoteDesktop).ModuleData.ModuleOriginal).InitializeModule()));
+            return MenuTree.Select(MenuTree.Show(), id);
         }
     }
 }

@@ -133,10 +133,10 @@ namespace prileno.vRDControls.Tests
         }
 
         /// <summary>
-        /// Runs the action, answers each message box it shows (Yes where it asks) and each
-        /// password dialog (with "pw"); gives the texts of the message boxes.
+        /// Runs the action, answers each message box it shows (Yes, or the answer given, where it
+        /// asks) and each password dialog (with "pw"); gives the texts of the message boxes.
         /// </summary>
-        public static List<string> Messages(Action action)
+        public static List<string> Messages(Action action, string answer = "Yes")
         {
             List<string> texts = new List<string>();
             Timer timer = new Timer { Interval = 100 };
@@ -145,7 +145,7 @@ namespace prileno.vRDControls.Tests
                 foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.GetType().Name == "MessageBoxForm").ToList())
                 {
                     texts.Add((string)box.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(box));
-                    Button yes = box.Controls.OfType<Button>().FirstOrDefault(b => b.Text.Replace("&", "") == "Yes");
+                    Button yes = box.Controls.OfType<Button>().FirstOrDefault(b => b.Text.Replace("&", "") == answer);
                     if (yes != null)
                         yes.PerformClick();
                     else

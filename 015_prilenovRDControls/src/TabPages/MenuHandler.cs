@@ -1504,6 +1504,8 @@ namespace prileno.vRDControls.TabPages
                 ((SQLStoreProvider)StoreManager.StoreProvider).SaveOfflineData();
                 ProfileData.SetValue(ProfileKeys.OfflineDatabaseExists, true);
                 ProfileData.SetValue(ProfileKeys.OfflineBackupFile, ProfileData.GetValueAsString(ProfileKeys.OfflineDatabaseBackupFile));
+                ProfileData.SetValue(ProfileKeys.OfflineExit, true);
+                ProfileData.SetValue(ProfileKeys.OfflineLicense, GetPreferences.GetValueAsString(PreferencesTypes.LICENSE_KEY));
             }
             return ret;
         }
