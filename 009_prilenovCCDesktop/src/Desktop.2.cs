@@ -84,6 +84,7 @@ namespace prileno.vCCDesktop
             buttonItemOffline.Visible = !GetXmlConfiguration.FileMode;
             buttonItemTakeOffline.Visible = !GetXmlConfiguration.FileMode;
             buttonItemOffline.CanCustomize = !GetXmlConfiguration.FileMode;
+            buttonItemProtectionMode.Visible = GetXmlConfiguration.FileMode;
 
             if (ProfileData.GetValueAsBoolean(ProfileKeys.OfflineModeLocked) ||
                 !SecurityAccessor.IsAllowedForSecurityIdent("OfflineMode"))

@@ -414,6 +414,7 @@ namespace prileno.vCCDesktop
             // 
             this.buttonItemProtectionMode.Name = "buttonItemProtectionMode";
             this.buttonItemProtectionMode.Text = "Protection Mode";
+            this.buttonItemProtectionMode.Click += new System.EventHandler(this.buttonItemProtectionMode_Click);
             // 
             // buttonItemOptionsMenu
             // 

@@ -12,9 +12,11 @@ using prileno.vCCAPI;
 using prileno.vCCAPI.Preferences;
 using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Database;
+using prileno.vCCCommonLib.Dialogs;
 using prileno.vCCCommonLib.Factory;
 using prileno.vCCCommonLib.Factory.Preferences;
 using prileno.vCCCommonLib.ModuleAccess;
+using prileno.vCCCommonLib.User;
 using prileno.vCCDesktopFrontend.Controls;
 using prileno.vCCDesktopFrontend.Dialogs;
 using prileno.vCCDesktopFrontend.Dialogs.Security;
@@ -306,6 +308,28 @@ namespace prileno.vCCDesktop
             GetXmlConfiguration.OfflineMode = on;
             buttonItemOffline.Checked = buttonItemTakeOffline.Checked = on;
             CustomizeOfflineMode(on, true);
+        }
+
+        /// <summary>
+        /// Protection Mode (file mode) protects the private credentials and the settings with a
+        /// password, asked for as Change password asks for it; with a password in force, with the
+        /// Windows account again. The next start asks for the password or passes through.
+        /// </summary>
+        private void buttonItemProtectionMode_Click(object sender, EventArgs e)
+        {
+            EnvironmentProtection protection = UserLogin.GetEnvironmentProtection() == EnvironmentProtection.Password ? EnvironmentProtection.WindowsSID : EnvironmentProtection.Password;
+            DialogChangePwd dialog = new DialogChangePwd();
+            dialog.AllowEmptyPwd = false;
+            if ((protection == EnvironmentProtection.Password && dialog.ShowDialog(this) != DialogResult.OK) || !ModuleAccessor.ChangeLoginPwdBefore())
+                return;
+            if (protection == EnvironmentProtection.Password)
+                prileno.vSIT2.vSecureIT2.InitializeWithPwd(dialog.NewPassword);
+            else
+                prileno.vSIT2.vSecureIT2.Initialize();
+            ModuleAccessor.ChangeLoginPwdAfter();
+            ConfigDb.SaveConfigurationValue(PreferencesTypes.ProtectionInfo, Convert.ToBase64String(prileno.vSIT2.vSecureIT2.SetClearTextPassword("MyPwdCheck")), PreferencesPageTypes.User);
+            ConfigDb.SaveConfigurationValue(PreferencesTypes.ProtectionMode, ((int)protection).ToString(), PreferencesPageTypes.User);
+            ConfigDb.SaveConfigurationValue(PreferencesTypes.USERMANTYPE, ((int)protection).ToString(), PreferencesPageTypes.User);
         }
 
         private void CustomizeOfflineMode(bool on, bool switchModules)

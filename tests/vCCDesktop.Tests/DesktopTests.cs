@@ -16,10 +16,15 @@ using prileno.vCCAPI.Resources;
 using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Dialogs;
 using prileno.vCCCommonLib.Factory;
+using prileno.vCCCommonLib.Factory.Preferences;
 using prileno.vCCCommonLib.ModuleAccess;
+using prileno.vCCCommonLib.User;
+using prileno.vCCDesktop.Dialogs;
 using prileno.vCCDesktopFrontend.Controls;
 using prileno.vCCDesktopFrontend.Dialogs;
 using prileno.vRDCommonLib.Params;
+using prileno.vRDCommonLib.Providers;
+using prileno.vSIT2;
 using Xunit;
 
 namespace prileno.vCCDesktop.Tests
@@ -511,6 +516,63 @@ namespace prileno.vCCDesktop.Tests
             Assert.Equal(new[] { "Dragged" }, Stored("Folder", target));
             // the next click lands on no node
             Mouse("MouseDown", new System.Drawing.Point(5, Tree(TopicTypes.RemoteDesktop).TreeViewDataItems.Height - 2), new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0));
+        }
+
+        /// <summary>
+        /// Protection Mode with a password keeps a private and a shared credential; the next start
+        /// asks for the password: a wrong one gets the program's message, the right one with
+        /// Change password logs on under a new one. Protection Mode again goes back to the Windows
+        /// account, and the next start passes through; the credentials read back each time.
+        /// </summary>
+        [Fact]
+        public void ProtectionMode_WithAPasswordAndBack_KeepsTheCredentialsAndTheLogin()
+        {
+            int own = Add(ObjectTypes.TN_Credential_Private, -1, new CredentialsParams { Name = "own", UserName = "me", PasswordPrompt = false, Private = true, Password = vSecureIT2.SetClearTextPassword("private") });
+            int shared = Add(ObjectTypes.TN_Credential, -1, new CredentialsParams { Name = "team", UserName = "we", PasswordPrompt = false, Private = false, Password = vSecureIT2.SetClearTextPassword("shared") });
+            Action readBack = () =>
+            {
+                XMLStoreProvider store = new XMLStoreProvider();
+                Assert.Equal("private", vSecureIT2.GetClearTextPassword(store.GetCredentials(own).Password));
+                Assert.Equal("shared", vSecureIT2.GetClearTextPassword(store.GetCredentials(shared).Password));
+            };
+            Func<string, Action<DialogChangePwd>> newPassword = password => dialog =>
+            {
+                foreach (TextBox box in ToList<TextBox>(dialog.Controls).Skip(1))
+                    box.Text = password;
+                ((Button)dialog.AcceptButton).PerformClick();
+            };
+            // the steps of the next start in file mode, up to its choice of the login
+            Func<bool> nextStartPassesThrough = () =>
+            {
+                vSecureIT2.InitializeWithStandardPwd();
+                GetPreferences.LoadConfigurationFromDatabase();
+                return GetPreferences.GetValueAsInt32(PreferencesTypes.USERMANTYPE) != 2;
+            };
+            ButtonItem protectionMode = DesktopFixture.Field<ButtonItem>("buttonItemProtectionMode");
+            Assert.True(protectionMode.Visible);
+
+            Dialog(() => ClickItem(protectionMode), newPassword("first"));
+            readBack();
+            Assert.False(nextStartPassesThrough());
+            DialogResult login = DialogResult.None;
+            List<string> messages = null;
+            Dialog<DialogLogin>(() => login = new DialogLogin(LoginState.NormalLogon).ShowDialog(), dialog =>
+            {
+                Button ok = (Button)dialog.Controls.Find("buttonLogin", true)[0];
+                dialog.Controls.Find("textBoxPassword", true)[0].Text = "wrong";
+                messages = Answer(() => ok.PerformClick());
+                dialog.Controls.Find("textBoxPassword", true)[0].Text = "first";
+                ((CheckBox)dialog.Controls.Find("checkBoxChangePassword", true)[0]).Checked = true;
+                Dialog(() => ok.PerformClick(), newPassword("second"));
+            });
+            Assert.Equal(new[] { GetResources.ResError("DialogLogin.File.WrongPassword.Text") }, messages);
+            Assert.Equal(DialogResult.OK, login);
+            readBack();
+
+            ClickItem(protectionMode);
+            Assert.True(nextStartPassesThrough());
+            UserLogin.InitPassThrough();
+            readBack();
         }
 
         private static List<T> ToList<T>(System.Collections.IEnumerable items)
