@@ -141,7 +141,7 @@ namespace CloudAdminPSModule
 
                 // Get properties if necessary
 
-                ConnectionProperties newProps = null;
+                ConnectionProperties newProps = this.Props;
 
                 // The individual parameters are applied only when Props is not supplied; a piped
                 // Props object is saved as it is and Destination, Url and the others are ignored.
@@ -191,13 +191,11 @@ namespace CloudAdminPSModule
                     {
                         newProps.Url = this.Url;
                     }
-
-                    this.Props = newProps;
                 }
 
                 // Update properties
 
-                string newXmlData = SerializerFunctions.GetXmlStringForObject(typeof(ConnectionProperties), this.Props);
+                string newXmlData = SerializerFunctions.GetXmlStringForObject(typeof(ConnectionProperties), newProps);
 
                 // An empty serialization result stops the update before anything is stored.
                 if (string.IsNullOrEmpty(newXmlData))
