@@ -200,7 +200,7 @@ namespace CloudAdminPSModule
                 }
 
                 //build a new properties object if necessary
-                props = null;
+                props = this.Props;
                 // A full Props object replaces the stored settings as is; the single-value
                 // parameters are only applied when no Props object is passed.
                 if (Props == null)
@@ -258,13 +258,12 @@ namespace CloudAdminPSModule
                     {
                         props.WorkingDir = this.WorkingDir;
                     }
-                    // From here on Props holds the merged object, so serialization below handles
+                    // From here on props holds the merged object, so serialization below handles
                     // both paths the same way.
-                    this.Props = props;
                 }
 
                 //prepare for setting
-                setXml = SerializerFunctions.GetXmlStringForObject(typeof(ExtAppProperties), this.Props);
+                setXml = SerializerFunctions.GetXmlStringForObject(typeof(ExtAppProperties), props);
                 // An empty result means the object could not be turned into XML; nothing is
                 // written to the store in that case.
                 if (string.IsNullOrEmpty(setXml))
