@@ -60,13 +60,13 @@ namespace CloudAdminPSModule.PSDataObjects
                 // Each folder kind collapses to "Folder", so the four folder type IDs cannot be
                 // told apart here; any unlisted type ID yields an empty string.
                 if (this.ItemTypeId == BaseIds.NodeTypeIds.Connection)
-                    return BaseIds.NodeTypeIds.Connection.ToString();
+                    return "Connection";
                 else if (this.ItemTypeId == BaseIds.NodeTypeIds.Application)
-                    return BaseIds.NodeTypeIds.Application.ToString();
+                    return "Application";
                 else if (this.ItemTypeId == BaseIds.NodeTypeIds.Credential)
-                    return BaseIds.NodeTypeIds.Credential.ToString();
+                    return "Credential";
                 else if (this.ItemTypeId == BaseIds.NodeTypeIds.FavoritesLink)
-                    return BaseIds.NodeTypeIds.FavoritesLink.ToString();
+                    return "FavoritesLink";
                 else if ((this.ItemTypeId == BaseIds.NodeTypeIds.FolderConnections) || (this.ItemTypeId == BaseIds.NodeTypeIds.FolderApplications) ||
                     (this.ItemTypeId == BaseIds.NodeTypeIds.FolderCredentials) || (this.ItemTypeId == BaseIds.NodeTypeIds.FavoritesFolder))
                     return "Folder";
