@@ -339,9 +339,7 @@ namespace CloudAdminUI.Dialogs
             // These values are captured after prefilling so that SetIntegratedState can restore
             // them when integrated login is turned off again.
             m_lastLoginUser = textBoxUser.Text;
-            // SelectedText here holds the text selected in the combo's edit portion, but
-            // SetIntegratedState compares this value with DnsDomainName.
-            m_lastLoginDomain = comboBoxExDomain.SelectedText;
+            m_lastLoginDomain = ((DsDomainTrust)comboBoxExDomain.SelectedItem).DnsDomainName;
         }
 
         /// <summary>
@@ -369,7 +367,7 @@ namespace CloudAdminUI.Dialogs
         {
             // These values are written before the login attempt, so they are kept even when the
             // login fails.
-            ProfileAccessor.Profile.LastLoginDomain = comboBoxExDomain.SelectedText;
+            ProfileAccessor.Profile.LastLoginDomain = comboBoxExDomain.SelectedItem != null ? ((DsDomainTrust)comboBoxExDomain.SelectedItem).DnsDomainName : String.Empty;
             ProfileAccessor.Profile.LastLoginType = comboBoxExLoginType.SelectedIndex;
             ProfileAccessor.Profile.LastLoginUsername = textBoxUser.Text;
             ProfileAccessor.Profile.LastLoginIntegrated = checkBoxIntegrated.Checked;
