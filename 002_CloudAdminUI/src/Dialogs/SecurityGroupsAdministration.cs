@@ -127,6 +127,7 @@ namespace CloudAdminUI.Dialogs
                             if (check.GroupId != group.GroupId && check.Groupname == group.Groupname)
                             {
                                 MessageBox.Show(this, Properties.Resources.DialogSecurityGroups_GroupNameAlreadyExists, Resources.Warning, MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                                group.Groupname = e.Cell.Text;
                                 e.Cancel = true;
                                 return;
                             }
@@ -135,14 +136,15 @@ namespace CloudAdminUI.Dialogs
                         // Guid.Empty marks a group that was never saved; it gets its id only once
                         // a valid name is accepted, so abandoned or rejected new nodes never get
                         // one.
-                        if (group.GroupId == Guid.Empty)
+                        bool isNewGroup = group.GroupId == Guid.Empty;
+                        if (isNewGroup)
                         {
                             group.GroupId = Guid.NewGuid();
                         }
                         DataAccessor.SecurityGroupSet(group);
 
                         // In case that this group is a "copy", we will copy all items for this group, too
-                        if (!m_CopySecurityGroupId.Equals(Guid.Empty))
+                        if (isNewGroup && !m_CopySecurityGroupId.Equals(Guid.Empty))
                         {
                             // Two assignment sets are copied: the one stored under the empty item
                             // id and the one stored under ConfigDataAccessor.SettingsId.
@@ -432,7 +434,11 @@ namespace CloudAdminUI.Dialogs
                         List<Node> nodesToRemove = new List<Node>();
                         foreach (Node node in advTree1.SelectedNodes)
                         {
-                            SecurityGroupUsers user = (SecurityGroupUsers)node.Tag;
+                            SecurityGroupUsers user = node.Tag as SecurityGroupUsers;
+                            if (user == null)
+                            {
+                                continue;
+                            }
                             CloudAdminCommon.Access.DataAccessor.SecurityGroupUsersRemove(user);
 
                             nodesToRemove.Add(node);
@@ -543,6 +549,7 @@ namespace CloudAdminUI.Dialogs
         {
             // The group starts with an empty id and name and goes straight into edit mode; it is
             // stored only when a non-empty unique name is committed in AfterCellEdit.
+            m_CopySecurityGroupId = Guid.Empty;
             SecurityGroup group = new SecurityGroup();
             group.GroupId = Guid.Empty;
             group.Groupname = string.Empty;
