@@ -65,11 +65,11 @@ namespace PlugInRDP.Controls
             this.tableLayoutPanel1.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 200F));
             this.tableLayoutPanel1.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this.tableLayoutPanel1.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle());
-            this.tableLayoutPanel1.Controls.Add(this.checkBoxX9, 0, 11);
-            this.tableLayoutPanel1.Controls.Add(this.checkBoxX8, 0, 10);
+            this.tableLayoutPanel1.Controls.Add(this.checkBoxX9, 0, 12);
+            this.tableLayoutPanel1.Controls.Add(this.checkBoxX8, 0, 11);
             this.tableLayoutPanel1.Controls.Add(this.checkBoxX7, 0, 7);
             this.tableLayoutPanel1.Controls.Add(this.checkBoxX6, 0, 8);
-            this.tableLayoutPanel1.Controls.Add(this.checkBoxX5, 0, 9);
+            this.tableLayoutPanel1.Controls.Add(this.checkBoxX5, 0, 10);
             this.tableLayoutPanel1.Controls.Add(this.checkBoxX3, 0, 6);
             this.tableLayoutPanel1.Controls.Add(this.checkBoxX2, 0, 1);
             this.tableLayoutPanel1.Controls.Add(this.checkBoxX1, 0, 4);
