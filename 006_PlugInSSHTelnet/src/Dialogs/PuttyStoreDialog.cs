@@ -61,9 +61,8 @@ namespace PlugInSSHTelnet.Dialogs
             // CheckedChanged never fires for it. The first registry load is therefore made here.
             radioButtonRegistry_CheckedChanged(null, null);
             listView1.ItemChecked += listView1_ItemChecked;
-            // This is needed when the registry has no sessions key. LoadFromRegistry then returns
-            // before refreshing the list, and the buttons would otherwise keep their designer
-            // state.
+            // This sets the button state from the checked items, so the buttons do not keep their
+            // designer state.
             listView1_ItemChecked(null, null);
 
             HelpButtonClicked += PuttyStoreDialog_HelpButtonClicked;
@@ -130,7 +129,7 @@ namespace PlugInSSHTelnet.Dialogs
         {
             m_RegistrySessions.Clear();
             RegistryKey sessionsKey = Registry.CurrentUser.OpenSubKey("Software\\SimonTatham\\PuTTY\\Sessions");
-            if (sessionsKey == null) return;
+            if (sessionsKey == null) { LoadPuttySessionsToListView(m_RegistrySessions); return; }
 
             string[] sessionsNames = sessionsKey.GetSubKeyNames();
             // The parent key is closed once the names are read, and each session below is opened
