@@ -57,6 +57,12 @@ namespace PlugInSync.DataObjects
             if (!SyncDeactivatedObjects.Equals(objA.SyncDeactivatedObjects))
                 return false;
 
+            if (!IncludeStructure.Equals(objA.IncludeStructure))
+                return false;
+
+            if (!ImportOnly.Equals(objA.ImportOnly))
+                return false;
+
             if (!FlatSync.Equals(objA.FlatSync))
                 return false;
 
