@@ -139,7 +139,7 @@ namespace CloudAdminPlugIns.Tests
             Assert.True(SyncHelper.SyncAD(null, target.ItemId, props));
 
             IBaseItem srv = TestEnvironment.Child(target.ItemId, "SRV01 (File server)");
-            Assert.Equal("srv01.lab.test", ConnectionOf(srv).Destination);
+            Assert.Equal("SRV01", ConnectionOf(srv).Destination);
             Assert.Equal(ConnectionProtocols.RDP, ConnectionOf(srv).Protocol);
             Assert.Null(TestEnvironment.Child(target.ItemId, "OLD01"));
             Assert.NotNull(TestEnvironment.Child(TestEnvironment.Child(target.ItemId, "Web").ItemId, "WEB01"));

@@ -148,6 +148,7 @@ namespace PlugInSync.Helper
             {
                 // Any exception, including one from reading the directory or storing properties,
                 // ends the transaction without committing.
+                MessagesAccessor.Messages.AddMessage(owner, CloudAdminAPI.Access.MessageTypes.Error, Resources.SyncErrorReadingFromAD, ex);
                 DataAccessor.EndTransaction(false);
                 return false;
             }
@@ -377,6 +378,9 @@ namespace PlugInSync.Helper
                     }
                 }
 
+                if (malformedLines.Count > 0)
+                    MessagesAccessor.Messages.AddMessage(null, MessageTypes.Information, Resources.Error_CSV_Import + " " + string.Join(", ", malformedLines));
+
                 
             }
             catch (Exception ex)
@@ -555,12 +559,12 @@ namespace PlugInSync.Helper
 
                                 // The description, when present, is appended in parentheses. For
                                 // example, "PC01" with "Lab" gives "PC01 (Lab)". The host name
-                                // stays the DNS name.
+                                // is the plain name.
                                 case ActiveDirectoryProperties.SyncNameMapping.NameDescName:
                                     sp.Name = adName;
                                     if (!string.IsNullOrEmpty(sp.Description))
                                         sp.Name += " (" + sp.Description + ")";
-                                    sp.ComputerName = dnsName;
+                                    sp.ComputerName = adName;
                                     break;
 
                                 case ActiveDirectoryProperties.SyncNameMapping.NameDescFQDN:
@@ -785,7 +789,7 @@ namespace PlugInSync.Helper
                                     sp.Name = adName;
                                     if (!string.IsNullOrEmpty(sp.Description))
                                         sp.Name += " (" + sp.Description + ")";
-                                    sp.ComputerName = dnsName;
+                                    sp.ComputerName = adName;
                                     break;
 
                                 case ActiveDirectoryProperties.SyncNameMapping.NameDescFQDN:
