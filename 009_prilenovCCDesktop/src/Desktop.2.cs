@@ -412,6 +412,7 @@ namespace prileno.vCCDesktop
 
         public void CreateDesktop(bool reloadOnly)
         {
+            KeyDown -= Desktop_KeyDown;
             KeyDown += Desktop_KeyDown;
             // Existing detail controls are cleared only on a reload and only outside file mode; on
             // the first build the panel is left as it is.
@@ -451,10 +452,12 @@ namespace prileno.vCCDesktop
 
             BuildNavigationPane();
 
-            // These handlers are attached on every call, so calling CreateDesktop(true) adds them
-            // again and each event then fires more than once. Desktop_KeyDown is added in the same
+            // These handlers are detached before being attached, so calling CreateDesktop(true)
+            // leaves each one attached once. Desktop_KeyDown is handled in the same
             // way.
+            navigationPane1.PanelChanging -= navigationPane1_PanelChanging;
             navigationPane1.PanelChanging += navigationPane1_PanelChanging;
+            navigationPane1.ItemClick -= navigationPane1_ItemClick;
             navigationPane1.ItemClick += navigationPane1_ItemClick;
 
             var languages = GetResources.GetAllInstalledLanguages();
