@@ -253,6 +253,7 @@ namespace prileno.vCCDesktop
                                     vCCException.LogError(vCCExceptionType.BasicException, err, vCCExceptionSource.Database,
                                         GetResources.ResError("Desktop.LoadConfigFromDatabase.Text"), true);
                                     startupProblem = true;
+                                    start = true;
                                     // Retry with the connection dialog. The user can leave it by
                                     // cancelling, which ends the program with 1.
                                     continue;
