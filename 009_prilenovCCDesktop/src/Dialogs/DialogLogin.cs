@@ -248,7 +248,7 @@ namespace prileno.vCCDesktop.Dialogs
 		{
 			set
 			{
-				comboBoxDomain.SelectedText = value;
+				comboBoxDomain.Text = value;
 			}
 		}
 
