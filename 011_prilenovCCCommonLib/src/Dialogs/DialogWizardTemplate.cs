@@ -555,8 +555,8 @@ namespace prileno.vCCCommonLib.Dialogs
                         while (!lchangedActiveControl)
                         {
                             lCounter++;
-                            if (lCounter > m_DetailControls.Count)
-                                lchangedActiveControl = true;
+                            if (lCounter >= m_DetailControls.Count)
+                                break;
 
                             if (m_HiddenPages[lCounter] == null)
                             {
@@ -834,6 +834,7 @@ namespace prileno.vCCCommonLib.Dialogs
             if (!((IWizardUserControl)m_DetailControls[m_ActiveControl]).ValidateDetails())
                 return;
 
+            int lPreviousControl = m_ActiveControl;
             m_DetailControls[m_ActiveControl].Visible = false;
             // Steps forward past hidden pages. The index can reach m_DetailControls.Count, because
             // the Hashtable lookup returns null there and ends the loop.
@@ -849,6 +850,8 @@ namespace prileno.vCCCommonLib.Dialogs
             {
                 // DialogResult is set to OK before Close so the cancel prompt in FormClosing is
                 // not shown for a normal finish.
+                m_ActiveControl = lPreviousControl;
+                m_DetailControls[m_ActiveControl].Visible = true;
                 this.DialogResult = System.Windows.Forms.DialogResult.OK;
                 Close();
             }
