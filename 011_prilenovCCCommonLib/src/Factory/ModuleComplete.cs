@@ -81,12 +81,12 @@ namespace prileno.vCCCommonLib.Factory
 		}
 
 		/// <summary>
-		/// Equal modules may hash differently, because the hash is by reference, so hash-based
-		/// collections will not match them by name.
+		/// The hash is taken from ModuleUniqueName, so equal modules hash alike and
+		/// hash-based collections match them by name.
 		/// </summary>
 		public override int GetHashCode()
 		{
-			return base.GetHashCode();
+			return this.ModuleUniqueName.GetHashCode();
 		}
 
 		#region IComparable Members
