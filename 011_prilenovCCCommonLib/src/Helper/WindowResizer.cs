@@ -67,7 +67,7 @@ namespace prileno.vCCCommonLib.Helper
 			Rectangle newDest = Rectangle.Empty;
 			// A maximized window is placed by its restored bounds, since its maximized bounds
 			// belong to whichever screen it filled.
-			if (props.State == FormWindowState.Maximized)
+			if (props.State == FormWindowState.Maximized || props.State == FormWindowState.Minimized)
 				newDest = new Rectangle(props.PosXRestored, props.PosYRestored, props.WidthRestored, props.HeightRestored);
 			else
 				newDest = new Rectangle(props.PosX, props.PosY, props.Width, props.Height);
