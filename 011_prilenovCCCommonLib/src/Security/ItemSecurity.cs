@@ -550,14 +550,11 @@ namespace prileno.vCCCommonLib.Security
 
                 return m_GroupAssignments;
             }
-            // Clones are appended to the list already held, so grid edits never touch the caller's
-            // objects.
+            // Clones are put into a fresh list that replaces the one held, so grid edits never
+            // touch the caller's objects.
             set
             {
-                if (m_GroupAssignments == null)
-                {
-                    m_GroupAssignments = new List<SecurityGroupAssignments>();
-                }
+                m_GroupAssignments = new List<SecurityGroupAssignments>();
 
                 if (value != null)
                 {
