@@ -94,7 +94,14 @@ namespace prileno.vCCCommonLib.Security {
         }
   
         public override int GetHashCode() {
-            return base.GetHashCode();
+            unchecked {
+                int hash = 17;
+                hash = hash * 31 + m_DataId.GetHashCode();
+                hash = hash * 31 + m_GroupId.GetHashCode();
+                hash = hash * 31 + m_ObjectType.GetHashCode();
+                hash = hash * 31 + (m_ExternalId == null ? 0 : m_ExternalId.GetHashCode());
+                return hash;
+            }
         }
 
         // ICloneable
