@@ -319,12 +319,12 @@ namespace prileno.vCCCommonLib.User
                             {
                                 // In offline mode the check value is handed over once through the
                                 // registry and deleted right after reading, so a second logon in
-                                // the same state finds it empty. DeleteValue throws if the value
-                                // is absent, and that exception leaves this method.
+                                // the same state finds it empty. DeleteValue ignores an absent
+                                // value.
                                 key = Registry.CurrentUser.CreateSubKey("Software\\prileno\\vRD2012");
                                 confStr = (string)key.GetValue("UPConfig", string.Empty);
 
-                                key.DeleteValue("UPConfig");
+                                key.DeleteValue("UPConfig", false);
                             }
                             finally
                             {
