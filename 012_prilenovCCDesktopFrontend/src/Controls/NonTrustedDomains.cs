@@ -355,18 +355,18 @@ namespace prileno.vCCDesktopFrontend.Controls
             
             dlg.DomainInfoData = (DomainInfo)listViewEx1.SelectedItems[0].Tag;
             // The dialog receives the same DomainInfo instance that sits in myList and in the
-            // item's Tag. The old domain is captured before ShowDialog so the entry can still be
-            // found if the dialog changes the domain.
-            string strOldDomain = dlg.DomainInfoData.Domain;
+            // item's Tag. The selected index is captured before ShowDialog so the edited entry is
+            // found even if the dialog changes the domain.
+            int intIndex = listViewEx1.SelectedIndices[0];
 
             if (dlg.ShowDialog() == DialogResult.OK)
             {
 
 
-                //find record with old domain
+                //find record at the selected index
                 for (int i = 0; i < myList.Count; i++)
                 {
-                    if (myList[i].Domain==strOldDomain)
+                    if (i == intIndex)
                     {
                         myList[i] = dlg.DomainInfoData;
                         break;
