@@ -602,6 +602,7 @@ namespace prileno.vCCDesktopFrontend.Controls
                                 if (LockDb.UpdateItemLockStatus(currentChild, nodetype2) == false)
                                 {
                                     currentChild.Locked = false;
+                                    currentChild.LockedByCurrentUser = false;
                                     currentChild.LockedBy = "";
                                 }
                                 else
