@@ -248,8 +248,8 @@ namespace prileno.vCCDesktopFrontend.Controls
                     }
                 }
 
-                // The silent-success flag is only set on full completion; early returns for
-                // failure or cancel leave it as it was.
+                // The silent-success flag, cleared when the delete starts, is set only on full
+                // completion; early returns for failure or cancel leave it false.
                 e.Result = deleteResult;
                 DeleteItemSilentSuccessfull = deleteResult;
             }
@@ -328,6 +328,7 @@ namespace prileno.vCCDesktopFrontend.Controls
                 this.Cursor = System.Windows.Forms.Cursors.WaitCursor;
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor;
 
+                DeleteItemSilentSuccessfull = false;
                 DeleteItemsParameterList bgParameter = new DeleteItemsParameterList();
                 // Captured on the UI thread so the background worker can apply the same culture.
                 bgParameter.CurrentUICulture = System.Threading.Thread.CurrentThread.CurrentUICulture;
