@@ -61,14 +61,15 @@ namespace prileno.vCCDesktopFrontend.Controls
 			}
 
 			// Check if some changes was done
+			DialogResult result = DialogResult.None;
 			try
 			{
 				this.Cursor = Cursors.WaitCursor;
-				// Any exception from the change check or the save is swallowed, and the item is
-				// then treated as leavable.
+				// An exception from the save keeps the user on the item, as a failed save does; one
+				// from the change check is swallowed, and the item is then treated as leavable.
 				if (m_DetailFormTemplate.TreeNodeItemChanged(true))
 				{
-					DialogResult result = MessageBox.Show(String.Format(ResourcesAccessor.StandardStrings.GetString(StandardStringTypes.LeaveActiveWhileDataChangedText), nodeItem.Text),
+					result = MessageBox.Show(String.Format(ResourcesAccessor.StandardStrings.GetString(StandardStringTypes.LeaveActiveWhileDataChangedText), nodeItem.Text),
 						ResourcesAccessor.StandardStrings.GetString(StandardStringTypes.LeaveActiveWhileDataChangedCaption),
 						MessageBoxButtons.YesNoCancel,
 						MessageBoxIcon.Warning);
@@ -96,6 +97,8 @@ namespace prileno.vCCDesktopFrontend.Controls
 			}
 			catch (Exception)
 			{
+				if (result == DialogResult.Yes)
+					return false;
 			}
 			finally
 			{
@@ -247,7 +250,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 					m_CurrentMenuData.MenuSave = false;
 					item.LockedByCurrentUser = false;
 				}
-				else if (parentNode.LockObjectType != ObjectTypes.None)
+				else if (parentNode.LockObjectType != ObjectTypes.None && m_CurrentMenuData.LockInfoData.LockItem != null)
 				{
 					m_CurrentMenuData.LockInfoData.DisplayType = MenuDisplayType.Lock;
 
@@ -296,17 +299,17 @@ namespace prileno.vCCDesktopFrontend.Controls
 						insideParentLocked = insideParentLocked.ParentTreeNodeItem;
 					}
 
-					// If no locked ancestor is found, this falls back to the type last visited (or
-					// null when the item has no parent). Any non-null value then marks the item
+					// If no locked ancestor is found, this falls back to the lock item's type when
+					// the lock item itself is locked. Any non-null value then marks the item
 					// Locked below.
-					if (insideLockedByType == null)
+					if (insideLockedByType == null && LockedByTreeNodeItem != null && LockedByTreeNodeItem.Locked)
 					{
-						insideLockedByType = insideParentLockedType;
+						insideLockedByType = LockedByType;
 					}
 
 					// Note that LockedByTreeNodeItem starts as the lock item loaded above. It is
-					// null only when no lock item was found, and in that case GetItem above would
-					// already have thrown.
+					// null only when no lock item was found, and this branch is skipped in that
+					// case.
 					if (LockedByTreeNodeItem == null)
 					{
 						insideLockedByType = null;
@@ -494,23 +497,11 @@ namespace prileno.vCCDesktopFrontend.Controls
 				}
 			}
 
-			// Later steps override earlier ones, so the order matters. This line turns New back
-			// on, which undoes every earlier MenuNew = false (the no-child-type check, NOEDIT,
-			// foreign lock, missing edit right). After this point only offline mode and
-			// multiselect can turn it off again.
-			m_CurrentMenuData.MenuNew = true;
+			// Later steps override earlier ones, so the order matters.
 			if (!SecurityAccessor.IsAllowedForSecurityIdent("BackupRestore") && !SecurityAccessor.IsAllowedForSecurityIdent("ExportImport"))
 			{
 				m_CurrentMenuData.MenuImport = false;
 				m_CurrentMenuData.MenuExport = false;
-			}
-			else
-			{
-				// This sets Import and Export from the global rights alone, so the interface and
-				// ImportButtonEnabled/ExportButtonEnabled results worked out above are
-				// overwritten. Only the offline and multiselect blocks below still narrow them.
-				m_CurrentMenuData.MenuImport = true;
-				m_CurrentMenuData.MenuExport = true;
 			}
 
 			if (GetXmlConfiguration.OfflineMode)
@@ -547,8 +538,8 @@ namespace prileno.vCCDesktopFrontend.Controls
 			}
 			m_CurrentMenuData.MenuSinglePermission = nodeObjectType.SinglePermission;
 
-			// MenuNew is only false here in offline mode, so the clipboard is read in every other
-			// case. Paste is set from the clipboard only when the first copied item's type is an
+			// The clipboard is read only while New is enabled. Paste is set from the clipboard
+			// only when the first copied item's type is an
 			// allowed, creatable child of the selected node's type.
 			if (m_CurrentMenuData.MenuNew)
 			{
