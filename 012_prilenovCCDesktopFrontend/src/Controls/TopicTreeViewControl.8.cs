@@ -34,7 +34,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 
 			ArrayList tabPagesTarget = null;
 			ArrayList tabPagesSource = null;
-			ArrayList tabPagesSelect = null;
+			ArrayList tabPagesSelect = new ArrayList();
 			tabPagesToCall = null;
 			List<ExtendedTabPageParameter> extendedTabPagesTarget = null;
 			List<ExtendedTabPageParameter> extendedTabPagesSource = null;
@@ -83,6 +83,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 				}
 
 				bool boolExtendedTypeFound = false;
+				bool boolAnyExtendedTypeFound = false;
 				bool boolExtedTypeRoleServerNeededNotFound = false;
 				bool boolExtedTypeRoleClientNeededNotFound = false;
 				extendedTabPagesTarget = new List<ExtendedTabPageParameter>();
@@ -167,6 +168,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 								}
 
 								boolExtendedTypeFound = true;
+								boolAnyExtendedTypeFound = true;
 								break;
 							}
 						}
@@ -251,7 +253,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 					}
 					// Any dynamic page that exists on both sides with a different template cancels
 					// the move outright. No deletion is offered in that case.
-					if (boolExtendedTypeFound)
+					if (boolAnyExtendedTypeFound)
 					{
 						m_SameTypeDifferentTemplateDialogResult =
 							MessageBox.Show(
@@ -334,7 +336,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 					}
 					// Callers receive the adjusted list only when some source page had no exact
 					// counterpart on the target. Otherwise the out parameter stays null.
-					tabPagesToCall = tabPagesSelect;
+					tabPagesToCall = new ArrayList(tabPagesSelect);
 				}
 				return true;
 			}
