@@ -298,6 +298,12 @@ namespace prileno.vCCDesktopFrontend.Controls
 
 									nodeMovedFrom.Expand();
 
+									// restore the old parent in the database
+									if (!nodeItemType.DynamicDataItems)
+										DataItemsDb.UpdateDataItem(item);
+									else
+										ModuleAccessor.UpdateDynamicDataItem(nodeItemType, item);
+
 
 									// reload oldthis
 									return;
@@ -576,6 +582,12 @@ namespace prileno.vCCDesktopFrontend.Controls
 											nodeMovedFromTreeNodeItem.ChildTreeNodeItems.Add(item);
 
 											nodeMovedFrom.Expand();
+
+											// restore the old parent in the database
+											if (!nodeItemType.DynamicDataItems)
+												DataItemsDb.UpdateDataItem(item);
+											else
+												ModuleAccessor.UpdateDynamicDataItem(nodeItemType, item);
 
 
 											// reload oldthis
