@@ -227,7 +227,7 @@ namespace prileno.vCCDesktopFrontend.Dialogs
 		{
             m_StartTopic = -1;
             // Get number of menu items
-            for (int i = 0; i < m_NavPane.Items.Count; i++)
+            for (int i = 0; i < m_NavPane.Controls.Count; i++)
             {
                 // Panels are matched by their first child, the topic tree. There is no break, so
                 // the last matching index wins.
