@@ -40,6 +40,7 @@ namespace prileno.vCCDesktopFrontend.Dialogs
         private string m_LastExternalId = string.Empty;
         private TriStateTreeView m_OutTreeView;
         private bool m_DoNotRefresh = false;
+        private int m_LastSelectedIndex = -1;
 
         #endregion
 
@@ -387,7 +388,7 @@ namespace prileno.vCCDesktopFrontend.Dialogs
             {
                 if (this.parentNodeObjectType.LoadChildsOnSelect)
                 {
-                    int oldIndex = this.comboBoxParentItems.SelectedIndex;
+                    int oldIndex = this.m_LastSelectedIndex;
                     if (!ModuleAccessor.InitializeTreeNodeItem(this.parentNodeObjectType, selectedParent))
                     {
                         this.m_DoNotRefresh = true;
@@ -409,6 +410,7 @@ namespace prileno.vCCDesktopFrontend.Dialogs
                 }
 
                 m_LastExternalId = dynamicItems[0].ExternalIdentifier;
+                this.m_LastSelectedIndex = this.comboBoxParentItems.SelectedIndex;
                 this.m_treeView.Nodes.Clear();
 
                 System.Data.DataTable dataTable;
