@@ -404,7 +404,7 @@ namespace prileno.vCCDesktopFrontend.Dialogs.Security
 
             this.buttonXDetails.Enabled = true;
             this.buttonItemRename.Enabled = true;
-            this.buttonItemRemove.Enabled = true;
+            this.buttonItemRemove.Enabled = this.buttonXRemove.Enabled;
             this.buttonItemDetails.Enabled = true;
             handled = true;
           }
@@ -483,10 +483,18 @@ namespace prileno.vCCDesktopFrontend.Dialogs.Security
       }
       else if (this.advTree1.SelectedNode.Tag is SecurityGroupUser)
       {
-        // The group with GroupId -1 must keep at least one member. The check refuses only when the
-        // selected member is the last child left.
+        // The group with GroupId -1 must keep at least one member. The check refuses when the
+        // selection covers every member left in that group.
+        int selectedMembers = 0;
+        foreach (DevComponents.AdvTree.Node selected in this.advTree1.SelectedNodes)
+        {
+          if (selected.Parent == this.advTree1.SelectedNode.Parent)
+          {
+            selectedMembers++;
+          }
+        }
         if (((SecurityGroup)this.advTree1.SelectedNode.Parent.Tag).GroupId == -1
-            && this.advTree1.SelectedNode.Parent.Nodes.Count == 1)
+            && this.advTree1.SelectedNode.Parent.Nodes.Count <= selectedMembers)
         {
           MessageBox.Show(GetResources.Res("DialogSecurityGroups.DeleteLastGroupUser.Text"), ResourcesAccessor.StandardStrings.GetString(StandardStringTypes.Warning), MessageBoxButtons.OK, MessageBoxIcon.Warning);
         }
@@ -500,7 +508,11 @@ namespace prileno.vCCDesktopFrontend.Dialogs.Security
             List<DevComponents.AdvTree.Node> nodesToDelete = new List<DevComponents.AdvTree.Node>();
             foreach (DevComponents.AdvTree.Node node in this.advTree1.SelectedNodes)
             {
-              SecurityGroupUser user = (SecurityGroupUser)node.Tag;
+              SecurityGroupUser user = node.Tag as SecurityGroupUser;
+              if (user == null)
+              {
+                continue;
+              }
               SecurityDb.DeleteSecurityGroupUser(user);
               nodesToDelete.Add(node);
             }
