@@ -21,17 +21,16 @@ namespace prileno.vCCDesktopFrontend.Helper
             try
             {
                 prileno.vCCDesktopFrontend.Controls.TopicTreeViewControl ttvc = new prileno.vCCDesktopFrontend.Controls.TopicTreeViewControl(prileno.vCCCommonLib.ModuleAccess.ModuleAccessor.GetTopicObjectFromTopicTypes(prileno.vCCAPI.TopicTypes.OpcServerTopic), null, null);
-                // Set before the call, so if CreateServer throws, errorDetails still shows that
-                // the tree view was built.
+                // Set before the call; if CreateServer throws, the catch block replaces it with
+                // the exception message.
                 errorDetails = "TreeView complete";
                 return ttvc.CreateServer(parentId, name, ref errorDetails);
             }
             catch (Exception ex)
             {
-                // Exceptions are shown in a message box, with the stack trace as the body and the
-                // message as the caption, and reported as false. errorDetails is not updated with
-                // the exception.
-                System.Windows.Forms.MessageBox.Show(ex.StackTrace, ex.Message);
+                // Exceptions are reported as false, with the exception message written to
+                // errorDetails.
+                errorDetails = ex.Message;
                 return false;
             }
         } 
@@ -51,14 +50,14 @@ namespace prileno.vCCDesktopFrontend.Helper
             try
             {
                 prileno.vCCDesktopFrontend.Controls.TopicTreeViewControl ttvc = new prileno.vCCDesktopFrontend.Controls.TopicTreeViewControl(prileno.vCCCommonLib.ModuleAccess.ModuleAccessor.GetTopicObjectFromTopicTypes(prileno.vCCAPI.TopicTypes.OpcServerTopic), null, null);
-                // Set before the call, so if CloneServer throws, errorDetails still shows that the
-                // tree view was built.
+                // Set before the call; if CloneServer throws, the catch block replaces it with the
+                // exception message.
                 errorDetails = "TreeView complete";
                 return ttvc.CloneServer(sourceId, destinationName, ref errorDetails);
             }
             catch (Exception ex)
             {
-                System.Windows.Forms.MessageBox.Show(ex.StackTrace, ex.Message);
+                errorDetails = ex.Message;
                 return false;
             }
         }
@@ -79,7 +78,7 @@ namespace prileno.vCCDesktopFrontend.Helper
             }
             catch (Exception ex)
             {
-                System.Windows.Forms.MessageBox.Show(ex.StackTrace, ex.Message);
+                prileno.vCCCommonLib.ExceptionHandler.vCCException.LogError(prileno.vCCCommonLib.ExceptionHandler.vCCExceptionType.Error, ex, prileno.vCCCommonLib.ExceptionHandler.vCCExceptionSource.UI, "Error on deleting dataitem automatically");
                 return false;
             }
         }
