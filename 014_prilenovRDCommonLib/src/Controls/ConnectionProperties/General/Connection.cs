@@ -67,6 +67,10 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.General
         /// auto-fill from the connection name.
         /// </summary>
         private bool m_ServerNameEntered;
+        /// <summary>
+        /// Server name as loaded; auto-fill appends it to the connection name.
+        /// </summary>
+        private string m_AutoFillServerNameSuffix;
         private bool m_Modify;
         private TreeNodeCollection preAppTreeNodes;
         private TreeNodeCollection postAppTreeNodes;
@@ -99,6 +103,7 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.General
             //Empty parameters should be when a new connection is created.  
             //Fill the parameters when modified.
             m_Params = new prileno.vRDCommonLib.Params.ConnectionGeneralParams();
+            m_AutoFillServerNameSuffix = m_Params.ServerName;
 
             //This function builds the applications and computes the lists.
             this.FillAppLists();
@@ -691,6 +696,7 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.General
             set //This gets called immediately when the dialog box loads
             {
                 m_Params = value;
+                m_AutoFillServerNameSuffix = value.ServerName;
 
                 // load image list
                 comboBoxExImage.Items.Clear();
@@ -839,10 +845,10 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.General
         {
             // Auto-fill runs only until the computer name box first gets focus.
             // m_ServerNameEntered is never reset, so entering that box stops it for good. Example:
-            // name "srv" with m_Params.ServerName "01" gives "srv01".
+            // name "srv" with loaded ServerName "01" gives "srv01".
             if (m_AutoFillServerName && !m_ServerNameEntered)
             {
-                txtComputerName.Text = txtName.Text + m_Params.ServerName;
+                txtComputerName.Text = txtName.Text + m_AutoFillServerNameSuffix;
             }
 
             if (DisplayNameChanged != null)
