@@ -187,7 +187,7 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.General
 					rbWinLocationSeparate.Checked = true;
 				}
 				else
-					if (value.ConnectionPlace == ConnectionPlace.SeparateWindow)
+					if (value.ConnectionPlace == ConnectionPlace.SeparateWindow || value.ConnectionPlace == ConnectionPlace.FullScreen)
 					{
 						rbWinLocationSeparate.Checked = true;
 					}
