@@ -202,7 +202,11 @@ namespace prileno.vRDCommonLib.Controls.ConnectionProperties.VNC
                 this.m_Params.SharedConnection = this.chkSharedConnection.Checked;
 
                 this.m_Params.ProxyType = (VNCProxyType)this.cbProxyType.SelectedIndex;
-                this.m_Params.ProxyPort = Convert.ToInt32(this.txtProxyPort.Text);
+                int proxyPort;
+                if (int.TryParse(this.txtProxyPort.Text, out proxyPort))
+                {
+                    this.m_Params.ProxyPort = proxyPort;
+                }
                 this.m_Params.ProxyIP = this.txtProxyIp.Text;
 
                 this.m_Params.ProxyCredentialsId = ((ITreeNodeItem)this.comboTreeCredentials.SelectedNode.Tag).Id;
