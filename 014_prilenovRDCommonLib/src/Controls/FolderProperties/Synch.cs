@@ -341,7 +341,9 @@ namespace prileno.vRDCommonLib.Controls.FolderProperties
                 this.comboBoxExType.SelectedIndex = (int)m_FolderParams.SyncParams.Type;
                 this.comboBoxExDeleteOptions.SelectedIndex = (int)m_FolderParams.SyncParams.DeleteOption;
                 this.checkBoxSynchSubFolders.Checked = m_FolderParams.SyncParams.FolderStructure;
-                this.comboBoxExSynchField.SelectedText = m_FolderParams.SyncParams.Field;
+                int fieldIndex = this.comboBoxExSynchField.FindStringExact(m_FolderParams.SyncParams.Field);
+                if (fieldIndex >= 0)
+                    this.comboBoxExSynchField.SelectedIndex = fieldIndex;
                 // The name mapping is taken from the profile setting StdADSyncType, defaulting to
                 // 1, and not from the folder's stored SyncParams.
                 this.comboBoxExSyncMapping.SelectedIndex = ProfileData.GetValueAsInt32(ProfileKeys.StdADSyncType, 1);
@@ -513,8 +515,13 @@ namespace prileno.vRDCommonLib.Controls.FolderProperties
 
             if (csvPara.ErrorReadingFile == true || csvPara.Succeeded == false)
             {
-                m_ProgressInfo.AddProgessItem(prileno.vRDCommonLib.Properties.Resources.FolderSynch_ErrorSyncReadCSVFile, ProgressInfoType.Error);
-                m_ProgressInfo.ShowDetails();
+                if (m_ProgressInfo != null)
+                {
+                    m_ProgressInfo.AddProgessItem(prileno.vRDCommonLib.Properties.Resources.FolderSynch_ErrorSyncReadCSVFile, ProgressInfoType.Error);
+                    m_ProgressInfo.ShowDetails();
+                }
+                else
+                    MessageHandler.ShowMessage(prileno.vRDCommonLib.Properties.Resources.FolderSynch_ErrorSyncReadCSVFile, MessageTypes.Warning);
                 return;
             }
 
