@@ -299,6 +299,8 @@ namespace prileno.vRDCommonLib.Helper
                                             }
                                         }
                                     }
+                                    if (error)
+                                        continue;
                                     if (impParam.bgCSV != null && impParam.bgCSV.WorkerReportsProgress)
                                         impParam.bgCSV.ReportProgress(1, currImport);
 
@@ -559,7 +561,12 @@ namespace prileno.vRDCommonLib.Helper
                         }
                     }
                     
-                    SyncConnectionFolder(parentFolder, ConnList, impParam.bgCSV);
+                    if (!SyncConnectionFolder(parentFolder, ConnList, impParam.bgCSV))
+                    {
+                        impParam.Succeeded = false;
+                        cancelled = true;
+                        break;
+                    }
                 }
                 impParam.FirstCreatedItemId = firstCreatedItemId;
                 impParam.Succeeded = !cancelled;
