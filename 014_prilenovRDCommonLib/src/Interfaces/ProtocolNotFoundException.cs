@@ -4,6 +4,7 @@ using prileno.vRDCommonLib.Params;
 
 namespace prileno.vRDCommonLib.Interfaces
 {
+    [Serializable]
     public class ProtocolNotFoundException : ApplicationException
     {
         /// <summary>
@@ -50,6 +51,16 @@ namespace prileno.vRDCommonLib.Interfaces
         /// exception propagates from a remoting server to the client.
         /// </summary>
         protected ProtocolNotFoundException(System.Runtime.Serialization.SerializationInfo info,
-            System.Runtime.Serialization.StreamingContext context) : base(info, context) { }
+            System.Runtime.Serialization.StreamingContext context) : base(info, context)
+        {
+            protocol = (ConnectionProtocol)info.GetValue("Protocol", typeof(ConnectionProtocol));
+        }
+
+        public override void GetObjectData(System.Runtime.Serialization.SerializationInfo info,
+            System.Runtime.Serialization.StreamingContext context)
+        {
+            base.GetObjectData(info, context);
+            info.AddValue("Protocol", protocol, typeof(ConnectionProtocol));
+        }
     }
 }
