@@ -33,11 +33,14 @@ namespace prileno.vRDCommonLib.Params
         }
 
         /// <summary>
-        /// Reference-based hash, not consistent with the field-by-field Equals.
+        /// Field-based hash, consistent with the field-by-field Equals.
         /// </summary>
         public override int GetHashCode()
         {
-            return base.GetHashCode();
+            unchecked
+            {
+                return (ExternalAppId * 397) ^ Port;
+            }
         }
     }
 }
