@@ -377,6 +377,8 @@ namespace prileno.vRDControls.Dialogs
 			if (m_MultiEdit)
 			{
 				updateList = m_IdList;
+				if (updateList == null)
+					updateList = new List<ITreeNodeItem>();
 				multiEditProperties = m_connectionPropertiesControl.GetMultiEditProperties();
 				// The worker lays the chosen properties from this copy onto each stored
 				// connection.
@@ -466,8 +468,18 @@ namespace prileno.vRDControls.Dialogs
 					// check and takes the full-save branch.
 					if (item != null && !SecurityAccessor.IsAllowedForSecurityIdent(item.Id, ObjectTypes.vRDConnection, "_Edit_"))
 					{
+						// In multi-edit the chosen credential settings that the item's rights allow are
+						// laid over a copy of its own stored parameters.
+						if (m_MultiEdit)
+						{
+							StoreManager.StoreProvider.OpenConnection();
+							connParams = (ConnectionParams)StoreManager.StoreProvider.GetConnection(item.Id).Clone();
+							StoreManager.StoreProvider.CloseConnection();
+						}
 						if (SecurityAccessor.IsAllowedForSecurityIdent(item.Id, ObjectTypes.vRDConnection, "ChangeOfCreds"))
 						{
+							if (m_MultiEdit)
+								StoreManager.SetMultiEditConnectionParams(connParams, parameter.MultiConnectionParams, parameter.MultiEditProperties.FindAll(p => p == "PersonalCredId" || p == "CredentialsUsage"));
 							StoreManager.StoreProvider.OpenConnection();
 							((SQLStoreProvider)StoreManager.StoreProvider).SetCredPlace(item.Id, connParams.CredentialsParams.CredentialsUsage, connParams.CredentialsParams.CredentialsId);
 							StoreManager.StoreProvider.CloseConnection();
@@ -476,10 +488,12 @@ namespace prileno.vRDControls.Dialogs
 							changeLog.AppendLine();
 							AppendFields(changeLog, "Security:", typeof(ConnectionCredentialsParams), connParams.CredentialsParams);
 						}
-						if (SecurityAccessor.IsAllowedForSecurityIdent(m_CurrentTreeNodeItem.Id, ObjectTypes.vRDConnection, "ChangeOfDefaultCreds"))
+						if (SecurityAccessor.IsAllowedForSecurityIdent(item.Id, ObjectTypes.vRDConnection, "ChangeOfDefaultCreds"))
 						{
+							if (m_MultiEdit)
+								StoreManager.SetMultiEditConnectionParams(connParams, parameter.MultiConnectionParams, parameter.MultiEditProperties.FindAll(p => p == "DefaultCredId"));
 							StoreManager.StoreProvider.OpenConnection();
-							StoreManager.StoreProvider.SetConnection(m_CurrentTreeNodeItem.Id, connParams);
+							StoreManager.StoreProvider.SetConnection(item.Id, connParams);
 							StoreManager.StoreProvider.CloseConnection();
 
 							changeLog.AppendLine();
@@ -527,8 +541,11 @@ namespace prileno.vRDControls.Dialogs
 
 					if (m_OldParams.GeneralParams.IconId != connParams.GeneralParams.IconId)
 					{
-						((TreeNodeItem)item).ExtendedImageString = connParams.GeneralParams.IconId.ToString();
-						m_TopicTreeView.RefreshImageOfItem((TreeNodeItem)item);
+						((TreeNodeItem)item).TreeNode.TreeView.Invoke((MethodInvoker)delegate
+						{
+							((TreeNodeItem)item).ExtendedImageString = connParams.GeneralParams.IconId.ToString();
+							m_TopicTreeView.RefreshImageOfItem((TreeNodeItem)item);
+						});
 					}
 
 					credentials = StoreManager.GetCredentialsFromHost(connParams);
