@@ -906,9 +906,10 @@ namespace prileno.vRDControls.DockControls {
             string sVersion = prileno.vRDCommonLib.Controls.RdpClientControl.GetVersion();
             if (sVersion != null) {
 
-               // Only the first character of the version is compared. Null means no RDP client was
+               // Only the major part of the version is compared. Null means no RDP client was
                // found and gives the error image.
-               if (sVersion[0] >= '6') {
+               int iRdpMajor;
+               if (int.TryParse(sVersion.Split('.')[0], out iRdpMajor) ? iRdpMajor >= 6 : sVersion[0] >= '6') {
                   reflectionImageRDP.Image = imageList1.Images[0];
                   if (RdpClientControl.SupportsNLA) {
                      labelXRDPDetails.Text = string.Format(Properties.Resources.DialogComponentsCheck_RDP_Details_SucceedNLA, sVersion);
@@ -1362,7 +1363,7 @@ namespace prileno.vRDControls.DockControls {
       private int GetIeStandardsModeNumber(string version) {
          try {
             // parse first number
-            int major = int.Parse(version.Substring(0, 1));
+            int major = int.Parse(version.Split('.')[0]);
 
             // add three 000 to make it the targe number
             return major * 1000;
