@@ -238,6 +238,7 @@ namespace prileno.vRDControls.SettingsTabs
             {
                 m_UpgradePassword = SecretKey.DecryptData(uPwd);
             }
+            textBoxUpgradePasswords.Text = m_UpgradePassword;
             checkBoxSetUpgradePassword.Checked = m_UpgradePassword.Length > 0;
             // Called directly because assigning an unchanged Checked value raises no event.
             // Without this call, a page loaded with no stored password would keep the button state
