@@ -1404,6 +1404,7 @@ namespace prileno.vRDControls.TabPages
       // a second subscription.
       if (this.m_MenuItems == null)
       {
+        this.m_MenuItems = new List<TS.ToolStripMenuItem>();
         m_ConnectionManager.ConnectionOpening += new ConnectionManagerEventHandlerDelegate(this.ConnectionOpening);
         m_ConnectionManager.ConnectionClosing += new ConnectionManagerEventHandlerDelegate(this.ConnectionClosing);
       }
@@ -1419,6 +1420,7 @@ namespace prileno.vRDControls.TabPages
     {
       if (this.m_MenuItems == null)
       {
+        this.m_MenuItems = new List<TS.ToolStripMenuItem>();
         m_ConnectionManager.ConnectionOpening += new ConnectionManagerEventHandlerDelegate(this.ConnectionOpening);
         m_ConnectionManager.ConnectionClosing += new ConnectionManagerEventHandlerDelegate(this.ConnectionClosing);
       }
@@ -1926,7 +1928,7 @@ namespace prileno.vRDControls.TabPages
           parentFolder = StoreManager.StoreProvider.GetFolder(m_TabPageData.TreeNodeItem.ParentId);
           StoreManager.StoreProvider.CloseConnection();
 
-          bool usesortalpha = parentFolder.SortAlpha;
+          bool usesortalpha = (parentFolder != null) ? parentFolder.SortAlpha : false;
         }
 
         if (((ObjectTypes)m_TabPageData.TreeNodeItem.ObjectType == ObjectTypes.ConnectionsRoot) ||
