@@ -781,11 +781,10 @@ namespace prileno.vRDControls.TabPages
             foreach (IConnectionDocument doc in docs)
             {
                 // Only stored connections (Id > 0) take part; ad-hoc documents are skipped.
-                if (doc.ConnectionParams.Id > 0)
+                if (doc.ConnectionParams.Id > 0 && !connTexts.ContainsKey(doc.ConnectionParams.Id))
                 {
                     connIds.Add(doc.ConnectionParams.Id);
-                    // Two open documents of the same stored connection would add the same key
-                    // twice and throw here.
+                    // Two open documents of the same stored connection are taken only once.
                     connTexts.Add(doc.ConnectionParams.Id, doc.ConnectionParams.GeneralParams.ConnectionName);
                 }
             }
