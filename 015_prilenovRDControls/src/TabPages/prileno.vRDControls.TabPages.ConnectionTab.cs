@@ -613,6 +613,10 @@ namespace prileno.vRDControls.TabPages
 		{
 			var meinsdm = GetSandDockManager();
 			var activedocument = meinsdm.ActiveTabbedDocument;
+			if (activedocument == null)
+			{
+				return null;
+			}
 			var layin = activedocument.LayoutSystem;
 
 			var coll = layin.Controls;
@@ -861,7 +865,7 @@ namespace prileno.vRDControls.TabPages
 
 		private bool IsWindowInLayout(string guid)
 		{
-			var dockWindowInLayout = !(((SandDockManager)DesktopAccessor.DesktopInterface.SandDockManager).GetLayout().ToLower().IndexOf(guid.ToLower()) > -1 == ((SandDockManager)DesktopAccessor.DesktopInterface.SandDockManager).GetLayout().ToLower().LastIndexOf(guid.ToLower()) > -1);
+			var dockWindowInLayout = ((SandDockManager)DesktopAccessor.DesktopInterface.SandDockManager).GetLayout().ToLower().IndexOf(guid.ToLower()) > -1;
 			return dockWindowInLayout;
 		}
 
