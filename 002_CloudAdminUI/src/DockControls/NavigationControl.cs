@@ -49,7 +49,11 @@ namespace CloudAdminUI.DockControls
             m_Timer = new Timer();
             // Taken from settings at construction; TextChanged rereads the setting before each
             // restart.
-            m_Timer.Interval = ConfigDataAccessor.QuickSearchSettings.SearchBufferExpireTimeout;
+            int searchBufferExpireTimeout = ConfigDataAccessor.QuickSearchSettings.SearchBufferExpireTimeout;
+            if (searchBufferExpireTimeout > 0)
+            {
+                m_Timer.Interval = searchBufferExpireTimeout;
+            }
             m_Timer.Tick += new EventHandler(m_Timer_Tick);
         }
 
