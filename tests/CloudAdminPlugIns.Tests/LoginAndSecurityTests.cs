@@ -67,5 +67,39 @@ namespace CloudAdminPlugIns.Tests
                 Assert.Equal("Administrators", DataAccessor.SecurityGroupGetAll().Single().Groupname);
             }
         }
+
+        [Fact]
+        public void SecurityGroupsAdministrationRejectedNamesLeaveTheStoredGroupsAlone()
+        {
+            TestEnvironment.Open();
+            var ops = new SecurityGroup { GroupId = Guid.NewGuid(), Groupname = "Ops" };
+            var dev = new SecurityGroup { GroupId = Guid.NewGuid(), Groupname = "Dev" };
+            DataAccessor.SecurityGroupSet(ops);
+            DataAccessor.SecurityGroupSet(dev);
+            DataAccessor.SecurityIdentsOfGroupSet(new SecurityGroupAssignments { GroupId = ops.GroupId, ItemId = Guid.Empty, SecurityIdents = new System.Collections.Generic.List<string> { "Connect" } });
+            using (var dialog = new SecurityGroupsAdministration())
+            {
+                dialog.Show();
+                AdvTree tree = TestEnvironment.Field<AdvTree>(dialog, "advTree1");
+                Action<string> type = text =>
+                {
+                    TextBox editor = tree.Controls[0].Controls.OfType<TextBox>().Single();
+                    editor.Text = text;
+                    typeof(Control).GetMethod("OnKeyDown", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(editor, new object[] { new KeyEventArgs(Keys.Enter) });
+                };
+                tree.SelectedNode = tree.Nodes[1];
+                TestEnvironment.CloseModals(() => { TestEnvironment.Click(dialog, "buttonXCopy"); type("Dev"); });
+                tree.SelectedNode = tree.Nodes[0];
+                tree.Nodes[0].BeginEdit(0);
+                type("Devs");
+                Assert.Empty(DataAccessor.SecurityAssignmentsGroupItemGet(dev.GroupId, Guid.Empty));
+
+                tree.Nodes[0].BeginEdit(0);
+                TestEnvironment.CloseModals(() => type("Ops"));
+                tree.Nodes[0].BeginEdit(1);
+                type("developers");
+                Assert.Equal(new[] { "Devs", "Ops" }, DataAccessor.SecurityGroupGetAll().Select(g => g.Groupname).OrderBy(n => n));
+            }
+        }
     }
 }
