@@ -53,6 +53,7 @@ namespace CloudAdminPlugIns.Tests
             Assert.Equal(ConnectionProtocols.SSH, ConnectionOf(srv1).Protocol);
             Assert.Equal(ConnectionProtocols.RDP, ConnectionOf(TestEnvironment.Child(target.ItemId, "srv2")).Protocol);
             Assert.Null(TestEnvironment.Child(target.ItemId, "broken"));
+            Assert.Contains("Information: " + PlugInSync.Properties.Resources.Error_CSV_Import + " 3", MessagesAccessor.Messages.Messages);
             var stored = (CsvProperties)SerializerFunctions.GetObjectFromXmlString(typeof(CsvProperties),
                 DataAccessor.PropertiesGet(target.ItemId, target.NodeTypeId, NodeRolePropertyIds.Sync_Folder_Csv));
             Assert.NotEqual(DateTime.MinValue, stored.LastSync);
