@@ -224,5 +224,20 @@ namespace CloudAdminPlugIns.Tests
                 Registry.CurrentUser.DeleteSubKeyTree(key, false);
             }
         }
+
+        [Fact]
+        public void PuttyStoreShowsNoDataStoreSessionsWhenTheRegistryHasNone()
+        {
+            TestEnvironment.Open();
+            PuttyStoreDialog.PuttySessions = new List<PuttySession> { new PuttySession { Name = "stored" } };
+            Registry.CurrentUser.DeleteSubKeyTree("Software\\SimonTatham\\PuTTY\\Sessions", false);
+            using (var dialog = new PuttyStoreDialog())
+            {
+                dialog.Show();
+                TestEnvironment.Field<RadioButton>(dialog, "radioButtonDataStore").Checked = true;
+                TestEnvironment.Field<RadioButton>(dialog, "radioButtonRegistry").Checked = true;
+                Assert.Empty(TestEnvironment.Field<ListView>(dialog, "listView1").Items);
+            }
+        }
     }
 }
