@@ -145,6 +145,9 @@ namespace prileno.vCCDatabase.Tests
                     DevComponents.AdvTree.Node auditors = groups.Nodes.Cast<DevComponents.AdvTree.Node>().Single(node => node.Text == "Auditors");
                     Assert.Equal("read the logs", auditors.Cells[1].Text);
                     Assert.Equal("frank", auditors.Nodes.Cast<DevComponents.AdvTree.Node>().Single().Text);
+                    // the built-in group selected, Remove is off on the Del key and the context menu as on the button
+                    groups.SelectedNode = groups.Nodes.Cast<DevComponents.AdvTree.Node>().Single(node => ((SecurityGroup)node.Tag).BuiltInGroup);
+                    Assert.False(((ButtonItem)typeof(DialogSecurityGroups).GetField("buttonItemRemove", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(dialog)).Enabled);
                 }
                 using (DialogCustomModules dialog = Show(new DialogCustomModules()))
                     Assert.Equal(new object[] { "Reports.dll" }, dialog.Controls.OfType<ListBox>().Single().Items.Cast<object>().ToArray());
