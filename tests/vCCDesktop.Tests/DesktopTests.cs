@@ -597,6 +597,21 @@ namespace prileno.vCCDesktop.Tests
                 TabControl pages = ToList<TabControl>(dialog.Controls)[0];
                 Assert.Equal(prileno.vCCCommonLib.ModuleAccess.ModuleAccessor.GetPreferencesTabPages().Count, pages.TabPages.Count);
                 Assert.Contains(pages.TabPages.Cast<TabPage>(), page => page.Controls[0] is NonTrustedDomains);
+                // two accounts added for one domain, and the second edited: the first stays
+                NonTrustedDomains domains = (NonTrustedDomains)pages.TabPages.Cast<TabPage>().Single(page => page.Controls[0] is NonTrustedDomains).Controls[0];
+                Func<string, object> field = name => typeof(NonTrustedDomains).GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(domains);
+                ListView list = (ListView)field("listViewEx1");
+                Action<string, string> account = (button, user) => Dialog<DialogNonTrustedDomain>(() => ClickItem((BaseItem)field(button)), edit =>
+                {
+                    ToList<TextBox>(edit.Controls)[0].Text = "lab";
+                    ToList<TextBox>(edit.Controls)[1].Text = user;
+                    ToList<Button>(edit.Controls)[0].PerformClick();
+                });
+                account("buttonItemAdd", "ann");
+                account("buttonItemAdd", "bob");
+                list.Items[list.Items.Count - 1].Selected = true;
+                account("buttonItemEdit", "cid");
+                Assert.Equal(new[] { "ann", "cid" }, list.Items.Cast<ListViewItem>().Skip(list.Items.Count - 2).Select(item => item.SubItems[1].Text));
             });
             Dialog<DialogInfoAbout>(() => Click("buttonItemInfoAbout"), dialog =>
                 Assert.Equal(prileno.vCCCommonLib.ModuleAccess.ModuleAccessor.Modules.Count, ((ListView)dialog.Controls[0]).Items.Count));
