@@ -107,6 +107,34 @@ namespace prileno.vRDCommonLib.Tests
         }
     
         [Fact]
+        public void ACsvRowWithAnEmptyFolderNameIsReportedAndNotImported()
+        {
+            string file = Path.Combine(m_Dir, "servers.csv");
+            File.WriteAllLines(file, new[] { "Web01;web01.example.org;;;RDP;;Web\\\\Linux" });
+            FolderSyncHelper.CSVImportParameter csv = new FolderSyncHelper.CSVImportParameter { Culture = Thread.CurrentThread.CurrentUICulture, Filename = file };
+
+            new FolderSyncHelper().backgroundWorkerReadCsv_DoWork(null, new DoWorkEventArgs(csv));
+
+            Assert.Contains(" 1", csv.ErrorLine);
+            Assert.Empty(csv.ImportList);
+        }
+
+        [Fact]
+        public void TheSyncPageKeepsTheStoredDirectoryField()
+        {
+            FolderParams folder = AddSyncFolder(FolderSyncType.ADSync, "OU=Servers,DC=corp,DC=example,DC=org", FolderADSyncField.Name.ToString());
+            using (System.Windows.Forms.Form form = new System.Windows.Forms.Form())
+            {
+                prileno.vRDCommonLib.Controls.FolderPropertiesControl control = new prileno.vRDCommonLib.Controls.FolderPropertiesControl();
+                form.Controls.Add(control);
+                form.Show();
+                control.CreateItem = false;
+                control.FolderParams = folder;
+                Assert.Equal(FolderADSyncField.Name.ToString(), control.FolderParams.SyncParams.Field);
+            }
+        }
+
+        [Fact]
         public void TheDirectorySyncMirrorsTheComputersAndOrganizationalUnits()
         {
             File.WriteAllText(Path.Combine(m_Dir, "corp.example.org.ldif"),

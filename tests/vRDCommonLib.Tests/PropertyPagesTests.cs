@@ -181,6 +181,53 @@ namespace prileno.vRDCommonLib.Tests
         }
 
         [Fact]
+        public void AutoFillAddsTheLoadedServerNameOnceAfterTheConnectionName()
+        {
+            using (Form form = new Form())
+            {
+                ConnectionPropertiesControl control = new ConnectionPropertiesControl { Dock = DockStyle.Fill };
+                form.Controls.Add(control);
+                form.Show();
+                control.AutoFillServerName = true;
+                control.ConnectionParams = new ConnectionParams { GeneralParams = { ServerName = ".lan" } };
+
+                object general = Field<object>(control, "m_pageGeneralConnection");
+                TextBox name = Field<TextBox>(general, "txtName");
+                Enter(name, () => name.Text = "srv");
+                name.Text = "srv1";
+                Assert.Equal("srv1.lan", Field<TextBox>(general, "txtComputerName").Text);
+            }
+        }
+
+        [Fact]
+        public void TheNextConnectionKeepsItsFullScreenPlaceAndAClearedProxyPortKeepsTheStoredOne()
+        {
+            ConnectionParams tab = new ConnectionParams { GeneralParams = { ConnectionPlace = ConnectionPlace.TabView } };
+            ConnectionParams full = new ConnectionParams { GeneralParams = { ConnectionPlace = ConnectionPlace.FullScreen, AutoSize = true }, VNCParams = { ProxyType = VNCProxyType.HTTP, ProxyPort = 8080 } };
+            ConnectionParams edited;
+            using (Form form = new Form())
+            {
+                ConnectionPropertiesControl control = new ConnectionPropertiesControl { Dock = DockStyle.Fill };
+                form.Controls.Add(control);
+                form.Show();
+                control.Modify = true;
+                // the dialog's Next shows one connection after the other in the same pages
+                control.ConnectionParams = tab;
+                control.ConnectionParams = full;
+                control.ReadOnly = false;
+
+                Control monitor = Field<Control>(Field<object>(control, "m_pageGeneralDisplay"), "cbMonitor");
+                Enter(monitor, () => { });
+                MaskedTextBox proxyPort = Field<MaskedTextBox>(Field<object>(control, "m_pageVncConnection"), "txtProxyPort");
+                Enter(proxyPort, () => proxyPort.Text = "");
+                edited = control.ConnectionParams;
+            }
+
+            Assert.Equal(ConnectionPlace.FullScreen, edited.GeneralParams.ConnectionPlace);
+            Assert.Equal(8080, edited.VNCParams.ProxyPort);
+        }
+
+        [Fact]
         public void TheCredentialsPageKeepsTheStoredPasswordUntilANewOneIsTyped()
         {
             int id = Call(() => StoreManager.StoreProvider.AddNewCredential(-1, new CredentialsParams { Name = "Admin", UserName = "admin", PasswordPrompt = false, Password = vSecureIT2.SetClearTextPassword("secret") }));
