@@ -5,11 +5,13 @@ using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
+using prileno.CommonLib.Helper;
 using prileno.vCCAPI;
 using prileno.vCCCommonLib.Configuration;
 using prileno.vCCCommonLib.Database;
 using prileno.vCCCommonLib.Factory.Preferences;
 using prileno.vCCCommonLib.ModuleAccess;
+using prileno.vCCCommonLib.Security;
 using prileno.vCCDesktopFrontend.Controls;
 using prileno.vCCDesktopFrontend.Dialogs;
 using prileno.vRDCommonLib;
@@ -123,6 +125,64 @@ namespace prileno.vRDControls.Tests
             Assert.True(GetPreferences.GetValueAsBoolean(PreferencesTypes.AllowParsePublicPwd, false));
             using (DialogPreferences again = new DialogPreferences())
                 Assert.True(((CheckBox)DialogTests.All(again).OfType<PermissionSettings>().Single().Controls.Find("checkBoxParsePublicPwd", true).Single()).Checked);
+        }
+
+        [Fact]
+        public void PermissionPage_KeepsTheStoredUpgradePasswordWhenSaved()
+        {
+            ConfigDb.SaveConfigurationValue(PreferencesTypes.UpgradeDbPassword, SecretKey.EncryptData("upgrade"), PreferencesPageTypes.CommonPreferences);
+            MenuTree.Answer<DialogPreferences>(() => new DialogPreferences().ShowDialog(), dialog => ((Button)dialog.AcceptButton).PerformClick());
+            Assert.Equal("upgrade", SecretKey.DecryptData(GetPreferences.GetValueAsString(PreferencesTypes.UpgradeDbPassword, false)));
+        }
+
+        /// <summary>
+        /// A user who may change only the default credentials of two connections multi-edits
+        /// their server name: each connection keeps its own stored settings.
+        /// </summary>
+        [Fact]
+        public void MultiEdit_WithoutTheEditRight_KeepsEachConnectionsOwnSettings()
+        {
+            int groupId = SecurityDb.AddSecurityGroup(new SecurityGroup { Groupname = "Helpdesk" });
+            string name = "cred" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            int[] ids = new int[2];
+            for (int i = 0; i < 2; i++)
+            {
+                ConnectionParams connection = new ConnectionParams();
+                connection.GeneralParams.ConnectionName = connection.GeneralParams.ServerName = name + i;
+                connection.CredentialsParams.DefaultCredId = 7;
+                connection.SecurityParams = new List<SecurityGroupAssignments> { new SecurityGroupAssignments { GroupId = groupId, ObjectType = ObjectTypes.vRDConnection, SecurityIdents = new List<string> { "_Read_", "ChangeOfDefaultCreds" } } };
+                StoreManager.StoreProvider.OpenConnection();
+                ids[i] = StoreManager.StoreProvider.AddNewConnection(0, connection);
+                StoreManager.StoreProvider.CloseConnection();
+            }
+            // a new start, whose tree the connection tab page joins
+            typeof(Connection).GetField("m_ConnectionUserControl", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, null);
+            TopicTreeViewControl tree = MenuTree.Show();
+            MenuTree.Select(tree, ids);
+            tree.SwitchMultiSelectMode(true);
+            tree.SelectedNodes = new System.Collections.ArrayList(ids.Select(id => ((prileno.vCCCommonLib.Factory.TreeNodeItem)tree.GetTreeNodeItem(id)).TreeNode).ToList());
+            ConfigDb.SaveConfigurationValue(PreferencesTypes.UseAuthorization, true.ToString(), PreferencesPageTypes.CommonPreferences);
+            SecurityAccessor.AssignedGroups = new List<int> { groupId };
+            try
+            {
+                ITreeNodeItem item = tree.GetTreeNodeItem(ids[0]);
+                MenuTree.Answer<ConnectionDialog>(() => MenuHandler.OnShowProperties(item, new List<ITreeNodeItem> { item }, item.Id), dialog =>
+                {
+                    DialogTests.All(dialog).OfType<CheckBox>().Single(c => "MultiEdit:ServerName".Equals(c.Tag)).Checked = true;
+                    ((Button)dialog.AcceptButton).PerformClick();
+                    MenuTree.WaitForWorker(dialog, "bgMultiEdit");
+                });
+            }
+            finally
+            {
+                SecurityAccessor.AssignedGroups = null;
+                ConfigDb.SaveConfigurationValue(PreferencesTypes.UseAuthorization, false.ToString(), PreferencesPageTypes.CommonPreferences);
+            }
+            StoreManager.ClearCache();
+            StoreManager.StoreProvider.OpenConnection();
+            Assert.Equal(new[] { name + "0|" + name + "0|7", name + "1|" + name + "1|7" }, ids.Select(id => StoreManager.StoreProvider.GetConnection(id))
+                .Select(c => c.GeneralParams.ConnectionName + "|" + c.GeneralParams.ServerName + "|" + c.CredentialsParams.DefaultCredId).ToArray());
+            StoreManager.StoreProvider.CloseConnection();
         }
 
         /// <summary>
