@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using prileno.vCCAPI;
 using prileno.vCCCommonLib.Database;
 using prileno.vCCCommonLib.Factory.Preferences;
+using prileno.vCCCommonLib.Security;
 using prileno.vCCDesktopFrontend.Controls;
 using prileno.vRDCommonLib;
 using prileno.vRDCommonLib.Controls;
@@ -146,6 +147,30 @@ namespace prileno.vRDControls.Tests
 
             EditBoth<ExternalAppsDialog>(tree, MenuTree.AppId, new[] { "true", "cat" }, new[] { "false", "tac" });
             Assert.Equal(new[] { "false", "tac" }, new[] { MenuTree.AppId, appId }.Select(id => Stored(() => StoreManager.StoreProvider.GetExternalApplication(id)).FileName).ToArray());
+        }
+
+        /// <summary>
+        /// Next hands the same security page the second connection, which then shows that
+        /// connection's own groups and not the first one's as well.
+        /// </summary>
+        [Fact]
+        public void ConnectionDialog_NextConnection_ShowsOnlyItsOwnGroups()
+        {
+            TopicTreeViewControl tree = MenuTree.Open();
+            foreach (int id in new[] { MenuTree.ConnectionId, MenuTree.SecondConnectionId })
+            {
+                ConnectionParams connection = Stored(() => StoreManager.StoreProvider.GetConnection(id));
+                connection.SecurityParams = new List<SecurityGroupAssignments> { new SecurityGroupAssignments { GroupId = id, DataId = id, SecurityIdents = new List<string> { "_Edit_" } } };
+                Stored(() => { StoreManager.StoreProvider.SetConnection(id, connection); return 0; });
+            }
+            List<SecurityGroupAssignments> second = null;
+            MenuTree.Answer<ConnectionDialog>(() => ConnectionMenu.Click(tree, "Connection_MenuExtension_Properties"), dialog =>
+            {
+                All(dialog).OfType<Button>().Single(b => b.Name == "buttonNext").PerformClick();
+                MenuTree.WaitForWorker(dialog, "bgMultiEdit");
+                second = All(dialog).OfType<ConnectionPropertiesControl>().Single().ConnectionParams.SecurityParams;
+            });
+            Assert.DoesNotContain(second, group => group.GroupId == MenuTree.ConnectionId);
         }
 
         [Fact]
