@@ -587,16 +587,13 @@ namespace prileno.vRDControls.TabPages
 		/// </summary>
 		public DockControl GetActiveDockControl()
 		{
-			var meinsdm = GetSandDockManager();
-			var activedocument = meinsdm.ActiveTabbedDocument;
+			var sandDockManager = GetSandDockManager();
+			var activedocument = sandDockManager.ActiveTabbedDocument;
 			if (activedocument == null)
 			{
 				return null;
 			}
-			var layin = activedocument.LayoutSystem;
-			var coll = layin.Controls;
-			var mod = layin.SelectedControl;
-			return mod;
+			return activedocument.LayoutSystem.SelectedControl;
 		}
 
 		private SandDockManager GetSandDockManager()
@@ -611,45 +608,45 @@ namespace prileno.vRDControls.TabPages
 		/// </summary>
 		private DockControl FindNextOrPreviousTab(bool prev)
 		{
-			var meinsdm = GetSandDockManager();
-			var activedocument = meinsdm.ActiveTabbedDocument;
+			var sandDockManager = GetSandDockManager();
+			var activedocument = sandDockManager.ActiveTabbedDocument;
 			if (activedocument == null)
 			{
 				return null;
 			}
-			var layin = activedocument.LayoutSystem;
+			var layoutSystem = activedocument.LayoutSystem;
 
-			var coll = layin.Controls;
-			var mod = layin.SelectedControl;
+			var dockControls = layoutSystem.Controls;
+			var selectedControl = layoutSystem.SelectedControl;
 
-			if (coll.Count > 0)
+			if (dockControls.Count > 0)
 			{
 				if (!prev)
 				{
-					for (var i = 0; i < coll.Count; i++)
+					for (var i = 0; i < dockControls.Count; i++)
 					{
-						if (coll[i] == mod)
+						if (dockControls[i] == selectedControl)
 						{
-							if (i < (coll.Count - 1))
+							if (i < (dockControls.Count - 1))
 							{
-								return coll[i + 1];
+								return dockControls[i + 1];
 							}
 
-							return coll[0];
+							return dockControls[0];
 						}
 					}
 				}
 				else
 				{
-					for (var i = coll.Count - 1; i >= 0; i--)
+					for (var i = dockControls.Count - 1; i >= 0; i--)
 					{
-						if (coll[i] == mod)
+						if (dockControls[i] == selectedControl)
 						{
 							if (i > 0)
 							{
-								return coll[i - 1];
+								return dockControls[i - 1];
 							}
-							return coll[coll.Count - 1];
+							return dockControls[dockControls.Count - 1];
 
 						}
 					}
