@@ -1623,9 +1623,9 @@ namespace prileno.vRDControls.TabPages
 			dockWin.Manager = (SandDockManager)DesktopAccessor.DesktopInterface.SandDockManager;
 			dockWin.CloseAction = DockControlCloseAction.Dispose;
 			dockWin.Text = connectionParams.GeneralParams.ConnectionName;
-			// With a saved TabId, and an id other than -998, the window gets that GUID and is not
+			// With a saved TabId, and an id other than the quick connect id, the window gets that GUID and is not
 			// opened here. ResolveDockControl hands it to the layout, which places it.
-			if (!connectionParams.TabId.Equals(Guid.Empty) && !connectionParams.Id.Equals(-998))
+			if (!connectionParams.TabId.Equals(Guid.Empty) && !connectionParams.Id.Equals(QuickConnectControl.QUICKCONNECT_ID))
 			{
 				dockWin.Guid = connectionParams.TabId;
 
@@ -1655,7 +1655,7 @@ namespace prileno.vRDControls.TabPages
 
 			}
 
-			if (dockWin.Guid.Equals(Guid.Empty) || connectionParams.TabId.Equals(Guid.Empty) || connectionParams.Id.Equals(-998))
+			if (dockWin.Guid.Equals(Guid.Empty) || connectionParams.TabId.Equals(Guid.Empty) || connectionParams.Id.Equals(QuickConnectControl.QUICKCONNECT_ID))
 			{
 				if (connectionParams.GeneralParams.ConnectionPlace == ConnectionPlace.Workspace)
 				{
