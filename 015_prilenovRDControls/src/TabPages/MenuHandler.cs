@@ -1707,7 +1707,7 @@ namespace prileno.vRDControls.TabPages
                     if (restart && item.Id > 0)
                     {
                         m_TopicTreeViewControl.ChangeCurrentImageId(item.Id, 2);
-                        StoreManager.SetExtendedImageId(item.Id, (int)2);
+                        StoreManager.SetExtendedImageId(item.Id, 2);
                     }
 
                     ChangeLogAccessor.ChangeLog.InsertChangeLog(item.ItemName, TopicTypes.Plugin, ModuleTypes.RDAdminModule, restart ? ChangeLogActions.Reboot : ChangeLogActions.Shutdown, restart ? "ChangeLogActions_Reboot" : "ChangeLogActions_Shutdown", item.ItemName + "|" + DateTime.Now.ToString("G"));
