@@ -65,12 +65,12 @@ namespace prileno.vVE.vVM {
 			bfsVapp.selectSet[2].name = "rpToRp";
 			bfsVapp.selectSet[3].name = "rpToVm";
 
-			Vim25Api.TraversalSpec bfsRp2CR = new Vim25Api.TraversalSpec();
-			bfsRp2CR.name = "rpToVm";
-			bfsRp2CR.type = "ResourcePool";
-			bfsRp2CR.path = "vm";
-			bfsRp2CR.skip = false;
-			bfsRp2CR.skipSpecified = true;
+			Vim25Api.TraversalSpec bfsRp2Vm = new Vim25Api.TraversalSpec();
+			bfsRp2Vm.name = "rpToVm";
+			bfsRp2Vm.type = "ResourcePool";
+			bfsRp2Vm.path = "vm";
+			bfsRp2Vm.skip = false;
+			bfsRp2Vm.skipSpecified = true;
 
 			Vim25Api.TraversalSpec bfsRp = new Vim25Api.TraversalSpec();
 			bfsRp.name = "rpToRp";
@@ -104,7 +104,7 @@ namespace prileno.vVE.vVM {
 			bfsVmfRoot.selectSet[5].name = "rpToVm";
 
 			// The order of this array does not matter. Lookup is by name.
-			var selectorSpec = new Vim25Api.SelectionSpec[] { bfsVmfRoot, bfsVmf, bfsVapp, bfsVapp2Vm, bfsRp, bfsRp2CR };
+			var selectorSpec = new Vim25Api.SelectionSpec[] { bfsVmfRoot, bfsVmf, bfsVapp, bfsVapp2Vm, bfsRp, bfsRp2Vm };
 
 			var vmProps = new Vim25Api.PropertySpec();
 			vmProps.type = "VirtualMachine";
