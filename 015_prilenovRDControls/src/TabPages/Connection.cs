@@ -1927,8 +1927,6 @@ namespace prileno.vRDControls.TabPages
           StoreManager.StoreProvider.OpenConnection();
           parentFolder = StoreManager.StoreProvider.GetFolder(m_TabPageData.TreeNodeItem.ParentId);
           StoreManager.StoreProvider.CloseConnection();
-
-          bool usesortalpha = (parentFolder != null) ? parentFolder.SortAlpha : false;
         }
 
         if (((ObjectTypes)m_TabPageData.TreeNodeItem.ObjectType == ObjectTypes.ConnectionsRoot) ||
