@@ -587,16 +587,13 @@ namespace prileno.vRDControls.TabPages
 		/// </summary>
 		public DockControl GetActiveDockControl()
 		{
-			var meinsdm = GetSandDockManager();
-			var activedocument = meinsdm.ActiveTabbedDocument;
+			var sandDockManager = GetSandDockManager();
+			var activedocument = sandDockManager.ActiveTabbedDocument;
 			if (activedocument == null)
 			{
 				return null;
 			}
-			var layin = activedocument.LayoutSystem;
-			var coll = layin.Controls;
-			var mod = layin.SelectedControl;
-			return mod;
+			return activedocument.LayoutSystem.SelectedControl;
 		}
 
 		private SandDockManager GetSandDockManager()
@@ -611,45 +608,45 @@ namespace prileno.vRDControls.TabPages
 		/// </summary>
 		private DockControl FindNextOrPreviousTab(bool prev)
 		{
-			var meinsdm = GetSandDockManager();
-			var activedocument = meinsdm.ActiveTabbedDocument;
+			var sandDockManager = GetSandDockManager();
+			var activedocument = sandDockManager.ActiveTabbedDocument;
 			if (activedocument == null)
 			{
 				return null;
 			}
-			var layin = activedocument.LayoutSystem;
+			var layoutSystem = activedocument.LayoutSystem;
 
-			var coll = layin.Controls;
-			var mod = layin.SelectedControl;
+			var dockControls = layoutSystem.Controls;
+			var selectedControl = layoutSystem.SelectedControl;
 
-			if (coll.Count > 0)
+			if (dockControls.Count > 0)
 			{
 				if (!prev)
 				{
-					for (var i = 0; i < coll.Count; i++)
+					for (var i = 0; i < dockControls.Count; i++)
 					{
-						if (coll[i] == mod)
+						if (dockControls[i] == selectedControl)
 						{
-							if (i < (coll.Count - 1))
+							if (i < (dockControls.Count - 1))
 							{
-								return coll[i + 1];
+								return dockControls[i + 1];
 							}
 
-							return coll[0];
+							return dockControls[0];
 						}
 					}
 				}
 				else
 				{
-					for (var i = coll.Count - 1; i >= 0; i--)
+					for (var i = dockControls.Count - 1; i >= 0; i--)
 					{
-						if (coll[i] == mod)
+						if (dockControls[i] == selectedControl)
 						{
 							if (i > 0)
 							{
-								return coll[i - 1];
+								return dockControls[i - 1];
 							}
-							return coll[coll.Count - 1];
+							return dockControls[dockControls.Count - 1];
 
 						}
 					}
@@ -1626,9 +1623,9 @@ namespace prileno.vRDControls.TabPages
 			dockWin.Manager = (SandDockManager)DesktopAccessor.DesktopInterface.SandDockManager;
 			dockWin.CloseAction = DockControlCloseAction.Dispose;
 			dockWin.Text = connectionParams.GeneralParams.ConnectionName;
-			// With a saved TabId, and an id other than -998, the window gets that GUID and is not
+			// With a saved TabId, and an id other than the quick connect id, the window gets that GUID and is not
 			// opened here. ResolveDockControl hands it to the layout, which places it.
-			if (!connectionParams.TabId.Equals(Guid.Empty) && !connectionParams.Id.Equals(-998))
+			if (!connectionParams.TabId.Equals(Guid.Empty) && !connectionParams.Id.Equals(QuickConnectControl.QUICKCONNECT_ID))
 			{
 				dockWin.Guid = connectionParams.TabId;
 
@@ -1658,7 +1655,7 @@ namespace prileno.vRDControls.TabPages
 
 			}
 
-			if (dockWin.Guid.Equals(Guid.Empty) || connectionParams.TabId.Equals(Guid.Empty) || connectionParams.Id.Equals(-998))
+			if (dockWin.Guid.Equals(Guid.Empty) || connectionParams.TabId.Equals(Guid.Empty) || connectionParams.Id.Equals(QuickConnectControl.QUICKCONNECT_ID))
 			{
 				if (connectionParams.GeneralParams.ConnectionPlace == ConnectionPlace.Workspace)
 				{
