@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Reflection;
+using System.Runtime.CompilerServices;
 using System.Xml;
 using prileno.vCCAPI;
 using prileno.vCCCommonLib.Configuration;
@@ -209,6 +210,11 @@ namespace prileno.vRDCommonLib.Providers
             return SPResult.No_Error;
         }
 
+        /// <summary>
+        /// One write at a time: the connection dialog's save worker and the UI thread may both close
+        /// the store after a change.
+        /// </summary>
+        [MethodImpl(MethodImplOptions.Synchronized)]
         private SPResult Save()
         {
             XmlDocument doc = new XmlDocument();
