@@ -729,6 +729,12 @@ Namespace GuestCustomization
                 .PreferredDNSServerAddress = Me.PreferredDNSServerAddress
                 .AlternateDNSServerAddress = Me.AlternateDNSServerAddress
 
+                If Me.NetworkAdapterIpSettings Is Nothing Then
+                    .NetworkAdapterIpSettings = Nothing
+                Else
+                    .NetworkAdapterIpSettings = CType(Me.NetworkAdapterIpSettings.Clone(), NetworkAdapterIpSetting())
+                End If
+
                 If Me.UnattendSettings Is Nothing Then
                     .UnattendSettings = Nothing
                 Else
