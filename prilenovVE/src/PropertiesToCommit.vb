@@ -800,6 +800,7 @@ Public Class PropertiesToCommit
             For Each current As NetworkAdapterOptions In Me.Networks.Values
                 'Start numbering network adapters at 1
                 nicctr += 1
+                If nicctr > 4 Then Exit For
                 rowID += 1
                 tmpTable = Table.NewRow
                 tmpTable.Item("ID") = rowID
