@@ -40,8 +40,8 @@ Public Class VEHost
     Me.HostType = VEStructureTypes.HostSystem
   End Sub
   ''' <summary>
-  ''' Copies member by member into a fresh instance. Every copied member is a value type or a
-  ''' string, so the clone shares no mutable state with the source.
+  ''' Copies member by member into a fresh instance. Every copied member is a value type, a
+  ''' string or a new dictionary, so the clone shares no mutable state with the source.
   ''' </summary>
   Public Function Clone() As Object Implements System.ICloneable.Clone
     Dim VEH As New VEHost
@@ -53,6 +53,9 @@ Public Class VEHost
       .CPUMhz = Me.CPUMhz
       .Memory = Me.Memory
       .HostType = Me.HostType
+      If Me.ExtendedProperties IsNot Nothing Then
+        .ExtendedProperties = New Dictionary(Of String, String)(Me.ExtendedProperties, Me.ExtendedProperties.Comparer)
+      End If
     End With
     Return VEH
   End Function
