@@ -33,6 +33,7 @@ Public Class VESnapshot
     vSS.Name = Me.Name
     vSS.Description = Me.Description
     vSS.Identifier = Me.Identifier
+    vSS.CreationTime = Me.CreationTime
 
     ' Children are copied recursively, and each child brings its own VM copy. Snapshots that
     ' share one VM therefore end up with separate VM copies.
