@@ -100,8 +100,7 @@ Private Const MINOPENRUNSPACES As Integer = 2
     End Property
 Public Property PSRunspacePool() As RunspacePool
         Get
-            ' This throws KeyNotFoundException if the key was never registered by AddRunspace, or
-            ' was removed after a failed SCVMM check.
+            ' This throws KeyNotFoundException if the key was never registered by AddRunspace.
             Return m_colRunspacePools((m_Servername + m_Username) + m_Password)
         End Get
         Private Set(ByVal value As RunspacePool)
@@ -182,11 +181,11 @@ End Sub
                 ' Abort the job
                 Dim Identifier As String = (m_Servername + m_Username) + m_Password
                 Dim RSPool As RunspacePool
-                ' Removing the key means this identity's pool properties throw until AddRunspace
-                ' registers it again.
+                ' Setting Nothing keeps the key, so the next command opens a new pool for this
+                ' identity.
                 If PSRunspacePools.TryGetValue(Identifier, RSPool) Then
                     RSPool.Close()
-                    PSRunspacePools.Remove(Identifier)
+                    PSRunspacePools(Identifier) = Nothing
                 End If
 
                 Return False
@@ -303,7 +302,8 @@ If Not Me.PSRunspace(0) Is Nothing Then
 ' If the runspace pool is in the process of opening, wait <!> WILL NOT WORK IF ASYNCHRONOUS
 If Me.PSRunspace(0).RunspaceStateInfo.State = RunspaceState.Opening Then
 System.Threading.Thread.Sleep(5000)
-ElseIf Not IsPowerShellAvailable() Then
+End If
+If Not Me.PSRunspace(0).RunspaceStateInfo.State = RunspaceState.Opened Then
 
 ' The runspace pool can't be used, close it
 Try
@@ -592,7 +592,7 @@ End Sub
                     m_Strings(Counter) = DirectCast(Result.BaseObject, String)
                 Catch ex As Exception
                     ' Getting the base property failed, look for the first string property
-                    For Each Property_ As PSNoteProperty In Result.Properties
+                    For Each Property_ As PSPropertyInfo In Result.Properties
                         If Property_.TypeNameOfValue = "System.String" Then
                             m_Strings(Counter) = DirectCast(Property_.Value, String)
                             Exit For
