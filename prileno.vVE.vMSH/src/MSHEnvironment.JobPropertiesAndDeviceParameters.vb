@@ -394,7 +394,7 @@ Partial Public Class MSHEnvironment
 				getISOCmd += String.Format("| Where-Object {{$_.Name -eq ""{0}""}}", EscapePSString(dvdDrive.ISO))
 			End If
 			params += String.Format(" -{0} $iso", "ISO")
-		ElseIf String.Equals(dvdDrive.Connection, "HostDrive") AndAlso Not String.IsNullOrEmpty(dvdDrive.HostDrive) Then
+		ElseIf String.Equals(dvdDrive.Connection, "HostDrive", StringComparison.InvariantCultureIgnoreCase) AndAlso Not String.IsNullOrEmpty(dvdDrive.HostDrive) Then
 			params += String.Format(" -{0} ""{1}""", "VMHostDrive", EscapePSString(dvdDrive.HostDrive))
 		End If
 
@@ -499,9 +499,9 @@ Partial Public Class MSHEnvironment
 			If Not String.IsNullOrEmpty(networkAdapter.NetworkId) Then
 				getVMNetworkCmd = String.Format("$vmNetwork = Get-SCVMNetwork -ID ""{0}""", EscapePSString(networkAdapter.NetworkId))
 				If Not String.IsNullOrEmpty(networkAdapter.NetworkName) Then
-					' When a name is known, both -ID and -Name are passed to the network
-					' lookup.
-					getVMNetworkCmd += String.Format(" -Name ""{0}""", EscapePSString(networkAdapter.NetworkName))
+					' When a name is known, the network found by ID is also filtered by
+					' name.
+					getVMNetworkCmd += String.Format("| Where-Object {{$_.Name -eq ""{0}""}}", EscapePSString(networkAdapter.NetworkName))
 				End If
 				params += String.Format(" -{0} $vmNetwork", "VMNetwork")
 
