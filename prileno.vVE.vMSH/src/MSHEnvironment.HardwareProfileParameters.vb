@@ -120,7 +120,7 @@ Partial Public Class MSHEnvironment
                 CmdletOptionsStr &= String.Format(" -{0} {1}", "CPUReserve", hardwareProfile.CPUReserve.Value)
             End If
 
-            If Not String.IsNullOrEmpty(hardwareProfile.Description) Then
+            If Not String.IsNullOrEmpty(hardwareProfile.Description) AndAlso String.IsNullOrEmpty(newProfileDescription) Then
                 CmdletOptionsStr &= String.Format(" -{0} ""{1}""", "Description", EscapePSDoubleQuoted(hardwareProfile.Description))
             End If
 
