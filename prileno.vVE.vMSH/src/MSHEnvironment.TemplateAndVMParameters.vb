@@ -240,8 +240,8 @@ Partial Public Class MSHEnvironment
                 Dim getOperatingSystemCmd As String = "$operatingSystem = Get-SCOperatingSystem"
                 If Not String.IsNullOrEmpty(vmmServer) Then getOperatingSystemCmd &= String.Format(" -VMMServer ""{0}""", EscapePSDoubleQuotedString(vmmServer))
                 getOperatingSystemCmd &= String.Format(" -ID ""{0}""", EscapePSDoubleQuotedString(guestOSProperties.OperatingSystemId))
-                ' Both the ID and the name must match, or $operatingSystem is null.
-                getOperatingSystemCmd &= String.Format(" | Where-Object {{$_.Name -eq ""{0}""}}", EscapePSDoubleQuotedString(guestOSProperties.OperatingSystem))
+                ' When a name is given, both the ID and the name must match, or $operatingSystem is null.
+                If Not String.IsNullOrEmpty(guestOSProperties.OperatingSystem) Then getOperatingSystemCmd &= String.Format(" | Where-Object {{$_.Name -eq ""{0}""}}", EscapePSDoubleQuotedString(guestOSProperties.OperatingSystem))
                 getPrerequisiteCmds.Add(getOperatingSystemCmd)
                 psParams &= String.Format(" -{0} $operatingSystem", "OperatingSystem")
             End If
