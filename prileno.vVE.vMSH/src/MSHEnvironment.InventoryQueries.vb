@@ -628,13 +628,14 @@ Partial Public Class MSHEnvironment
                             objTaskItem.TaskDescription = propInfo.Value.ToString()
                         Case "TargetName"
                             ' entity type e.g. VM name 
+                            If propInfo.Value IsNot Nothing Then objTaskItem.EntityName = propInfo.Value.ToString()
                         Case "ResultName", "TargetName"
-                            objTaskItem.EntityName = propInfo.Value.ToString()
+                            If propInfo.Value IsNot Nothing Then objTaskItem.EntityName = propInfo.Value.ToString()
                         Case "ResultObjectID", "TargetObjectID"
                             ' if state is inprogress Property ResultID will be nothing!
                             If propInfo.Value IsNot Nothing Then objTaskItem.EntityIdentifier = propInfo.Value.ToString()
-                        Case "ResultObjectTypeName "
-                            objTaskItem.EntityObjectToString = propInfo.Value.ToString()
+                        Case "ResultObjectTypeName"
+                            If propInfo.Value IsNot Nothing Then objTaskItem.EntityObjectToString = propInfo.Value.ToString()
                         Case "StartTime"
                             objTaskItem.StartTime = Convert.ToDateTime(propInfo.Value)
                         Case "EndTime"
