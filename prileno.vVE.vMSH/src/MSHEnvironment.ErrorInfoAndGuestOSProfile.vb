@@ -59,8 +59,11 @@ Partial Public Class MSHEnvironment
         End If
         Dim commandText As String = String.Format("Get-SCJob -id {0} |Stop-SCJob ", jobId)
         scvmmJobs = m_PowerShellHelper.ExecuteCommand(commandText, False)
+        If scvmmJobs Is Nothing OrElse scvmmJobs.Count = 0 Then
+            Return retVal
+        End If
 
-        ' Every identifier that parses and is sent to the server is reported as Executed.
+        ' Executed is reported only when the stop command returns the job.
         Return VEFunctionsResult.Executed
 
     End Function
