@@ -621,7 +621,7 @@ Partial Public Class MSHEnvironment
                 ' The follow-up start script is added only for a VMHost target with PowerOn
                 ' set. Library targets are never started, and on that path the start switch
                 ' was also withheld from creation because networks were given.
-                If Sources.PowerOn AndAlso Sources.Host.MyType = VEStructureTypes.VMHost Then
+                If Sources.PowerOn AndAlso Sources.Host IsNot Nothing AndAlso Sources.Host.MyType = VEStructureTypes.VMHost Then
                     Dim sbStartProcess As New Text.StringBuilder
                     ' The {0} placeholder and the doubled braces are not formatted here, so
                     ' they stay literally in the stored script text.
