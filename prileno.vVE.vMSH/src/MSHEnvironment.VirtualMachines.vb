@@ -43,16 +43,16 @@ Partial Public Class MSHEnvironment
             End If
         End With
 
+        If String.IsNullOrEmpty(Username) Then
+            Username = m_clsEnvironment.Username
+            Password = m_clsEnvironment.Password
+        End If
         With m_clsEnvironment
             .Password = Password
             .Username = Username
             .ServerAddress = EnvironmentAddress
             .Port = Port
         End With
-        If String.IsNullOrEmpty(Username) Then
-            Username = m_clsEnvironment.Username
-            Password = m_clsEnvironment.Password
-        End If
 
         If bNewEnvironmentToConnect = True Then
             m_ConnectedEnvironment = m_clsEnvironment.Copy
@@ -94,7 +94,7 @@ Partial Public Class MSHEnvironment
         If String.IsNullOrEmpty(VMObject.Identifier) = False Then
             VM = GetVirtualMachineOrTemplate(VMObject.Identifier, False)
         ElseIf String.IsNullOrEmpty(VMObject.Name) = False Then
-            VM = GetVirtualMachineOrTemplate(VMObject.Name, False)
+            VM = GetVirtualMachineOrTemplateByName(VMObject.Name, False)
         End If
 
         If VM Is Nothing Then
@@ -145,7 +145,7 @@ Partial Public Class MSHEnvironment
                         ' EVENT: RAISING - due to connect_Backgroundworker
                         EventCloneVMTaskIdentifier(TaskIdentifier)
                         ' Task eintragen
-                        StartMonitoringJob(New TaskEntry(TaskIdentifier, VMObject.Identifier, VMObject.Name, VMObject.DBIndex, m_clsEnvironment, TaskSuccessEvent.RemoveObjectFromStorage))
+                        StartMonitoringJob(New TaskEntry(TaskIdentifier, VM.Identifier, VMObject.Name, VMObject.DBIndex, m_clsEnvironment, TaskSuccessEvent.RemoveObjectFromStorage))
                     End If
                 End If
             End If
@@ -267,7 +267,7 @@ Partial Public Class MSHEnvironment
 
         ' try to reconnect
         If p_PowerShellHelperPrepared Is Nothing OrElse p_PowerShellHelperPrepared.IsPowerShellAvailable = False Then
-            If bDoConnect = False Then
+            If p_PowerShellHelperPrepared Is Nothing OrElse bDoConnect = False Then
                 Return Nothing
             End If
         End If
@@ -323,6 +323,8 @@ Partial Public Class MSHEnvironment
                     ' error in property "Generation"
                 Case ex1.ErrorRecord.FullyQualifiedErrorId.Contains("2915")
                     ' error in migration probably for VMs
+                Case Else
+                    Throw
             End Select
         End Try
 
@@ -368,11 +370,13 @@ Partial Public Class MSHEnvironment
                     ' error in migration probably for Templates
                 Case ex1.ErrorRecord.FullyQualifiedErrorId.Contains("801")
                     ' there is maybe an error in property JobGroups 
+                Case Else
+                    Throw
             End Select
         End Try
 
         If ssPSOem IsNot Nothing Then
-            Return SetVMProperties(ssPSOem, ObjectTypes.Template, p_PowershellHelper, False)
+            Return SetVMProperties(ssPSOem, ObjectTypes.Template, p_PowershellHelper, p_AllProperties)
         Else
             Return Nothing
         End If
@@ -411,7 +415,7 @@ Partial Public Class MSHEnvironment
             End Try
 
             If ssPSOem IsNot Nothing Then
-                Return SetVMProperties(ssPSOem, ObjectTypes.VirtualMachine, p_PowershellHelper, False)
+                Return SetVMProperties(ssPSOem, ObjectTypes.VirtualMachine, p_PowershellHelper, AllProperties)
             End If
 
             '---------
@@ -446,12 +450,12 @@ Partial Public Class MSHEnvironment
             End Try
 
             If ssPSOem IsNot Nothing Then
-                Return SetVMProperties(ssPSOem, ObjectTypes.Template, p_PowershellHelper, False)
+                Return SetVMProperties(ssPSOem, ObjectTypes.Template, p_PowershellHelper, AllProperties)
             Else
                 Return Nothing
             End If
         Catch ex As Exception
-            Return Nothing
+            Throw
         End Try
 
     End Function

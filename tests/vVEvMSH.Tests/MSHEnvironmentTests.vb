@@ -153,10 +153,12 @@ Public Class MSHEnvironmentTests
         Assert.Equal(TaskStatus.Success, connector.GetTaskStatus(taskIdentifier, Nothing, VEStructureTypes.VirtualMachine).State)
         Assert.Equal("HV01", VMNamed(connector, "db02").VMHost.Name)
 
-        ' a running VM is stopped first, then removed
+        ' a running VM is stopped first, then removed; a VM known by its name alone is found by it
         Assert.True(connector.DeleteVM(VMNamed(connector, "web01")))
+        Assert.True(connector.DeleteVM(New VirtualMachine("db02")))
         Threading.Thread.Sleep(1500)
         Assert.Null(connector.GetVirtualMachineOrTemplateByName("web01", False))
+        Assert.Null(connector.GetVirtualMachineOrTemplateByName("db02", False))
     End Sub
 
     <Fact>
