@@ -358,12 +358,12 @@ Partial Public Class MSHEnvironment
 
 #Region "Monitoring Jobs"
     Private Shared Sub m_bgwMonitoringjob_DoWork(ByVal sender As Object, ByVal e As DoWorkEventArgs)
+        Dim taskForProgress As TaskEntry = Nothing
         Try
             Dim bgwMonitoringjob As BackgroundWorker
             bgwMonitoringjob = CType(sender, BackgroundWorker)
             Dim CurrentPowershellHelper As CPowershellHelper = Nothing
             Dim fRemoveTask As Boolean = False
-            Dim taskForProgress As TaskEntry = Nothing
 
             ' The worker keeps running until the shared list is empty. Each pass removes at most
             ' one task and then sleeps 5 seconds, so with N finished tasks the list takes about N
@@ -513,12 +513,16 @@ Partial Public Class MSHEnvironment
                     ' Progress value 50 carries the result to the progress handler, which starts
                     ' the follow-up actions. All other values only refresh the heartbeat.
                     bgwMonitoringjob.ReportProgress(50, e.Result)
+                    e.Result = Nothing
                 End If
                 bgwMonitoringjob.ReportProgress(1)
                 System.Threading.Thread.Sleep(5000)
             Loop
             bgwMonitoringjob.ReportProgress(100)
         Catch ex As Exception
+            If taskForProgress IsNot Nothing AndAlso taskForProgress.VirtualEnvironment IsNot Nothing Then
+                EventTaskErrorOccurred(taskForProgress.VMName, ex.Message, taskForProgress.VMIdentifier, Nothing, taskForProgress.VirtualEnvironment.ServerAddress)
+            End If
         End Try
     End Sub
 
