@@ -282,7 +282,7 @@ Partial Public Class MSHEnvironment
 
         logicalNetwork.LogicalNetworkDefinitions.Add(logicalNetDefinition)
 
-        Return False
+        Return True
     End Function
 
     ''' <summary>
@@ -415,7 +415,9 @@ Partial Public Class MSHEnvironment
                         subnetVLan = New VESubnetVLan()
                         SetSubnetVLanProperties(subnetVLanPSObject, subnetVLan)
                     End If
-                    subnet.SubnetVLans.Add(subnetVLan)
+                    If subnetVLan IsNot Nothing Then
+                        subnet.SubnetVLans.Add(subnetVLan)
+                    End If
                 Next
             End If
         End If
