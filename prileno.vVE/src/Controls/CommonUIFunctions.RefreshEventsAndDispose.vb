@@ -75,15 +75,15 @@ Namespace Controls
             Dim row As Integer
             Dim cr As CellRange
             Try
-                If IsInfrastructurePage Then
-                    VM.RoleAssigned = True
-                End If
                 Dim vmReceived As VirtualMachine = VEItems(VM.Identifier)
                 VM.vName = vmReceived.vName
                 VM.DBIndex = vmReceived.DBIndex
                 VM.TaskIdentifier = vmReceived.TaskIdentifier
                 VM.RoleAssigned = vmReceived.RoleAssigned
                 vmReceived = Nothing
+                If IsInfrastructurePage Then
+                    VM.RoleAssigned = True
+                End If
 
                 VEItems(VM.Identifier) = VM
                 With FlexVMs
