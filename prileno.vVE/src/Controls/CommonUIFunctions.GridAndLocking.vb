@@ -463,12 +463,17 @@ Namespace Controls
                 ' Walks down from the first match to the first row whose host is empty or
                 ' different, ignoring case.
                 For intRow As Integer = intNewRow To FlexVMs.Rows.Count - 1
-                    intNewRow = intRow
+                    intNewRow = intRow + 1
                     If FlexVMs.Item(intRow, GridCols.HostName.ToString) Is Nothing OrElse String.Compare(VMTemplate.VMHost.Name, FlexVMs.Item(intRow, GridCols.HostName.ToString).ToString, True) <> 0 Then
+                        intNewRow = intRow
                         Exit For
                     End If
                 Next
-                FlexVMs.Rows.Insert(intNewRow)
+                If intNewRow >= FlexVMs.Rows.Count Then
+                    intNewRow = FlexVMs.Rows.Add.Index
+                Else
+                    FlexVMs.Rows.Insert(intNewRow)
+                End If
             End If
             VEItems.Add(VMTemplate.Identifier, VMTemplate)
             SetPropertiesInRow(intNewRow, VMTemplate)
