@@ -501,10 +501,10 @@ Partial Friend Class CommonUIFunctions
 					If .ShowDialog = DialogResult.OK Then
 						RaiseEvent SetAssignments(.GetAssignedItems)
 					Else
-						' On cancel the rows are redrawn from VEItems by DBIndex, which resets
-						' their check boxes and images.
+						' On cancel the rows are redrawn from the machines found by DBIndex, which
+						' resets their check boxes and images.
 						For Each Entry As VirtualMachine In objSelectedVMs
-							SetPropertiesInRow(FlexVMs.FindRow(Entry.DBIndex.ToString, FlexVMs.Rows.Fixed, FlexVMs.Cols(GridCols.ID.ToString).Index, False), VEItems.Item(Entry.DBIndex.ToString))
+							SetPropertiesInRow(FlexVMs.FindRow(Entry.DBIndex.ToString, FlexVMs.Rows.Fixed, FlexVMs.Cols(GridCols.ID.ToString).Index, False), GetVMByDBIndex(Entry.DBIndex.ToString))
 
 						Next
 					End If
