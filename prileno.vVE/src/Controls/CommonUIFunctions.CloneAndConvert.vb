@@ -201,6 +201,7 @@ Namespace Controls
             Try
                 Me.FlexVMs.Cursor = Cursors.WaitCursor
                 Dim bCloneVMSuccess As Boolean
+                Dim newTemplateName As String = String.Empty
                 Dim cloneProps As PropertiesToCommit = Nothing
                 selVMs = GetSelectedItems(ObjectTypes.VMTemplate, False)
                 Using cloneDialog As New SelectCloneProperties
@@ -231,6 +232,7 @@ Namespace Controls
                         ' Success is true only for CloneCreateResults.Successfully. Other results
                         ' skip the selection reset and the change log.
                         bCloneVMSuccess = (Me.VMEnvironment.CloneToTemplate(cloneProps, cloneDialog.NewName) = CloneCreateResults.Successfully)
+                        newTemplateName = cloneDialog.NewName
                     Else
                         ' Batch templates are named source plus suffix, e.g. "db02" becomes
                         ' "db02-Template".
@@ -243,13 +245,13 @@ Namespace Controls
                     'ChangeLog
                     For Each tmpVM As VirtualMachine In selVMs
                         ' Entries are filed under the current tree node and topic, not per
-                        ' machine. The detail is "source|source-Template".
+                        ' machine. The detail is "source|template name".
                         vCCAPI.Helper.ChangeLogAccessor.ChangeLog.InsertChangeLog(Me.CurrentTreeNodeItem.Id, _
                                                                            Me.m_intTopic, _
                                                                            Me.GetModuleType, _
                                                                            vCCAPI.Helper.ChangeLogActions.CancelCloneVM, _
                                                                            "CloneVMToTemplate", _
-                                                                           tmpVM.Name & "|" & tmpVM.Name & "-Template")
+                                                                           tmpVM.Name & "|" & If(selVMs.Count = 1, newTemplateName, tmpVM.Name & "-Template"))
                     Next
                 End If
             Catch ex As Exception
