@@ -161,6 +161,7 @@ Namespace Controls
                                 If Not VMEnvironment.ConnectEnvironment(VE) Then
                                     sbVMsWithoutHost.AppendLine(VM.vName)
                                     blnStop = True
+                                    VE = Nothing
                                 End If
                             End If
 
