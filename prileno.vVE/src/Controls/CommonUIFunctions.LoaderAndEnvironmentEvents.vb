@@ -101,6 +101,9 @@ Namespace Controls
                             Else
                                 objRefVM = VMEnvironment.GetVirtualMachineOrTemplate(objRefVM.Identifier, True)
                             End If
+                            If objRefVM Is Nothing Then
+                                Continue For
+                            End If
                             objRefVM.vName = objVM.vName
                             objRefVM.DBIndex = objVM.DBIndex
                             objRefVM.TaskIdentifier = objVM.TaskIdentifier
@@ -183,13 +186,22 @@ Namespace Controls
                             'send exception as percentage param 
                             m_bgwLoader.ReportProgress(ProgressValues.LoadVeStructureException, objException)
                             Return
+                        Catch ex As InvalidOperationException
+                            ' Passed on to the outer handler, which restarts the worker.
+                            Throw
                         Catch ex As Exception
                             If m_bgwLoader Is Nothing Then
                                 e.Cancel = True
                             Else
-                                ' Any other failure asks for a restart. e.Cancel stays False, so
-                                ' RunWorkerCompleted calls LoadVMs again.
-                                m_bRestartWorker = True
+                                ' Any other failure is reported and the run ends without a restart.
+                                m_bRestartWorker = False
+                                m_bRestartCanceledWorker = False
+                                Dim objException As New VEErrorDescription()
+                                objException.Exception = ex
+                                objException.TitleFormat = "ErrorOnEnvironment"
+                                objException.TitleFormatParams = New String() {CType(m_clsVMEnv.MyType, VirtualEnvironmentType).ToString, m_clsVMEnv.ConnectedAddress}
+                                'send exception as percentage param 
+                                m_bgwLoader.ReportProgress(ProgressValues.LoadVeStructureException, objException)
                             End If
                             Return
                         End Try
@@ -367,6 +379,12 @@ Namespace Controls
                 'user changes tree node while the Methods where runns,the worker must restart.
                 m_bRestartWorker = True
             Catch ex As Exception
+                If Not m_bgwLoader Is Nothing Then
+                    Dim objException As New VEErrorDescription()
+                    objException.Exception = ex
+                    'send exception as percentage param 
+                    m_bgwLoader.ReportProgress(ProgressValues.LoadVeStructureException, objException)
+                End If
             Finally
                 If Not m_bgwLoader.CancellationPending Then
                     Try
