@@ -465,15 +465,15 @@ Namespace Controls
 			' Icons are turned into bitmaps because grid cell images take an Image.
 			Dim assImages As Assembly = Assembly.Load("vVEResources")
 
-			m_imgVMOn = New Icon(assImages.GetManifestResourceStream("prileno.vVEResources.vmon.ico")).ToBitmap()
-			m_imgVMError = New Icon(assImages.GetManifestResourceStream("prileno.vVEResources.vmerror.ico")).ToBitmap()
-			m_imgVMOff = New Icon(assImages.GetManifestResourceStream("prileno.vVEResources.vmoff.ico")).ToBitmap()
-			m_imgVMPause = New Icon(assImages.GetManifestResourceStream("prileno.vVEResources.vmpause.ico")).ToBitmap()
-			m_imgTemplate = New Icon(assImages.GetManifestResourceStream("prileno.vVEResources.template.ico")).ToBitmap()
-			m_imgProcessStarted = New Icon(assImages.GetManifestResourceStream("prileno.vVEResources.processstarted.ico")).ToBitmap()
-			m_imgRoleNotAssigned = New Icon(assImages.GetManifestResourceStream("prileno.vVEResources.noverole.ico")).ToBitmap()
-			m_imgVMOnCreate = New Icon(assImages.GetManifestResourceStream("prileno.vVEResources.vmoncreate.ico")).ToBitmap()
-			m_imgVMNotCreated = New Icon(assImages.GetManifestResourceStream("prileno.vVEResources.vmnotcreated.ico")).ToBitmap()
+			m_imgVMOn = LoadIconBitmap(assImages, "prileno.vVEResources.vmon.ico")
+			m_imgVMError = LoadIconBitmap(assImages, "prileno.vVEResources.vmerror.ico")
+			m_imgVMOff = LoadIconBitmap(assImages, "prileno.vVEResources.vmoff.ico")
+			m_imgVMPause = LoadIconBitmap(assImages, "prileno.vVEResources.vmpause.ico")
+			m_imgTemplate = LoadIconBitmap(assImages, "prileno.vVEResources.template.ico")
+			m_imgProcessStarted = LoadIconBitmap(assImages, "prileno.vVEResources.processstarted.ico")
+			m_imgRoleNotAssigned = LoadIconBitmap(assImages, "prileno.vVEResources.noverole.ico")
+			m_imgVMOnCreate = LoadIconBitmap(assImages, "prileno.vVEResources.vmoncreate.ico")
+			m_imgVMNotCreated = LoadIconBitmap(assImages, "prileno.vVEResources.vmnotcreated.ico")
 
 			' These are Shared events, so the handlers keep this instance reachable until Clear
 			' removes them. Calling Initialize twice without Clear subscribes them twice.
@@ -488,5 +488,13 @@ Namespace Controls
 			AddHandler VEConnector.RefreshVMPowerStatus, AddressOf m_clsVMEnv_RefreshVMPowerStatus
 			AddHandler VEConnector.TaskErrorOccurred, AddressOf m_clsVMEnv_TaskErrorOccurred
 		End Sub
+
+		Friend Shared Function LoadIconBitmap(ByVal assImages As Assembly, ByVal ResourceName As String) As Image
+			Using stmIcon As System.IO.Stream = assImages.GetManifestResourceStream(ResourceName)
+				Using icoImage As New Icon(stmIcon)
+					Return icoImage.ToBitmap()
+				End Using
+			End Using
+		End Function
 	End Class
 End Namespace
