@@ -157,9 +157,9 @@ Friend Class EnvironmentVMs
             .Items.Add(New KeyValuePair(Of String, String)(String.Empty, String.Format(vCCAPI.Resources.ResourcesAccessor.StandardStrings.GetString(vCCAPI.Resources.StandardStringTypes.PleaseChooseValue), lblEnvironment.Text.Replace("&", String.Empty).Replace(":", String.Empty))))
             Dim OrderedEnvironments As New SortedList(Of String, VirtualEnvironment)
             For Each Environment As VirtualEnvironment In Environments.Values
-                ' Keyed by DisplayName so the list is sorted. Two environments with the same
-                ' display name make Add throw ArgumentException.
-                OrderedEnvironments.Add(Environment.DisplayName, Environment)
+                ' Keyed by DisplayName so the list is sorted. The DBIndex is appended to the key so
+                ' that environments with the same display name stay distinct.
+                OrderedEnvironments.Add(Environment.DisplayName & " " & Environment.DBIndex.ToString, Environment)
             Next
             ' A single environment is preselected at index 1, just past the placeholder. A saved
             ' match below picks its own index.
@@ -223,7 +223,7 @@ Friend Class EnvironmentVMs
         Else
             m_SavedEnv = m_clsEnv.DBIndex.ToString("d")
         End If
-        m_SavedVM = m_SelVM
+        If m_SelVM Is Nothing Then m_SavedVM = Nothing Else m_SavedVM = CType(m_SelVM.Clone, VEStructureItem)
     End Sub
 
     Private Sub cboEnvironments_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboEnvironments.SelectedIndexChanged
@@ -254,7 +254,7 @@ Friend Class EnvironmentVMs
             ' Combo keys are DBIndex strings, converted back to the Integer key of
             ' m_lstEnvironments.
             m_clsEnv = m_lstEnvironments(Convert.ToInt32(SelItem.Identifier))
-            btnSelectVM.Enabled = True
+            btnSelectVM.Enabled = m_UIIsEnabled
         End If
         RaiseEvent SelectionChanged()
         IsValid()
@@ -291,7 +291,9 @@ Friend Class EnvironmentVMs
     Private Sub m_bgwLoader_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles m_bgwLoader.RunWorkerCompleted
         VEHelperClass.StopProgressForm()
         ' A failed connection (Nothing) and an empty result both show the same message.
-        If m_lstVMs Is Nothing OrElse m_lstVMs.Count = 0 Then
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(e.Error.Message, vCCAPI.Resources.ResourcesAccessor.StandardStrings.GetString(vCCAPI.Resources.StandardStringTypes.Information), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        ElseIf m_lstVMs Is Nothing OrElse m_lstVMs.Count = 0 Then
             MessageBox.Show(m_strNoVMsOrTemplatesFound, vCCAPI.Resources.ResourcesAccessor.StandardStrings.GetString(vCCAPI.Resources.StandardStringTypes.Information))
         Else
             Using form As New SearchVMs
