@@ -50,8 +50,8 @@ Namespace Controls
                 ReportingAccessor.Report.UpdateCommand(m_clsTreenodeItem.Text, m_CreateWizard.Properties4Clone.VirtualMachineItem.Name, 1, 16000, 0, "", Now.ToUniversalTime, 1, 5)
                 ReportingAccessor.Report.DeleteAlert(m_clsTreenodeItem.Id)
                 ReportingAccessor.Report.InsertAlert(m_clsTreenodeItem.Id)
-            Catch ex As Exception
                 RaiseEvent CloningStarted(m_clsTreenodeItem.Id, m_CreateWizard.Properties4Clone.VirtualMachineItem.Name)
+            Catch ex As Exception
             End Try
         End Sub
 
@@ -246,6 +246,7 @@ Namespace Controls
             ' Power actions follow the desktop right. Create, assign and remove-assignment follow
             ' the admin right. Each separator's visibility tracks the items it divides.
             tsbStart.Visible = pSecurityDesktopFunction
+            tsbStop.Visible = pSecurityDesktopFunction
             tsmStop.Visible = pSecurityDesktopFunction
             tsmStart.Visible = pSecurityDesktopFunction
             tsbPause.Visible = pSecurityDesktopFunction
@@ -539,6 +540,7 @@ Namespace Controls
                 m_clsMyEnv = EnvironmentList(Convert.ToInt32(m_lstSettings.Item(VESettings.VirtualEnvironmentsId)))
             Catch ex As Exception
                 RaiseEvent VMNotFound()
+                Exit Sub
             End Try
             Dim m_bgwCreate1 As BackgroundWorker = m_bgwCreate
             If m_bgwCreate1 Is Nothing Then
