@@ -402,6 +402,7 @@ Partial Public Class ServerClientUI
 
             'Connect to MyEnvironment
             If m_clsVEConnector.ConnectEnvironment(m_clsMyEnv) = False Then
+                bCancel = False
                 Exit Sub
             End If
 
@@ -452,6 +453,7 @@ Partial Public Class ServerClientUI
 
         Catch ex As Exception
             m_bWait = False
+            bCancel = False
             vCCException.LogError(vCCExceptionType.ErrorMessage, ex, GetExceptionSource, MainResources.GetString("ErrorCreateVM"), True)
         Finally
             If bCancel = False Then
