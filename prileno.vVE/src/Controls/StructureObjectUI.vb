@@ -224,8 +224,8 @@ Partial Public Class StructureObjectUI
             Select Case TreenodeItemObject.ObjectType
                 Case vCCAPI.ObjectTypes.vVEMsVsStructure
                     ' Editing is enabled only when IsLocked is True and the object is an MsVs or
-                    ' Xen structure. Other types disable the fields, but txtHostAddress keeps its
-                    ' current state.
+                    ' Xen structure. Other types disable the fields but the host address, which
+                    ' follows IsLocked.
                     btnAccountBrowsing.Enabled = IsLocked
                     txtHostAddress.Enabled = IsLocked
                     txtPort.Enabled = IsLocked
@@ -240,6 +240,7 @@ Partial Public Class StructureObjectUI
                     txtPassword.Enabled = IsLocked
                 Case Else
                     btnAccountBrowsing.Enabled = False
+                    txtHostAddress.Enabled = IsLocked
                     txtPort.Enabled = False
                     txtUser.Enabled = False
                     txtPassword.Enabled = False
@@ -523,6 +524,11 @@ Partial Public Class StructureObjectUI
             End If
 
         Catch ex As Exception
+            MessageBox.Show(Me, ex.Message)
+        Finally
+            If Not domainDialog Is Nothing Then
+                domainDialog.Dispose()
+            End If
         End Try
     End Sub
 
@@ -605,10 +611,11 @@ Partial Public Class StructureObjectUI
         Try
             Thread.CurrentThread.CurrentUICulture = DirectCast(e.Argument, System.Globalization.CultureInfo)
 
-            ' Any exception is dropped, which leaves e.Result as Nothing, so no ReImportStructure
+            ' Any exception is passed on to RunWorkerCompleted, so no ReImportStructure
             ' event follows.
             e.Result = VEHelperClass.GetObjectChilds(Me.CommonClass.VMEnvironment.GetEnvironmentInfrastructure)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -626,7 +633,9 @@ Partial Public Class StructureObjectUI
         RemoveHandler m_bgwLoader.RunWorkerCompleted, AddressOf m_bgwLoader_RunWorkerCompleted
 
         ' The event is raised only with a result, after the progress form has been closed.
-        If Not e.Result Is Nothing Then
+        If Not e.Error Is Nothing Then
+            MessageBox.Show(Me, e.Error.Message)
+        ElseIf Not e.Result Is Nothing Then
             RaiseEvent ReImportStructure(DirectCast(e.Result, List(Of NewDialogData)))
 
         End If
