@@ -157,12 +157,12 @@ Friend Class TaskEvents
     Friend Sub Initialize(ByVal VEType As VirtualEnvironmentType)
         m_intMyVEType = VEType
         Dim asm As Reflection.Assembly = Reflection.Assembly.Load("vVEResources")
-        m_imgAlarm = New Icon(asm.GetManifestResourceStream("prileno.vVEResources.alarm.ico")).ToBitmap
+        m_imgAlarm = CommonUIFunctions.LoadIconBitmap(asm, "prileno.vVEResources.alarm.ico")
         m_imgError = ResourcesAccessor.StandardImages.GetStandardImage16(StandardImageTypes.Error)
         m_imgQueued = ResourcesAccessor.StandardImages.GetStandardImage16(StandardImageTypes.Task_Pending)
         m_imgSuccess = ResourcesAccessor.StandardImages.GetStandardImage16(StandardImageTypes.Available)
         m_imgRunning = ResourcesAccessor.StandardImages.GetStandardImage16(StandardImageTypes.Search)
-        m_imgEvent = New Icon(asm.GetManifestResourceStream("prileno.vVEResources.event.ico")).ToBitmap
+        m_imgEvent = CommonUIFunctions.LoadIconBitmap(asm, "prileno.vVEResources.event.ico")
 
         lblObject.Text = MainResources.GetString("EntryLabel")
         lblTaskEvents.Text = MainResources.GetString("ViewLabel")
@@ -171,7 +171,7 @@ Friend Class TaskEvents
         tsbCancelTask.Text = MainResources.GetString("CancelTask")
         tsbCancelTask.Image = ResourcesAccessor.StandardImages.GetStandardImage16(StandardImageTypes.Stop_Red)
         tsbAutoRefresh.Text = MainResources.GetString("AutoRefreshProcess")
-        tsbAutoRefresh.Image = New Icon(System.Reflection.Assembly.Load("vVEResources").GetManifestResourceStream("prileno.vVEResources.autorefresh.ico")).ToBitmap
+        tsbAutoRefresh.Image = CommonUIFunctions.LoadIconBitmap(asm, "prileno.vVEResources.autorefresh.ico")
         tsbRun.Text = ResourcesAccessor.StandardStrings.GetString(StandardStringTypes.Run)
         tsbRun.Image = ResourcesAccessor.StandardImages.GetStandardImage16(StandardImageTypes.Process)
 
