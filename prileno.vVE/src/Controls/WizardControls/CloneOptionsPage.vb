@@ -265,7 +265,7 @@ Public Class CloneOptionsPage
                 .GuestCustomizationCustomizeGuestOS = m_CustomizeGuestOs
                 .GuestCustomizationOsFamily = Me.CurrentGuestOsFamily
             Else
-                .GuestCustomizationCustomizeGuestOS = m_CustomizeGuestOSCheckBox.Checked
+                .GuestCustomizationCustomizeGuestOS = m_CustomizeGuestOSCheckBox.Enabled AndAlso m_CustomizeGuestOSCheckBox.Checked
                 .GuestCustomizationOsFamily = Me.CurrentGuestOsFamily
             End If
 
