@@ -532,6 +532,7 @@ Public Class CreateDiskPage
             Case Else
                 Exit Sub
         End Select
+        If num.Maximum < 4194304 Then num.Maximum = 4194304
 
 
         ' "/" is floating-point division here, so fractions reach Convert.ToInt64, which rounds
@@ -634,9 +635,10 @@ Public Class CreateDiskPage
                                     End If
                                 End With
                             Next
-                            ' Setting False only unchecks SCSI and does not check IDE, so the IDE
-                            ' button keeps its prior state.
+                            ' Both buttons are set, so the checked one always matches the stored
+                            ' disk.
                             optSCSI1.Checked = Disk.IsSCSIDisk
+                            optIDE1.Checked = Not Disk.IsSCSIDisk
                         Case 2
                             SetCapacity(Disk.VirtualDiskCapacityInKB, 2)
                             chkTolerance2.Checked = Disk.ClusterFaultTolerance
@@ -649,6 +651,7 @@ Public Class CreateDiskPage
                                 End With
                             Next
                             optSCSI2.Checked = Disk.IsSCSIDisk
+                            optIDE2.Checked = Not Disk.IsSCSIDisk
                         Case 3
                             SetCapacity(Disk.VirtualDiskCapacityInKB, 3)
                             chkTolerance3.Checked = Disk.ClusterFaultTolerance
@@ -661,6 +664,7 @@ Public Class CreateDiskPage
                                 End With
                             Next
                             optSCSI3.Checked = Disk.IsSCSIDisk
+                            optIDE3.Checked = Not Disk.IsSCSIDisk
                         Case 4
                             SetCapacity(Disk.VirtualDiskCapacityInKB, 4)
                             chkTolerance4.Checked = Disk.ClusterFaultTolerance
@@ -673,6 +677,7 @@ Public Class CreateDiskPage
                                 End With
                             Next
                             optSCSI4.Checked = Disk.IsSCSIDisk
+                            optIDE4.Checked = Not Disk.IsSCSIDisk
                     End Select
                 Next
             End If
@@ -761,6 +766,13 @@ Public Class CreateDiskPage
     End Sub
 
     Private Sub Unit_SelectedIndexChanged(sender As Object, e As System.EventArgs) Handles cboUnit2.SelectedIndexChanged, cboUnit3.SelectedIndexChanged, cboUnit4.SelectedIndexChanged, cboUnit1.SelectedIndexChanged
+        Dim Num As NumericUpDown = Nothing
+        If sender Is cboUnit1 Then Num = nudSize1
+        If sender Is cboUnit2 Then Num = nudSize2
+        If sender Is cboUnit3 Then Num = nudSize3
+        If sender Is cboUnit4 Then Num = nudSize4
+        If Num IsNot Nothing AndAlso Num.Maximum < 4194304 Then Num.Maximum = 4194304
+
         If Me.Parent Is Nothing Then Exit Sub
 
         If m_WizardForm Is Nothing Then
