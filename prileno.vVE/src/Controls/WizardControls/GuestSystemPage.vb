@@ -220,8 +220,6 @@ Public Class GuestSystemPage
         ' The family is restored before the version, because selecting a family refills
         ' cboVersions. If the family key is not found, the version is searched in the current
         ' family's list.
-        txtAlternateGuest.Text = PropertiesClass.AlternateGuestName
-
         For Each item As KeyValuePair(Of String, String) In cboOSSystems.Items
             If item.Key = PropertiesClass.GuestOsFamilyID Then
                 ' Items are structs, so the match is made by value.
@@ -229,6 +227,8 @@ Public Class GuestSystemPage
                 Exit For
             End If
         Next
+
+        txtAlternateGuest.Text = PropertiesClass.AlternateGuestName
 
         For Each item As KeyValuePair(Of String, String) In cboVersions.Items
             If item.Key = PropertiesClass.GuestID Then
