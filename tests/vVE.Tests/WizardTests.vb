@@ -59,21 +59,26 @@ Public Class WizardTests
         End Sub)
     End Sub
 
-    ''' <summary>The memory page takes 1536 MB in GB (1.5); an edit that changes nothing keeps 1536 MB.</summary>
+    ''' <summary>The memory page shows 1536 MB, no whole number of GB, in MB; an edit that changes nothing keeps 1536 MB.</summary>
     <Fact>
-    Public Sub AnUnchangedEditKeepsTheTemplatesMemoryShownInGB()
+    Public Sub AnUnchangedEditKeepsTheTemplatesMemoryOfNoWholeGB()
         VEFixture.OnWindowThread(Sub()
             Dim tree = VEFixture.OpenTree()
             Dim environment As VirtualEnvironment = VEFixture.AddEnvironment(tree, "ESX")
             Dim path As String() = VEFixture.AddTemplate(tree, environment, "tpl01", 1536)
             Dim tab As CreateTemplateUI = VEFixture.Open(Of CreateTemplateUI)(tree, path)
+            Dim shown As String = Nothing
             Using user As New WizardUser
-                user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.Click(w.buttonNext))
+                user.Then(Of DialogWizardTemplate)(Sub(w)
+                                                       shown = WizardUser.Find(Of NumericUpDown)(w, "nudMemorySize").Text
+                                                       WizardUser.Click(w.buttonNext)
+                                                   End Sub)
                 user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.Click(w.buttonNext))
                 user.Then(Of DialogWizardTemplate)(Sub(w) WizardUser.Click(w.buttonNext))
                 WizardUser.Find(Of ToolStrip)(tab, "tspMain").Items("tsmEdit").PerformClick()
                 user.Verify()
             End Using
+            Assert.Equal("1536", shown)
             Assert.True(tree.SaveTreeNode())
             Assert.Equal("1536", EnvironmentTests.StoredSettings(tree, VirtualEnvironmentType.ESX, path)(VESettings.CreateTemplateMemoryinMB))
         End Sub)

@@ -266,9 +266,9 @@ Public Class MemoryCPUPage
 
     Private Sub SetCapacity(ByVal CapacityInMB As Long)
 
-        ' GB is chosen only above 1024 MB, so exactly 1024 MB stays in MB. A disabled unit box
-        ' always keeps MB.
-        If Me.cboUnit.Enabled AndAlso ((CDec(CapacityInMB) / 1024) > 1) Then
+        ' GB is chosen only above 1024 MB and for a whole number of GB, so exactly 1024 MB stays
+        ' in MB. A disabled unit box always keeps MB.
+        If Me.cboUnit.Enabled AndAlso ((CDec(CapacityInMB) / 1024) > 1) AndAlso (CapacityInMB Mod 1024 = 0) Then
             Me.cboUnit.SelectedIndex = 1
         Else
             Me.cboUnit.SelectedIndex = 0
@@ -339,6 +339,7 @@ Public Class MemoryCPUPage
                 Me.nudCPUs.Minimum = New Decimal(1)
                 Me.nudCPUs.Value = New Decimal(1)
                 Me.nudCPUs.Maximum = New Decimal(coresPerSocketSupportedMaximumNumber)
+                Me.CPUNumber_Changed(Me.nudCPUs, EventArgs.Empty)
             Else
                 Me.lblSockets.Visible = False
                 Me.nudSockets.Enabled = False
