@@ -356,6 +356,7 @@ Partial Public Class NetworkPage
                 ' The label text is reused as the adapter name in the message, with the "&"
                 ' mnemonic marker and the ":" stripped.
                 MessageBox.Show(String.Format(m_Strings.GetString("Message.WrongMacAddress"), Me.lblMAC1.Text.Replace("&", String.Empty).Replace(":", String.Empty)), ResourcesAccessor.StandardStrings.GetString(StandardStringTypes.Information), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Me.tctNICs.SelectTab(0)
                 Me.txtMacAddress1.Focus()
                 Return False
             Else
@@ -404,6 +405,7 @@ Partial Public Class NetworkPage
         If Me.chkMACAddress2.Checked AndAlso (Not String.IsNullOrEmpty(Me.txtMacAddress2.Text)) Then
             If Not CValidate.IsMacAddress(Me.txtMacAddress2.Text) Then
                 MessageBox.Show(String.Format(m_Strings.GetString("Message.WrongMacAddress"), Me.lblMAC2.Text.Replace("&", String.Empty).Replace(":", String.Empty)), ResourcesAccessor.StandardStrings.GetString(StandardStringTypes.Information), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Me.tctNICs.SelectTab(1)
                 Me.txtMacAddress2.Focus()
                 Return False
             Else
@@ -439,6 +441,7 @@ Partial Public Class NetworkPage
         If Me.chkMACAddress3.Checked AndAlso (Not String.IsNullOrEmpty(Me.txtMacAddress3.Text)) Then
             If Not CValidate.IsMacAddress(Me.txtMacAddress3.Text) Then
                 MessageBox.Show(String.Format(m_Strings.GetString("Message.WrongMacAddress"), Me.lblMAC3.Text.Replace("&", String.Empty).Replace(":", String.Empty)), ResourcesAccessor.StandardStrings.GetString(StandardStringTypes.Information), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Me.tctNICs.SelectTab(2)
                 Me.txtMacAddress3.Focus()
                 Return False
             Else
@@ -474,6 +477,7 @@ Partial Public Class NetworkPage
         If Me.chkMACAddress4.Checked AndAlso (Not String.IsNullOrEmpty(Me.txtMacAddress4.Text)) Then
             If Not CValidate.IsMacAddress(Me.txtMacAddress4.Text) Then
                 MessageBox.Show(String.Format(m_Strings.GetString("Message.WrongMacAddress"), Me.lblMAC4.Text.Replace("&", String.Empty).Replace(":", String.Empty)), ResourcesAccessor.StandardStrings.GetString(StandardStringTypes.Information), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                Me.tctNICs.SelectTab(3)
                 Me.txtMacAddress4.Focus()
                 Return False
             Else
