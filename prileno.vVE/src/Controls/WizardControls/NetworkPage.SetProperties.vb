@@ -257,7 +257,7 @@ Namespace Controls.WizardControls
                     ' The combo index is used as the adapter count here: index n must be the entry
                     ' for n adapters, so two source networks select index 2 and enable tabs one
                     ' and two. Index 0 is kept for the "same as source" choice.
-                    cboNicCount.SelectedIndex = PropertiesClass.Networks.Count
+                    cboNicCount.SelectedIndex = Math.Min(PropertiesClass.Networks.Count, cboNicCount.Items.Count - 1)
                 End If
             Else
                 ' With no source networks at all, every tab returns to defaults and the count
@@ -473,7 +473,8 @@ Namespace Controls.WizardControls
         ''' </summary>
         Public Sub SetDefaults(ByVal recommendedEthernetController As NetworkControllerTypes, ByVal supportedEthernetControllers As List(Of NetworkControllerTypes))
             'since we are setting defaults, load up the reasonable defaults...
-            Dim Index As Integer = 1
+            Dim Index As Integer = 0
+            m_RecommendedEternetControllerIndex = Index
             ' The array has one slot per supported controller. An empty list gives a zero-length
             ' array.
             Dim NetworkControllers(supportedEthernetControllers.Count - 1) As Object
