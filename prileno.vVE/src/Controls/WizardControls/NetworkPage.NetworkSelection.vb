@@ -160,11 +160,12 @@ Partial Public Class NetworkPage
                                 SetComboBoxDropDownWidth(cboNicSubnet)
 
                                 ' The subnet under the first key is selected, and only its VLANs
-                                ' fill the VLAN list. The subnet handler stores Tag only, so the
-                                ' VLAN list follows this subnet alone.
+                                ' fill the VLAN list. The subnet handler also fills the VLAN list,
+                                ' so it is emptied again before this subnet's VLANs are added.
                                 Dim key As String = currNicItem.Subnets.Keys(0)
                                 Dim subnetItem As VEStructureItem = currNicItem.Subnets(key)
                                 cboNicSubnet.SelectedItem = subnetItem
+                                cboNicVLanId.Items.Clear()
 
                                 If ((subnetItem.SubnetVLans IsNot Nothing) AndAlso (subnetItem.SubnetVLans.Count > 0)) Then
                                     Dim subnetVLan As VESubnetVLan
@@ -224,8 +225,44 @@ Partial Public Class NetworkPage
             Handles cboSubnet1.SelectedIndexChanged, cboSubnet2.SelectedIndexChanged, cboSubnet3.SelectedIndexChanged, cboSubnet4.SelectedIndexChanged
 
         Dim cbo As ComboBox = CType(sender, ComboBox)
+        Dim cboNicVLanId As ComboBox
+        Dim cboNicPrivateVLanId As ComboBox
+
+        If (cbo.Equals(cboSubnet1)) Then
+            cboNicVLanId = cboVLanId1
+            cboNicPrivateVLanId = cboPrivateVLanId1
+        ElseIf (cbo.Equals(cboSubnet2)) Then
+            cboNicVLanId = cboVLanId2
+            cboNicPrivateVLanId = cboPrivateVLanId2
+        ElseIf (cbo.Equals(cboSubnet3)) Then
+            cboNicVLanId = cboVLanId3
+            cboNicPrivateVLanId = cboPrivateVLanId3
+        Else
+            cboNicVLanId = cboVLanId4
+            cboNicPrivateVLanId = cboPrivateVLanId4
+        End If
+
         If (cbo.SelectedItem IsNot Nothing) Then
             cbo.Tag = cbo.SelectedItem
+
+            ' When the VLAN choice is enabled, the VLAN list follows the selected subnet.
+            If (cboNicVLanId.Enabled AndAlso TypeOf cbo.SelectedItem Is VEStructureItem) Then
+                Dim subnetItem As VEStructureItem = CType(cbo.SelectedItem, VEStructureItem)
+                cboNicVLanId.Items.Clear()
+                cboNicVLanId.ResetText()
+                cboNicPrivateVLanId.Items.Clear()
+                cboNicPrivateVLanId.ResetText()
+
+                If ((subnetItem.SubnetVLans IsNot Nothing) AndAlso (subnetItem.SubnetVLans.Count > 0)) Then
+                    Dim subnetVLan As VESubnetVLan
+                    For Each subnetVLan In subnetItem.SubnetVLans
+                        cboNicVLanId.Items.Add(subnetVLan)
+                    Next
+                    cboNicVLanId.DisplayMember = "VLanID"
+                    cboNicVLanId.ValueMember = "VLanID"
+                    cboNicVLanId.SelectedIndex = 0
+                End If
+            End If
         End If
 
     End Sub
