@@ -41,9 +41,9 @@ Public Class OptionsPage
             ' only while it is Nothing, which is also its value if this property is never set.
             panTop.Visible = Not value
             If value Then
-                panTop.Tag = Nothing
-            Else
                 panTop.Tag = "1"
+            Else
+                panTop.Tag = Nothing
             End If
         End Set
     End Property
