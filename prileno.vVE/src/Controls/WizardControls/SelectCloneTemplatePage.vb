@@ -242,6 +242,7 @@ Public Class SelectCloneTemplatePage
     Public WriteOnly Property VmToCloneProperties() As PropertiesToCommit
         Set(ByVal value As PropertiesToCommit)
             m_VmToCloneProperties = value
+            m_PreviousTemplateKey = -1
         End Set
     End Property
 
@@ -350,6 +351,7 @@ Public Class SelectCloneTemplatePage
             ' SelectedTemplateChanged gets Nothing. Exit Try still runs the Finally block.
             If Not e.Error Is Nothing Then
                 vCCException.LogError(prileno.vCCCommonLib.ExceptionHandler.vCCExceptionType.VM_Error, e.Error, VEHelperClass.GetExceptionSource(m_VEType), m_Strings.GetString("ErrorLoadTemplate"), True)
+                m_PreviousTemplateKey = -1
                 Exit Try
             End If
             If TypeOf (e.Result) Is TemplateValidationArgument Then
