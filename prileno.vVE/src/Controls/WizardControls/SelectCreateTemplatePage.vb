@@ -103,6 +103,7 @@ Public Class SelectCreateTemplatePage
                 ' previous settings.
                 vCCException.LogError(vCCExceptionType.ERROR, e.Error, VEHelperClass.GetExceptionSource(m_Connector), _
                         m_Strings.GetString("ErrorLoadTemplate"), True)
+                m_PreviousTemplateKey = -1
             End If
         Finally
             VEHelperClass.StopProgressForm()
