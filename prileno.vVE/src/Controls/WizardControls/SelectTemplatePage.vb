@@ -488,9 +488,11 @@ Public Class SelectTemplatePage
                 m_CreateTemplatesComboBox.Enabled = True
             End If
         End If
-        ' The result is discarded. The call's only lasting effect is caching the wizard form on
-        ' first success.
-        ValidateDetails()
+        ' The result sets the Next button, so switching to an empty or unselected list blocks it.
+        Dim isValid As Boolean = ValidateDetails()
+        If m_WizardForm IsNot Nothing Then
+            m_WizardForm.buttonNext.Enabled = isValid
+        End If
     End Sub
 
 
