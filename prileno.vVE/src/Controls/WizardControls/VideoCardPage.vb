@@ -214,7 +214,7 @@ Namespace Controls.WizardControls
 
         Private Sub nupRAM_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles nudRAM.GotFocus
             ' Selects the number so that typing replaces it.
-            nudRAM.Select(0, nudRAM.Value.ToString.Length)
+            nudRAM.Select(0, nudRAM.Text.Length)
         End Sub
 
         Private Sub optAuto_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optAuto.CheckedChanged, optCustom.CheckedChanged
