@@ -111,13 +111,15 @@ Namespace Controls.WizardControls
 
                     'If specify static DNS servers is selected, check if the IP addresses (if specified) are valid
                     If m_SpecifyStaticDnsServersRadioButton.Checked = True Then
-                        ' Only valid entries are copied. Otherwise the property keeps whatever
-                        ' value it already held.
+                        ' Only valid entries are copied, and an empty alternate field clears the
+                        ' alternate server. Otherwise the property keeps whatever value it already held.
                         If m_PreferredDnsServerIpAddressControl.IsValidIpAddress() Then
                             .PreferredDNSServerAddress = m_PreferredDnsServerIpAddressControl.IpAddress
                         End If
                         If m_AlternateDnsServerIpAddressControl.IsValidIpAddress() Then
                             .AlternateDNSServerAddress = m_AlternateDnsServerIpAddressControl.IpAddress
+                        ElseIf m_AlternateDnsServerIpAddressControl.IsEmpty Then
+                            .AlternateDNSServerAddress = Nothing
                         End If
                     End If
 
