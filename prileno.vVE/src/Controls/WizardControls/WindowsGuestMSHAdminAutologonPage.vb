@@ -318,6 +318,9 @@ Public Class WindowsGuestMSHAdminAutologonPage
                 If Not String.IsNullOrEmpty(TempProperties.AdminPasswordRunAsAccount) AndAlso Not String.IsNullOrEmpty(TempProperties.AdminPasswordRunAsAccountId) Then
                     m_AdminRunAsAccountTextBox.Text = TempProperties.AdminPasswordRunAsAccount
                     m_AdminRunAsAccountSelected = New VERunAsAccount(TempProperties.AdminPasswordRunAsAccount, TempProperties.AdminPasswordRunAsAccountId, Nothing, Nothing, Nothing)
+                Else
+                    m_AdminRunAsAccountTextBox.Text = String.Empty
+                    m_AdminRunAsAccountSelected = Nothing
                 End If
 
                 'Pre-fill Autologon check box
@@ -335,6 +338,9 @@ Public Class WindowsGuestMSHAdminAutologonPage
                 If Not String.IsNullOrEmpty(TempProperties.AutoLogonCredential) AndAlso Not String.IsNullOrEmpty(TempProperties.AutoLogonCredentialId) Then
                     m_AutologonRunAsAccountTextBox.Text = TempProperties.AutoLogonCredential
                     m_AutologonRunAsAccountSelected = New VERunAsAccount(TempProperties.AutoLogonCredential, TempProperties.AutoLogonCredentialId, Nothing, Nothing, Nothing)
+                Else
+                    m_AutologonRunAsAccountTextBox.Text = String.Empty
+                    m_AutologonRunAsAccountSelected = Nothing
                 End If
             End If
         End If
