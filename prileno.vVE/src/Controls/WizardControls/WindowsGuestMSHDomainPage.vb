@@ -211,6 +211,7 @@ Public Class WindowsGuestMSHDomainPage
                     .JoinDomainRunAsAccountId = Nothing
                     .DomainAdminName = Nothing
                     .DomainAdminPassword = Nothing
+                    .DomainAdminPasswordHasValue = tmpPasswordHasValue
                 Else
                     .WorkgroupToJoin = Nothing
                     .DomainToJoin = m_DomainTextBox.Text
