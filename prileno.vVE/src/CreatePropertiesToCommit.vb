@@ -192,6 +192,7 @@ Public Class CreatePropertiesToCommit
             .SCVMMFilePath = Me.SCVMMFilePath
             .SCVMMAddPathToList = Me.SCVMMAddPathToList
             .SCVMMPinToPath = Me.SCVMMPinToPath
+            .VEType = Me.VEType
         End With
         Return F
     End Function
