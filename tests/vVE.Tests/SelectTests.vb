@@ -26,6 +26,8 @@ Public Class SelectTests
                                              Dim items As C1.Win.C1FlexGrid.C1FlexGrid = WizardUser.Find(Of C1.Win.C1FlexGrid.C1FlexGrid)(d, "flxItems")
                                              VEFixture.WaitFor(Function() Not Application.OpenForms.Cast(Of Form).Any(Function(f) f.GetType().Name = "Loading" AndAlso f.Visible))
                                              Assert.False(WizardUser.Find(Of Button)(d, "btnOK").Enabled)
+                                             ' loading keeps the column's caption
+                                             Assert.NotEmpty(items.Cols("Computername").Caption)
                                              ' the button of the row's machine
                                              Dim column As Integer = Enumerable.Range(0, DirectCast(items, DataGridView).ColumnCount).First(Function(c) TypeOf DirectCast(items, DataGridView).Rows(0).Cells(c) Is DataGridViewButtonCell)
                                              GetType(DataGridView).GetMethod("OnCellContentClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(items, {New DataGridViewCellEventArgs(column, 0)})

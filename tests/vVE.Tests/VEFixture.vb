@@ -311,6 +311,9 @@ Public NotInheritable Class VEFixture
             ' the machine of the node's name is matched
             user.Then("Assignments", Sub(d)
                                          WaitFor(Function() WizardUser.Find(Of Button)(d, "btnOK").Enabled)
+                                         ' a machine, not a template: its row shows no template icon
+                                         Dim items As C1.Win.C1FlexGrid.C1FlexGrid = WizardUser.Find(Of C1.Win.C1FlexGrid.C1FlexGrid)(d, "flxItems")
+                                         Assert.Null(items.GetCellRange(items.Rows.Fixed, items.Cols("IconCol").Index).Image)
                                          WizardUser.Click(WizardUser.Find(Of Button)(d, "btnOK"))
                                      End Sub)
             Field(Of ToolStripItem)(tab, "tsbAssign").PerformClick()

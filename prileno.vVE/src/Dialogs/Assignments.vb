@@ -77,7 +77,7 @@ Namespace Dialogs
             m_clsVECon = Connector
 
             Me.Icon = New Icon(icoStream)
-            Me.m_imgTemplate = New Icon(resAssembly.GetManifestResourceStream("prileno.vVEResources.template.ico")).ToBitmap()
+            Me.m_imgTemplate = prileno.vVE.Controls.CommonUIFunctions.LoadIconBitmap(resAssembly, "prileno.vVEResources.template.ico")
             Me.Text = MainResources.GetString("AssignVM")
             Me.grbEnvironment.Text = MainResources.GetString("Environment")
             Me.lblEnvironment.Text = String.Format(MainResources.GetString("EnvironmentLabel"), _
@@ -203,6 +203,7 @@ Namespace Dialogs
 
             With Me.flxItems
                 For Each row As Row In .Rows
+                    If (row.Index < .Rows.Fixed) Then Continue For
                     vm.Clear()
 
                     If (Not String.IsNullOrEmpty(.Item(row.Index, GridCols.Identifier.ToString()).ToString())) Then
@@ -258,9 +259,9 @@ Namespace Dialogs
 
                 slst = New SortedList(Of String, VirtualEnvironment)
                 For Each env As VirtualEnvironment In Environments.Values
-                    ' SortedList orders the entries by display name. Two environments with the
-                    ' same DisplayName make Add throw an ArgumentException.
-                    slst.Add(env.DisplayName, env)
+                    ' SortedList orders the entries by display name. The index is appended to the
+                    ' key so that environments with the same DisplayName stay distinct.
+                    slst.Add(env.DisplayName & " " & env.Index.ToString(), env)
                 Next
 
                 For Each env As VirtualEnvironment In slst.Values
@@ -324,6 +325,7 @@ Namespace Dialogs
 
                     With Me.flxItems
                         For Each row As Row In .Rows
+                            If (row.Index < .Rows.Fixed) Then Continue For
                             .Item(row.Index, GridCols.MACAddress.ToString()) = String.Empty
                             .Item(row.Index, GridCols.Computername.ToString()) = String.Empty
                             .Item(row.Index, GridCols.Identifier.ToString()) = String.Empty
@@ -381,6 +383,18 @@ Namespace Dialogs
 
             Else
                 m_clsEnv = Nothing
+                Me.btnOK.Enabled = False
+                With Me.flxItems
+                    For Each row As Row In .Rows
+                        If (row.Index < .Rows.Fixed) Then Continue For
+                        .Item(row.Index, GridCols.MACAddress.ToString()) = String.Empty
+                        .Item(row.Index, GridCols.Computername.ToString()) = String.Empty
+                        .Item(row.Index, GridCols.Identifier.ToString()) = String.Empty
+                        .Rows(row.Index).UserData = Nothing
+                        Dim cellClear As CellRange = .GetCellRange(row.Index, .Cols(GridCols.IconCol.ToString()).Index)
+                        cellClear.Image = Nothing
+                    Next
+                End With
                 Exit Sub
             End If
 
@@ -481,6 +495,11 @@ Namespace Dialogs
                                                                         .Cols(GridCols.IconCol.ToString()).Index)
 
                             cellVMICon.Image = m_imgTemplate
+                        Else
+                            Dim cellClear As CellRange = .GetCellRange(e.Row, _
+                                                                       .Cols(GridCols.IconCol.ToString()).Index)
+
+                            cellClear.Image = Nothing
                         End If
 
                         m_lstAvailable.Remove(frmAssignments.GetSelectedVM.Identifier)
@@ -546,6 +565,10 @@ Namespace Dialogs
             Dim itemCount As Integer
 
             Try
+                If (e.Error IsNot Nothing) Then
+                    Throw e.Error
+                End If
+
                 If (m_lstVMs Is Nothing) Then
                     Exit Sub
                 End If
@@ -577,7 +600,7 @@ Namespace Dialogs
                                 .Rows(row.Index).UserData = vm.Copy()
 
                                 cellVMICon = .GetCellRange(row.Index, .Cols(GridCols.IconCol.ToString()).Index)
-                                cellVMICon.Image = Me.m_imgTemplate
+                                If vm.IsTemplate Then cellVMICon.Image = Me.m_imgTemplate
                                 itemCount -= 1
 
                                 Me.btnOK.Enabled = True
