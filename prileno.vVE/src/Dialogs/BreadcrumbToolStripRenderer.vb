@@ -120,15 +120,16 @@ End Class
 
     Private Sub btnAccountBrowsing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAccountBrowsing.Click
         Try
-            Dim dlgAD As New prileno.vCCCommonLib.Dialogs.DialogUserAndGroup(prileno.vCCCommonLib.Dialogs.ADBrowseType.Users, True, prileno.WinCommonLibC.Controls.SecurityObjectDisplayType.DisplayName)
-            If dlgAD.ShowDialog() = DialogResult.OK Then
-                Dim lviUser As prileno.WinCommonLibC.Controls.SecurityListViewItem = dlgAD.ListViewSelectedItem
-                If lviUser IsNot Nothing Then
-                    ' Writes the picked account as DOMAIN\name; cancelling or picking nothing
-                    ' leaves the box unchanged.
-                    tbxUserNameShare.Text = lviUser.DomainNT4 & "\" & lviUser.Name
+            Using dlgAD As New prileno.vCCCommonLib.Dialogs.DialogUserAndGroup(prileno.vCCCommonLib.Dialogs.ADBrowseType.Users, True, prileno.WinCommonLibC.Controls.SecurityObjectDisplayType.DisplayName)
+                If dlgAD.ShowDialog() = DialogResult.OK Then
+                    Dim lviUser As prileno.WinCommonLibC.Controls.SecurityListViewItem = dlgAD.ListViewSelectedItem
+                    If lviUser IsNot Nothing Then
+                        ' Writes the picked account as DOMAIN\name; cancelling or picking nothing
+                        ' leaves the box unchanged.
+                        tbxUserNameShare.Text = lviUser.DomainNT4 & "\" & lviUser.Name
+                    End If
                 End If
-            End If
+            End Using
         Catch ex As Exception
 
         End Try
