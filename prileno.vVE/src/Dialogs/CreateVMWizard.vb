@@ -281,6 +281,8 @@ Namespace Dialogs
         Public Function CreateTemplate() As System.Windows.Forms.DialogResult
             Initialize()
             SetUI(False, VEFunctions.CreateTemplate)
+            WizardPages.Clear()
+            CloneWizardPages.Clear()
             SetTemplateWizardPages()
             Dim dlgRet As DialogResult
             If m_Owner Is Nothing Then
@@ -427,6 +429,7 @@ Namespace Dialogs
                     m_DialogWizard.Cursor = Cursors.Default
                 End Try
             End If
+            Return CloneCreateResults.NotCloned
         End Function
 
         Friend Sub CreateVirtualMachine()
@@ -538,6 +541,8 @@ Namespace Dialogs
         Friend Function CopyTemplateObject() As Boolean
             Initialize()
             SetUI(False, VEFunctions.CopyTemplate)
+            WizardPages.Clear()
+            CloneWizardPages.Clear()
             SetCopyTemplatePages()
 
             Dim dlgRet As DialogResult
@@ -743,7 +748,7 @@ Namespace Dialogs
 
         Protected Function GetExceptionSource(connector As VEConnector) As vCCExceptionSource
 
-            Return VEHelperClass.GetExceptionSource(EnvironmentConnector)
+            Return VEHelperClass.GetExceptionSource(connector)
 
         End Function
 
