@@ -234,7 +234,9 @@ Public MustInherit Class DialogAdministration
                 If AssemblyVeRes IsNot Nothing Then
                     Dim stmIcon As Stream = AssemblyVeRes.GetManifestResourceStream("prileno.vVEResources.host.ico")
                     If stmIcon IsNot Nothing Then
-                        ctlWizard.Image = New Icon(stmIcon, 32, 32).ToBitmap()
+                        Using icoHost As New Icon(stmIcon, 32, 32)
+                            ctlWizard.Image = icoHost.ToBitmap()
+                        End Using
                         stmIcon.Close()
                         stmIcon.Dispose()
                     End If
@@ -307,8 +309,7 @@ Public MustInherit Class DialogAdministration
                                 ' m_lstStructure is read only after StartProgressFormModal
                                 ' returns.
                                 LoadEnvironmentStructure(clsEnv)
-                                ' If the connection failed, this keeps whatever m_lstStructure
-                                ' held before, which is Nothing on the first load.
+                                ' If the connection failed, m_lstStructure is Nothing here.
                                 NewData.NewDialogDataChildCollection = m_lstStructure
                             End If
 
@@ -378,8 +379,8 @@ Public MustInherit Class DialogAdministration
     End Sub
 
     ''' <summary>
-    ''' Runs on a worker thread. Any exception ends the load silently, and RunWorkerCompleted still
-    ''' runs and closes the progress form.
+    ''' Runs on a worker thread. Any exception ends the load and is passed on as the result;
+    ''' RunWorkerCompleted still runs, closes the progress form and logs it.
     ''' </summary>
     Private Sub m_bgwLoader_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles m_bgwLoader.DoWork
         Try
@@ -392,7 +393,8 @@ Public MustInherit Class DialogAdministration
             Dim bRetValue As Boolean
 
             clsEnv = DirectCast(e.Argument, VirtualEnvironment)
-            ' On a failed connection, the structure list is left unchanged.
+            ' On a failed connection, the structure list stays Nothing.
+            m_lstStructure = Nothing
             bRetValue = MyConnector.ConnectEnvironment(clsEnv)
 
             If bRetValue = False Then
@@ -408,7 +410,7 @@ Public MustInherit Class DialogAdministration
             m_lstStructure = VEHelperClass.GetObjectChilds(MyConnector.GetEnvironmentInfrastructure())
 
         Catch ex As Exception
-
+            e.Result = ex
         End Try
     End Sub
 
@@ -417,6 +419,9 @@ Public MustInherit Class DialogAdministration
     ''' </summary>
     Private Sub m_bgwLoader_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles m_bgwLoader.RunWorkerCompleted
         VEHelperClass.StopProgressForm()
+        If TypeOf e.Result Is Exception Then
+            vCCException.LogError(vCCExceptionType.Information, DirectCast(e.Result, Exception), GetExceptionSource, String.Format(MainStrings.GetString("ErrorCreateEnvironment"), MyConnector.MyType.ToString), True)
+        End If
     End Sub
 
 #End Region 'Methoden
