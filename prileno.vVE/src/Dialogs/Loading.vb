@@ -74,10 +74,10 @@ Public Class Loading
         With bgwLoader
             .WorkerReportsProgress = True
             .WorkerSupportsCancellation = True
-            AddHandler .DoWork, AddressOf bgwLoader_DoWork
-            AddHandler .ProgressChanged, AddressOf bgwLoader_ProgressChanged
-            AddHandler .RunWorkerCompleted, AddressOf bgwLoader_RunWorkerCompleted
             If Not bgwLoader.IsBusy() Then
+                AddHandler .DoWork, AddressOf bgwLoader_DoWork
+                AddHandler .ProgressChanged, AddressOf bgwLoader_ProgressChanged
+                AddHandler .RunWorkerCompleted, AddressOf bgwLoader_RunWorkerCompleted
                 ' Passes the UI culture, which the worker thread does not inherit.
                 .RunWorkerAsync(Thread.CurrentThread.CurrentUICulture)
             End If
