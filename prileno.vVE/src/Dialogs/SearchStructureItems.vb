@@ -75,10 +75,16 @@ Friend Class SearchStructureItems
     ''' </summary>
     Private Sub Initialize()
         Dim objVEResAssembly As System.Reflection.Assembly = System.Reflection.Assembly.Load("vVEResources")
-        m_imgTemplate = New Icon(objVEResAssembly.GetManifestResourceStream _
-                            ("prileno.vVEResources.template.ico")).ToBitmap
-        m_imgProcessStarted = New Icon(objVEResAssembly.GetManifestResourceStream _
-                            ("prileno.vVEResources.processstarted.ico")).ToBitmap
+        If m_imgTemplate IsNot Nothing Then m_imgTemplate.Dispose()
+        If m_imgProcessStarted IsNot Nothing Then m_imgProcessStarted.Dispose()
+        Using objStream As IO.Stream = objVEResAssembly.GetManifestResourceStream _
+                            ("prileno.vVEResources.template.ico"), objIcon As New Icon(objStream)
+            m_imgTemplate = objIcon.ToBitmap
+        End Using
+        Using objStream As IO.Stream = objVEResAssembly.GetManifestResourceStream _
+                            ("prileno.vVEResources.processstarted.ico"), objIcon As New Icon(objStream)
+            m_imgProcessStarted = objIcon.ToBitmap
+        End Using
 
         Me.Icon = prileno.vCCAPI.Resources.ResourcesAccessor.StandardImages.GetStandardIcon(prileno.vCCAPI.Resources.StandardImageTypes.Search)
         Me.Text = prileno.vCCAPI.Resources.ResourcesAccessor.StandardStrings.GetString(prileno.vCCAPI.Resources.StandardStringTypes.SearchVMs2).Replace("&", String.Empty)
@@ -300,6 +306,9 @@ Friend Class SearchStructureItems
         m_Directly = SearchDirectly
 
         Initialize()
+        If m_lstVMs Is Nothing Then
+            m_lstVMs = New Dictionary(Of String, VirtualMachine)
+        End If
         ' Setting Text raises TextChanged when the value changes, which runs FindItems. Initialize
         ' must therefore already have built the columns.
         Me.txtSearchText.Text = DefaultText
@@ -431,7 +440,7 @@ Friend Class SearchStructureItems
             If m_lstVMs Is Nothing Then
                 m_lstVMs = New Dictionary(Of String, VirtualMachine)
             End If
-            ' The list is emptied first. If the connection fails, it stays empty, and
+            ' The list is emptied first. If ConnectEnvironment returns False, it stays empty, and
             ' RunWorkerCompleted reports that no machines were found.
             m_lstVMs.Clear()
 
@@ -450,6 +459,7 @@ Friend Class SearchStructureItems
             m_lstVMs = m_clsVEConnector.GetVirtualMachinesAndTemplates()
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -457,7 +467,9 @@ Friend Class SearchStructureItems
         VEHelperClass.StopProgressForm()
 
         ' FindItems runs only with a non-empty list and only when SearchDirectly was set.
-        If m_lstVMs Is Nothing OrElse m_lstVMs.Count = 0 Then
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(e.Error.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        ElseIf m_lstVMs Is Nothing OrElse m_lstVMs.Count = 0 Then
             MessageBox.Show(MainResources.GetString("MessageNoVMsOrTemplatesFound4Assignment"), prileno.vCCAPI.Resources.ResourcesAccessor.StandardStrings.GetString(prileno.vCCAPI.Resources.StandardStringTypes.Information))
         Else
             If m_Directly Then
