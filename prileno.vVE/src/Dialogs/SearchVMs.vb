@@ -91,8 +91,16 @@ Friend Class SearchVMs
     Private Sub Initialize()
         Dim asmVEResource As System.Reflection.Assembly
         asmVEResource = System.Reflection.Assembly.Load("vVEResources")
-        m_imgTemplate = New Icon(asmVEResource.GetManifestResourceStream("prileno.vVEResources.template.ico")).ToBitmap()
-        m_imgProcessStarted = New Icon(asmVEResource.GetManifestResourceStream("prileno.vVEResources.processstarted.ico")).ToBitmap()
+        If m_imgTemplate Is Nothing Then
+            Using stmIcon As IO.Stream = asmVEResource.GetManifestResourceStream("prileno.vVEResources.template.ico"), icoLoad As New Icon(stmIcon)
+                m_imgTemplate = icoLoad.ToBitmap()
+            End Using
+        End If
+        If m_imgProcessStarted Is Nothing Then
+            Using stmIcon As IO.Stream = asmVEResource.GetManifestResourceStream("prileno.vVEResources.processstarted.ico"), icoLoad As New Icon(stmIcon)
+                m_imgProcessStarted = icoLoad.ToBitmap()
+            End Using
+        End If
 
         With Me
             .Icon = prileno.vCCAPI.Resources.ResourcesAccessor.StandardImages.GetStandardIcon(prileno.vCCAPI.Resources.StandardImageTypes.SearchResuts)
@@ -418,12 +426,18 @@ Friend Class SearchVMs
             m_lstVMs = m_clsVEConnector.GetVirtualMachinesAndTemplates()
 
         Catch oEx As Exception
+            Throw
         End Try
 
     End Sub
 
     Private Sub m_bglLoadVMs_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles m_bglLoadVMs.RunWorkerCompleted
         VEHelperClass.StopProgressForm()
+
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(e.Error.Message, prileno.vCCAPI.Resources.ResourcesAccessor.StandardStrings.GetString(StandardStringTypes.Warning))
+            Return
+        End If
 
         ' With no VMs the message is shown and no search runs, even when m_Directly is set.
         If m_lstVMs Is Nothing OrElse m_lstVMs.Count = 0 Then
