@@ -65,7 +65,7 @@ Namespace Dialogs
                     Dim nextTreeNode As TreeNode = Nothing
                     While (nextItemProperties IsNot Nothing)
                         itemStack.Push(nextItemProperties)
-                        If (m_TreeNodesOfTreeItems.ContainsKey(nextItemProperties.ParentItem)) Then
+                        If (nextItemProperties.ParentItem IsNot Nothing AndAlso m_TreeNodesOfTreeItems.ContainsKey(nextItemProperties.ParentItem)) Then
                             nextTreeNode = m_TreeNodesOfTreeItems.Item(nextItemProperties.ParentItem)
                             nextItemProperties = Nothing
                         Else
@@ -299,7 +299,7 @@ Namespace Dialogs
 
         Private Sub m_FolderPathTreeView_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles m_FolderPathTreeView.AfterSelect
             ' Level 0 is the server node, which cannot be returned as the choice.
-            If (e.Node.Level = 0) Then
+            If (e.Node.Level = 0 OrElse Not TypeOf (e.Node.Tag) Is TreeItemProperties) Then
                 m_OkButton.Enabled = False
             Else
                 m_OkButton.Enabled = True
