@@ -63,7 +63,7 @@ Public Class SelectRunAsAccount
     End Property
 
     Sub Initialize(ByVal VEType As VirtualEnvironmentType)
-        Initialize(VEType)
+        Initialize(VEType, New List(Of VERunAsAccount)())
     End Sub
 
     Sub Initialize(ByVal VEType As VirtualEnvironmentType, ByVal runAsAccountItems As List(Of VERunAsAccount))
