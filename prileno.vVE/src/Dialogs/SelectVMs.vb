@@ -231,10 +231,9 @@ Public Class SelectVMs
         m_EnvironmentComboBox.Items.Add(New System.Collections.Generic.KeyValuePair(Of String, String)(String.Empty, m_NoEnvironmentSelectedText))
         Dim displayList As Generic.SortedList(Of String, VirtualEnvironment) = New Generic.SortedList(Of String, VirtualEnvironment)
         For Each environment As VirtualEnvironment In Environments.Values
-            ' SortedList.Add throws ArgumentException on a duplicate key, so two environments with
-            ' the same DisplayName make LoadData fail. The list also sorts the combo box entries
-            ' by DisplayName.
-            displayList.Add(environment.DisplayName, environment)
+            ' The list sorts the combo box entries by DisplayName. The index is appended to the
+            ' key so that environments with the same DisplayName stay distinct.
+            displayList.Add(environment.DisplayName & " " & environment.Index.ToString, environment)
         Next
         For Each environment As VirtualEnvironment In displayList.Values
             m_EnvironmentComboBox.Items.Add(New System.Collections.Generic.KeyValuePair(Of String, String)(environment.Index.ToString, environment.DisplayName))
@@ -501,7 +500,10 @@ Public Class SelectVMs
             'Use the DisplayName and not the DbName, so it matches the name displayed in the breadcrumb
             nodeName = Me.m_SelectedEnvironment.DisplayName
         End If
-        If Not String.IsNullOrEmpty(nodeName) Then
+        If Not m_SearchHintVisible AndAlso Not String.IsNullOrEmpty(m_SearchTextBox.Text) Then
+            'search text was entered, so it is kept and searched again along the new selected node
+            m_SearchTextBox_TextChanged(m_SearchTextBox, EventArgs.Empty)
+        ElseIf Not String.IsNullOrEmpty(nodeName) Then
             'if a node is selected, a search makes sense and a search hint can be provided
             'initalize fonts, color and text of the search text box to hint properties
             m_SearchHintVisible = True
@@ -672,6 +674,7 @@ Public Class SelectVMs
                 ' replace the environment being connected.
                 RaiseEvent FillEnvironment(m_SelectedEnvironment)
             End If
+            m_VMsAndTemplates = Nothing
             If m_VEConnector.ConnectEnvironment(m_SelectedEnvironment) <> True Then
                 Exit Sub
             End If
@@ -681,9 +684,10 @@ Public Class SelectVMs
 
     Private Sub m_bgwLoader_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles m_BackgroundLoader.RunWorkerCompleted
         Try
-            ' An exception thrown in DoWork does not reach this Catch; it only covers failures in
-            ' this UI-thread block. Finally closes the progress form on every path, including the
-            ' early Return.
+            ' An exception thrown in DoWork arrives in e.Error and is thrown again here, so this
+            ' Catch logs it as well as failures in this UI-thread block. Finally closes the
+            ' progress form on every path, including the early Return.
+            If Not e.Error Is Nothing Then Throw e.Error
             If Not m_VMsAndTemplates Is Nothing Then
                 m_AvailableVMsListView.Items.Clear()
                 ' LoadBreadcrumbData(Nothing) builds only the three fixed items.
