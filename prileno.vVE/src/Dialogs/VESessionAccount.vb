@@ -46,7 +46,7 @@ Public Class VESessionAccount
     #Region "Events"
 
     Private Sub btnAccountBrowsing_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAccountBrowsing.Click
-        Dim dlgADUser As prileno.vCCCommonLib.Dialogs.DialogUserAndGroup, ItemAD As SecurityListViewItem
+        Dim dlgADUser As prileno.vCCCommonLib.Dialogs.DialogUserAndGroup = Nothing, ItemAD As SecurityListViewItem
         Try
             ' Any failure while browsing is ignored, and the username field keeps its current
             ' text.
@@ -60,6 +60,8 @@ Public Class VESessionAccount
                 End If
             End If
         Catch ex As System.Exception
+        Finally
+            If Not (dlgADUser Is Nothing) Then dlgADUser.Dispose()
         End Try
     End Sub
 
