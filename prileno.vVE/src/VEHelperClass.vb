@@ -149,7 +149,7 @@ Public Class VEHelperClass
 
         ' A root folder is not shown itself; its children are lifted to this level.
         If Item.MyType = VEStructureTypes.RootFolder Then
-           If Item.Childs IsNot Nothing Then
+           If Item.Childs IsNot Nothing AndAlso Item.Childs.Count > 0 Then
               For Each RootItem As prileno.vCCAPI.NewDialog.NewDialogData In GetObjectChilds(Item.Childs)
                  ListOfItems.Add(CType(RootItem.Clone, prileno.vCCAPI.NewDialog.NewDialogData))
               Next
