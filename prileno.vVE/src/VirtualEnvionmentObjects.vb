@@ -181,6 +181,7 @@ Public Class VirtualMachine
       .OSSystemname = Me.OSSystemname
       .PowerStatus = Me.PowerStatus
       .UsedCPUMhz = Me.UsedCPUMhz
+      .vCPU = Me.vCPU
       .UUID = Me.UUID
       .VMVirtualEnvironment = DirectCast(Me.VMVirtualEnvironment.Clone(), VirtualEnvironment)
       .VMHost = DirectCast(Me.VMHost.Clone, VEHost)
@@ -257,6 +258,7 @@ Public Class VirtualMachine
       Me.OSSystemname = .OSSystemname
       Me.PowerStatus = .PowerStatus
       Me.UsedCPUMhz = .UsedCPUMhz
+      Me.vCPU = .vCPU
       Me.UUID = .UUID
       Me.VMVirtualEnvironment = DirectCast(.VMVirtualEnvironment.Clone(), VirtualEnvironment)
       Me.VMHost = DirectCast(.VMHost.Clone, VEHost)
@@ -265,6 +267,7 @@ Public Class VirtualMachine
       Me.ParentFolderName = .ParentFolderName
       Me.ParentFolderIdentifier = .ParentFolderIdentifier
       Me.ResourcePoolIdentifier = .ResourcePoolIdentifier
+      Me.ResourcePoolName = .ResourcePoolName
       Me.TaskIdentifier = .TaskIdentifier
       Me.DatacenterIdentifier = .DatacenterIdentifier
       Me.DBIndex = .DBIndex
