@@ -317,8 +317,8 @@ Namespace Controls
                 ReportingAccessor.Report.UpdateCommand(m_clsTreenodeItem.Text, m_CreateWizard.Properties4Clone.VirtualMachineItem.Name, 1, 16000, 0, "", Date.Now.ToUniversalTime(), 1, 5)
                 ReportingAccessor.Report.DeleteAlert(m_clsTreenodeItem.Id)
                 ReportingAccessor.Report.InsertAlert(m_clsTreenodeItem.Id)
-            Catch ex As Exception
                 RaiseEvent CloningStarted(m_clsTreenodeItem.Id, m_CreateWizard.Properties4Clone.VirtualMachineItem.Name)
+            Catch ex As Exception
             End Try
 
         End Sub
