@@ -1035,7 +1035,7 @@ public class TreeNodeHelper : ITreeNodeHelper
         return item;
     }
     /// <summary>
-    /// Same as CreateChildTreeNodeItemsForDataItem, except that items of type 8604 bypass the read
+    /// Same as CreateChildTreeNodeItemsForDataItem, except that items of type vRD_Session bypass the read
     /// check.
     /// </summary>
     public void CreateChildTreeNodeItemsForCategory(NodeObjectType type, TreeNodeItem parentItem, bool disableSecurity, bool withoutLockInfo)
@@ -1059,7 +1059,7 @@ public class TreeNodeHelper : ITreeNodeHelper
                 foreach (TreeNodeItem childItem in childItems)
                 {
                     childItem.ParentTreeNodeItem = parentItem;
-                    if (disableSecurity || (int)childItem.ObjectType == 8604 || SecurityAccessor.IsAllowedForSecurityIdent(childItem.Id, childItem.ObjectType, "_Read_"))
+                    if (disableSecurity || childItem.ObjectType == ObjectTypes.vRD_Session || SecurityAccessor.IsAllowedForSecurityIdent(childItem.Id, childItem.ObjectType, "_Read_"))
                     {
                         if (!withoutLockInfo && parentItem != null)
                         {
@@ -1119,8 +1119,8 @@ public class TreeNodeHelper : ITreeNodeHelper
 
     /// <summary>
     /// A category is a virtual node: it uses its parent's Id (0 at the root), so lookups by Id can
-    /// match it. Types 8502 and 8503 get Ids of -1 and -2 instead. Types 8501–8503 are marked
-    /// "NODELETE, NORENAME" in ExtraTag.
+    /// match it. The vRD credentials and external applications roots get Ids of -1 and -2
+    /// instead. The three vRD roots are marked "NODELETE, NORENAME" in ExtraTag.
     /// </summary>
     public TreeNodeItem CreateTreeNodeItemCategory(NodeObjectType type, TreeNodeItem parentItem, bool disableSecurity, bool withoutLockInfo)
     {
@@ -1136,17 +1136,17 @@ public class TreeNodeHelper : ITreeNodeHelper
         item.ParentId = parentId;
         item.ImageIndex = type.ImageIndex;
         item.ParentTreeNodeItem = parentItem;
-        if ((int)(type.ObjectType) == 8501)
+        if (type.ObjectType == ObjectTypes.vRD_Connections_Root)
         {
             item.ExtraTag = "NODELETE, NORENAME";
         }
-        if ((int)(type.ObjectType) == 8502)
+        if (type.ObjectType == ObjectTypes.vRD_Credentials_Root)
         {
             item.Id = -1;
             item.ExtraTag = "NODELETE, NORENAME";
         }
 
-        if ((int)(type.ObjectType) == 8503)
+        if (type.ObjectType == ObjectTypes.vRD_ExternalApplications_Root)
         {
             item.Id = -2;
             item.ExtraTag = "NODELETE, NORENAME";
