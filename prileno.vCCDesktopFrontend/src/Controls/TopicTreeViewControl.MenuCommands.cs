@@ -183,7 +183,7 @@ namespace prileno.vCCDesktopFrontend.Controls
             RefreshObjectMenuState();
 
             // check del key
-            if (e.KeyValue == 46)
+            if (e.KeyCode == Keys.Delete)
             {
                 // While a label is being edited the key is left unhandled so the edit box deletes
                 // text instead of the tree deleting the node.
@@ -205,7 +205,7 @@ namespace prileno.vCCDesktopFrontend.Controls
             }
 
             // check exctrl+c
-            if ((int)e.KeyCode == 67 && m_CurrentMenuData.MenuCopy)
+            if (e.KeyCode == Keys.C && m_CurrentMenuData.MenuCopy)
             {
                 e.Handled = true;
                 e.SuppressKeyPress = true;
@@ -214,7 +214,7 @@ namespace prileno.vCCDesktopFrontend.Controls
             }
 
             // check exctrl+v
-            if ((int)e.KeyCode == 86 && m_CurrentMenuData.MenuPaste)
+            if (e.KeyCode == Keys.V && m_CurrentMenuData.MenuPaste)
             {
                 e.Handled = true;
                 e.SuppressKeyPress = true;
@@ -223,7 +223,7 @@ namespace prileno.vCCDesktopFrontend.Controls
             }
 
             // check exctrl+x
-            if ((int)e.KeyCode == 88 && m_CurrentMenuData.MenuCut)
+            if (e.KeyCode == Keys.X && m_CurrentMenuData.MenuCut)
             {
                 e.Handled = true;
                 e.SuppressKeyPress = true;
@@ -233,7 +233,7 @@ namespace prileno.vCCDesktopFrontend.Controls
 
             // This must come before the plain value check below, because both match the same key
             // value and the plain check would otherwise take the Alt combination as well.
-            if (e.Modifiers == Keys.Alt && (int)e.KeyCode == 13)
+            if (e.Modifiers == Keys.Alt && e.KeyCode == Keys.Enter)
             {
                 e.Handled = true;
                 e.SuppressKeyPress = true;
@@ -241,7 +241,7 @@ namespace prileno.vCCDesktopFrontend.Controls
                 return;
             }
 
-            if (e.KeyValue == 13)
+            if (e.KeyCode == Keys.Enter)
             {
                 e.Handled = true;
                 e.SuppressKeyPress = true;
@@ -250,7 +250,7 @@ namespace prileno.vCCDesktopFrontend.Controls
             }
 
             //set focus on the first input field
-            if (e.KeyValue == 9)
+            if (e.KeyCode == Keys.Tab)
             {
                 // The focus moves to the detail form, and the key is suppressed so the tree does
                 // not move focus again after that.
