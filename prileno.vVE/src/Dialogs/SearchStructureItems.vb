@@ -77,14 +77,8 @@ Friend Class SearchStructureItems
         Dim objVEResAssembly As System.Reflection.Assembly = System.Reflection.Assembly.Load("vVEResources")
         If m_imgTemplate IsNot Nothing Then m_imgTemplate.Dispose()
         If m_imgProcessStarted IsNot Nothing Then m_imgProcessStarted.Dispose()
-        Using objStream As IO.Stream = objVEResAssembly.GetManifestResourceStream _
-                            ("prileno.vVEResources.template.ico"), objIcon As New Icon(objStream)
-            m_imgTemplate = objIcon.ToBitmap
-        End Using
-        Using objStream As IO.Stream = objVEResAssembly.GetManifestResourceStream _
-                            ("prileno.vVEResources.processstarted.ico"), objIcon As New Icon(objStream)
-            m_imgProcessStarted = objIcon.ToBitmap
-        End Using
+        m_imgTemplate = prileno.vVE.Controls.CommonUIFunctions.LoadIconBitmap(objVEResAssembly, "prileno.vVEResources.template.ico")
+        m_imgProcessStarted = prileno.vVE.Controls.CommonUIFunctions.LoadIconBitmap(objVEResAssembly, "prileno.vVEResources.processstarted.ico")
 
         Me.Icon = prileno.vCCAPI.Resources.ResourcesAccessor.StandardImages.GetStandardIcon(prileno.vCCAPI.Resources.StandardImageTypes.Search)
         Me.Text = prileno.vCCAPI.Resources.ResourcesAccessor.StandardStrings.GetString(prileno.vCCAPI.Resources.StandardStringTypes.SearchVMs2).Replace("&", String.Empty)

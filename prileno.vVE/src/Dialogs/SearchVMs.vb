@@ -92,14 +92,10 @@ Friend Class SearchVMs
         Dim asmVEResource As System.Reflection.Assembly
         asmVEResource = System.Reflection.Assembly.Load("vVEResources")
         If m_imgTemplate Is Nothing Then
-            Using stmIcon As IO.Stream = asmVEResource.GetManifestResourceStream("prileno.vVEResources.template.ico"), icoLoad As New Icon(stmIcon)
-                m_imgTemplate = icoLoad.ToBitmap()
-            End Using
+            m_imgTemplate = prileno.vVE.Controls.CommonUIFunctions.LoadIconBitmap(asmVEResource, "prileno.vVEResources.template.ico")
         End If
         If m_imgProcessStarted Is Nothing Then
-            Using stmIcon As IO.Stream = asmVEResource.GetManifestResourceStream("prileno.vVEResources.processstarted.ico"), icoLoad As New Icon(stmIcon)
-                m_imgProcessStarted = icoLoad.ToBitmap()
-            End Using
+            m_imgProcessStarted = prileno.vVE.Controls.CommonUIFunctions.LoadIconBitmap(asmVEResource, "prileno.vVEResources.processstarted.ico")
         End If
 
         With Me
