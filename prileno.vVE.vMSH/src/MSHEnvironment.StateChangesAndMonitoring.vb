@@ -129,8 +129,8 @@ Partial Public Class MSHEnvironment
             Command = My.Resources.PSSC_Reboot_VM_ByID_Asynchron.Replace("{0}", VMObject.Identifier)
         ElseIf Not String.IsNullOrEmpty(VMObject.Name) Then
             strVMIdentifierTemp = VMObject.Name
-            strVMQuery = String.Format(My.Resources.PSSC_Get_VM_ByName, VMObject.Name)
-            Command = My.Resources.PSSC_Reboot_VM_ByName_Asynchron.Replace("{0}", VMObject.Name)
+            strVMQuery = String.Format(My.Resources.PSSC_Get_VM_ByName, CodeGeneration.EscapeSingleQuotedStringContent(VMObject.Name))
+            Command = My.Resources.PSSC_Reboot_VM_ByName_Asynchron.Replace("{0}", CodeGeneration.EscapeSingleQuotedStringContent(VMObject.Name))
         Else
             Return VEFunctionsResult.vecFunctionFailed
         End If

@@ -36,7 +36,7 @@ Partial Public Class MSHEnvironment
                 msg = String.Format(My.Resources.PSSC_Get_VM_ByID, VMObject.Identifier)
             Case Not String.IsNullOrEmpty(VMObject.Name)
                 vmKey = VMObject.Name
-                msg = String.Format(My.Resources.PSSC_Get_VM_ByName, VMObject.Name)
+                msg = String.Format(My.Resources.PSSC_Get_VM_ByName, CodeGeneration.EscapeSingleQuotedStringContent(VMObject.Name))
             Case Else
                 Return VEFunctionsResult.Error_ObjectNotFound
         End Select

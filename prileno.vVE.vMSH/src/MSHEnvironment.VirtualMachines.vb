@@ -393,9 +393,9 @@ Partial Public Class MSHEnvironment
             Dim Commandstring As String
 
             If AllProperties = True Then
-                Commandstring = String.Format(My.Resources.PSSC_Get_VM_ByName_Select, VMName, c_VmPropertyNamesExtended)
+                Commandstring = String.Format(My.Resources.PSSC_Get_VM_ByName_Select, CodeGeneration.EscapeSingleQuotedStringContent(VMName), c_VmPropertyNamesExtended)
             Else
-                Commandstring = String.Format(My.Resources.PSSC_Get_VM_ByName_Select, VMName, c_VmPropertyNamesBase)
+                Commandstring = String.Format(My.Resources.PSSC_Get_VM_ByName_Select, CodeGeneration.EscapeSingleQuotedStringContent(VMName), c_VmPropertyNamesBase)
             End If
 
             Try
@@ -420,9 +420,9 @@ Partial Public Class MSHEnvironment
 
             '---------
             If AllProperties = True Then
-                Commandstring = String.Format(My.Resources.PSSC_Get_Template_ByName_Select, VMName, c_VMTemplatePropertyNamesExtended)
+                Commandstring = String.Format(My.Resources.PSSC_Get_Template_ByName_Select, CodeGeneration.EscapeSingleQuotedStringContent(VMName), c_VMTemplatePropertyNamesExtended)
             Else
-                Commandstring = String.Format(My.Resources.PSSC_Get_Template_ByName_Select, VMName, c_VMTemplatePropertyNamesBase)
+                Commandstring = String.Format(My.Resources.PSSC_Get_Template_ByName_Select, CodeGeneration.EscapeSingleQuotedStringContent(VMName), c_VMTemplatePropertyNamesBase)
             End If
 
             Try

@@ -144,21 +144,21 @@ Public Class MSHEnvironmentTests
         Dim sources As New PropertiesToCommit(VirtualEnvironmentType.MSH)
         sources.VirtualMachineItem = New VEStructureItem("db01", VMNamed(connector, "db01").Identifier, VEStructureTypes.VirtualMachine)
         sources.Host = New VEStructureItem(hv01.Name, hv01.HostIdentifier, VEStructureTypes.VMHost)
-        sources.VMName = "db02"
+        sources.VMName = "db'02"
         sources.SCVMMFilePath = "C:\VMs"
         Dim taskIdentifier As String = Nothing
 
         Assert.Equal(CloneCreateResults.Complete, connector.CloneVM(sources, taskIdentifier))
         Threading.Thread.Sleep(1500)
         Assert.Equal(TaskStatus.Success, connector.GetTaskStatus(taskIdentifier, Nothing, VEStructureTypes.VirtualMachine).State)
-        Assert.Equal("HV01", VMNamed(connector, "db02").VMHost.Name)
+        Assert.Equal("HV01", VMNamed(connector, "db'02").VMHost.Name)
 
         ' a running VM is stopped first, then removed; a VM known by its name alone is found by it
         Assert.True(connector.DeleteVM(VMNamed(connector, "web01")))
-        Assert.True(connector.DeleteVM(New VirtualMachine("db02")))
+        Assert.True(connector.DeleteVM(New VirtualMachine("db'02")))
         Threading.Thread.Sleep(1500)
         Assert.Null(connector.GetVirtualMachineOrTemplateByName("web01", False))
-        Assert.Null(connector.GetVirtualMachineOrTemplateByName("db02", False))
+        Assert.Null(connector.GetVirtualMachineOrTemplateByName("db'02", False))
     End Sub
 
     <Fact>
