@@ -150,9 +150,10 @@ Partial Public Class MSHEnvironment
 
 #End Region
     Public Overloads Sub WaitForCopyJob(ByVal strJobID As String, ByVal clsResult As CopyResult)
-        Dim jobFinished As Boolean
-        ' Polls the job once per second. Only three things end the loop: no TaskItemComplete
-        ' comes back, the state is Failed, or the state is Completed. Any other state keeps
+        ' Without a job identifier there is nothing to wait for, and clsResult keeps what CloneVM set.
+        Dim jobFinished As Boolean = String.IsNullOrEmpty(strJobID)
+        ' Polls the job once per second. The loop ends when no TaskItemComplete comes back, or
+        ' the job has failed, was canceled, has expired or has completed. Any other state keeps
         ' waiting, with no limit on the number of rounds.
         While Not jobFinished
             Dim SCVMMJob As TaskItemComplete = TryCast(GetTaskStatus(strJobID, Nothing, VEStructureTypes.Unknown), TaskItemComplete)
@@ -162,7 +163,7 @@ Partial Public Class MSHEnvironment
                 jobFinished = True
             Else
                 Select Case SCVMMJob.State
-                    Case TaskStatus.Failed
+                    Case TaskStatus.Failed, TaskStatus.Cancelled, TaskStatus.TaskNotFound
                         clsResult.ErrorDescription = SCVMMJob.ErrorMessage
                         jobFinished = True
                         clsResult.Result = CloneCreateResults.Clone_Unknown_Failure

@@ -103,11 +103,28 @@ Public Class MSHEnvironmentTests
             Assert.Equal(TaskStatus.Running, connector.GetTaskStatus(taskIdentifier, Nothing, VEStructureTypes.VirtualMachine).State)
             Assert.Equal(VEFunctionsResult.Executed, connector.CancelTask(taskIdentifier, Nothing))
             Assert.Equal(TaskStatus.Cancelled, connector.GetTaskStatus(taskIdentifier, Nothing, VEStructureTypes.VirtualMachine).State)
+            ' a synchronous copy waiting on the canceled job ends with a failure
+            Dim copy As New CopyResult With {.Result = CloneCreateResults.Complete}
+            Dim waiter As New Threading.Thread(Sub() connector.WaitForCopyJob(taskIdentifier, copy)) With {.IsBackground = True}
+            waiter.Start()
+            Assert.True(waiter.Join(10000))
+            Assert.Equal(CloneCreateResults.Clone_Unknown_Failure, copy.Result)
             Assert.Equal(PowerState.PowerOn, VMNamed(connector, "web01").PowerStatus)
         Finally
             ScvmmServer.JobSeconds = 1
             RemoveHandler VEConnector.CloneVMTaskIdentifier, handler
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub ASynchronousTemplateCopyThatStartsNoJobReturnsItsError()
+        Dim connector As MSHEnvironment = Connect()
+        Dim template As VirtualMachine = connector.GetTemplates().Values.Single()
+        Dim copy As CopyResult = Nothing
+        Dim worker As New Threading.Thread(Sub() copy = connector.CopyVMTemplate("W2019-Copy", "copy", template.Identifier, False)) With {.IsBackground = True}
+        worker.Start()
+        Assert.True(worker.Join(10000))
+        Assert.Equal(CloneCreateResults.ErrorOccurred, copy.Result)
     End Sub
 
     <Fact>
