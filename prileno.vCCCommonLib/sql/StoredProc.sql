@@ -333,10 +333,10 @@ CREATE OR REPLACE PROCEDURE vConsoleSelectAllSecurityGroups()
     ORDER BY g.GroupId, u.UserId
 GO
 
-CREATE OR REPLACE PROCEDURE vConsoleSelectSecurityGroupAssignmentsForItem(DataId INT)
+CREATE OR REPLACE PROCEDURE vConsoleSelectSecurityGroupAssignmentsForItem(DataId INT, ObjectType INT, ExternalId VARCHAR(100))
     SELECT s.GroupId, g.Groupname, s.SecurityIdent
     FROM vConsoleSecurityIdents s LEFT JOIN vConsoleSecurityGroups g ON g.GroupId = s.GroupId
-    WHERE s.DataId = DataId ORDER BY s.GroupId
+    WHERE s.DataId = DataId AND s.ObjectType = ObjectType AND s.ExternalId = ExternalId ORDER BY s.GroupId
 GO
 
 CREATE OR REPLACE PROCEDURE vConsoleSelectSecurityGroupAssignmentsForAllItems()

@@ -123,6 +123,7 @@ namespace prileno.vCCDatabase.Tests
             SecurityDb.DeleteSecurityGroup(empty.GroupId);
             SecurityCacheProvider.DataProvider.ClearCache();
             Assert.Single(SecurityDb.GetSecurityAssignmentsForItem(item.Id, ItemType));
+            Assert.Empty(SecurityDb.GetSecurityAssignmentsForItem(item.Id, ObjectTypes.vRDConnection));
             Assert.Null(SecurityDb.GetAllSecurityGroups().Find(g => g.GroupId == empty.GroupId));
             Assert.Empty(SecurityDb.GetAllAssignedGroupsForUsername("DOMAIN\\alice"));
         }

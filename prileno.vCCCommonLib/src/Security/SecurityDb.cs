@@ -247,9 +247,9 @@ namespace prileno.vCCCommonLib.Security
 				int actGroupId = -1;
 				SecurityGroupAssignments actSecurityAssignment = null;
 				oDbProvider.SetCommand("vConsoleSelectSecurityGroupAssignmentsForItem");
-				// Only DataId is sent, so objectType and externalId do not filter the query; they
-				// only key the cache entry.
 				oDbProvider.AddParameter("@DataId", DbType.Int32, 4, itemId);
+				oDbProvider.AddParameter("@ObjectType", DbType.Int32, 4, (int)objectType);
+				oDbProvider.AddParameter("@ExternalId", DbType.String, 100, externalId);
 
 				oDbProvider.ExecuteReader();
 				while (oDbProvider.ReadNextRow())
