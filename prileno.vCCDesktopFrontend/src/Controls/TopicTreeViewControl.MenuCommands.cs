@@ -366,7 +366,7 @@ namespace prileno.vCCDesktopFrontend.Controls
         /// </summary>
 		private void unlockToolStripMenuItem_Click(object sender, EventArgs e)
 		{
-			LockItem_MenuClick(LockAction.Lock);
+			LockItem_MenuClick(LockAction.Unlock);
 		}
 
         /// <summary>
@@ -374,7 +374,7 @@ namespace prileno.vCCDesktopFrontend.Controls
         /// </summary>
 		private void lockToolStripMenuItem_Click(object sender, EventArgs e)
 		{
-            LockItem_MenuClick(LockAction.Unlock);
+            LockItem_MenuClick(LockAction.Lock);
 		}
 
         /// <summary>
