@@ -328,6 +328,19 @@ namespace prileno.vCCDatabase.Tests
                 ResourceManager strings = new ResourceManager("prileno.vCCDesktopFrontend.Properties.Resources", typeof(DialogSecurityGroups).Assembly);
                 Assert.Equal(new[] { strings.GetString("DialogSecurityGroups_GroupNameAlreadyExists") }, Answer(() => click(desktop, "buttonItemSecurityGroups"), addGroup));
                 Assert.Single(SecurityDb.GetAllSecurityGroups(), g => g.Groupname == group);
+                // a new group left unnamed (Esc) gets a member, then its name: the member is stored with it
+                Answer<DialogSecurityGroups>(() => click(desktop, "buttonItemSecurityGroups"), dialog =>
+                {
+                    click(dialog, "buttonItemAddSecurityGroup");
+                    typeof(Control).GetMethod("OnKeyDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(Descendants(dialog).OfType<TextBox>().Single(box => box.Focused), new object[] { new KeyEventArgs(Keys.Escape) });
+                    Answer<prileno.vCCCommonLib.Dialogs.DialogLocalAccountInfo>(() => click(dialog, "buttonItemUsername"), account => { Descendants(account).OfType<TextBox>().Single().Text = "dave"; account.DialogResult = DialogResult.OK; });
+                    dialog.Controls.Find("advTree1", true).OfType<DevComponents.AdvTree.AdvTree>().Single().SelectedNode.BeginEdit(0);
+                    TextBox editor = Descendants(dialog).OfType<TextBox>().Single(box => box.Focused);
+                    editor.Text = group + "2";
+                    editor.Parent.Focus();
+                    Application.DoEvents();
+                });
+                Assert.Equal("dave", SecurityDb.GetAllSecurityGroups().Single(g => g.Groupname == group + "2").GroupUsers.Single().Username);
 
                 Assert.True(item(desktop, "buttonItemSecurityLog").Enabled);
                 Answer<DialogLogs>(() => click(desktop, "buttonItemSecurityLog"), dialog => Assert.Contains(user, Column(dialog, "Username")));

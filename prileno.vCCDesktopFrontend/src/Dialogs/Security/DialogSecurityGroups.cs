@@ -186,6 +186,12 @@ namespace prileno.vCCDesktopFrontend.Dialogs.Security
             if (group.GroupId == -100)
             {
               group.GroupId = SecurityDb.AddSecurityGroup(group);
+              // Members added while the group was unsaved are stored under its new id.
+              foreach (DevComponents.AdvTree.Node userNode in this.advTree1.SelectedNode.Nodes)
+              {
+                ((SecurityGroupUser)userNode.Tag).GroupId = group.GroupId;
+                SecurityDb.AddSecurityGroupUser((SecurityGroupUser)userNode.Tag);
+              }
             }
             else
             {
@@ -352,10 +358,11 @@ namespace prileno.vCCDesktopFrontend.Dialogs.Security
       parentNode.Nodes.Add(userNode);
 
       // add user to the database (usually used for additions after creating the tree)
-      if (addToDatabase)
+      if (addToDatabase && user.GroupId != -100)
       {
         // The node is added before the database write. LoadData passes false because those members
-        // already come from the database.
+        // already come from the database. Members of an unsaved group (-100) are written when
+        // the group is stored.
         SecurityDb.AddSecurityGroupUser(user);
       }
 
