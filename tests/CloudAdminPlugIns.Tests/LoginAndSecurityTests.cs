@@ -1,13 +1,16 @@
 using System;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using CloudAdminAPI.Security;
 using CloudAdminCommon.Access;
 using CloudAdminCommon.DataObjects;
+using CloudAdminCommon.Dialogs.BrowseAD;
 using CloudAdminCommon.Helper;
 using CloudAdminConsole.Helper;
 using CloudAdminUI.Dialogs;
 using DevComponents.AdvTree;
+using DevComponents.DotNetBar;
 using Xunit;
 
 namespace CloudAdminPlugIns.Tests
@@ -65,6 +68,23 @@ namespace CloudAdminPlugIns.Tests
                 tree.SelectedNode = opsNode;
                 TestEnvironment.CloseModals(() => TestEnvironment.Click(dialog, "buttonXRemove"), DialogResult.Yes);
                 Assert.Equal("Administrators", DataAccessor.SecurityGroupGetAll().Single().Groupname);
+
+                // A new group left unnamed (Esc) gets a member, then its name: the member is stored with it.
+                MethodInfo click = typeof(DevComponents.DotNetBar.BaseItem).GetMethod("RaiseClick", BindingFlags.Instance | BindingFlags.NonPublic);
+                MethodInfo keyDown = typeof(Control).GetMethod("OnKeyDown", BindingFlags.Instance | BindingFlags.NonPublic);
+                click.Invoke(TestEnvironment.Field<ButtonItem>(dialog, "buttonItemAddSecurityGroup"), null);
+                keyDown.Invoke(tree.Controls[0].Controls.OfType<TextBox>().Single(), new object[] { new KeyEventArgs(Keys.Escape) });
+                using (var timer = new Timer { Interval = 300 })
+                {
+                    timer.Tick += (s, e) => Application.OpenForms.OfType<DialogLocalAccountInfo>().ToList().ForEach(d => { d.Username = "dave"; d.DialogResult = DialogResult.OK; });
+                    timer.Start();
+                    click.Invoke(TestEnvironment.Field<ButtonItem>(dialog, "buttonItemUsername"), null);
+                }
+                tree.SelectedNode.BeginEdit(0);
+                TextBox editor = tree.Controls[0].Controls.OfType<TextBox>().Single();
+                editor.Text = "Support";
+                keyDown.Invoke(editor, new object[] { new KeyEventArgs(Keys.Enter) });
+                Assert.Equal("dave", DataAccessor.SecurityGroupGetAll().Single(g => g.Groupname == "Support").GroupUsers.Single().Username);
             }
         }
 

@@ -143,6 +143,16 @@ namespace CloudAdminUI.Dialogs
                         }
                         DataAccessor.SecurityGroupSet(group);
 
+                        // Members added while the group had no id yet are stored under its new id.
+                        if (isNewGroup)
+                        {
+                            foreach (Node userNode in advTree1.SelectedNode.Nodes)
+                            {
+                                ((SecurityGroupUsers)userNode.Tag).GroupId = group.GroupId;
+                                DataAccessor.SecurityGroupUsersAdd((SecurityGroupUsers)userNode.Tag);
+                            }
+                        }
+
                         // In case that this group is a "copy", we will copy all items for this group, too
                         if (isNewGroup && !m_CopySecurityGroupId.Equals(Guid.Empty))
                         {
