@@ -41,6 +41,20 @@ namespace CloudAdminPlugIns.Tests
                 Assert.Null(ConfigDataAccessor.License);
                 Assert.Equal("carol", ProfileAccessor.Profile.LastLoginUsername);
                 Assert.Equal(1, ProfileAccessor.Profile.LastLoginType);
+
+                // A login that throws (here on a broken configuration file) says why.
+                string config = System.IO.Path.GetTempFileName();
+                System.IO.File.WriteAllText(config, "<Configuration><Instance>");
+                prileno.vCCCommonLib.Configuration.GetXmlConfiguration.CustomizedConfigurationFile = config;
+                try
+                {
+                    Assert.Single(TestEnvironment.CloseModals(() => TestEnvironment.Click(dialog, "buttonXLogin")));
+                }
+                finally
+                {
+                    prileno.vCCCommonLib.Configuration.GetXmlConfiguration.CustomizedConfigurationFile = string.Empty;
+                }
+                Assert.Equal(DialogResult.None, dialog.DialogResult);
             }
         }
 

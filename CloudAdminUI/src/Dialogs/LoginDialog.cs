@@ -652,7 +652,7 @@ namespace CloudAdminUI.Dialogs
                     this.checkBoxIntegrated.Checked, this.comboBoxExLoginType.SelectedIndex,
                     (DsDomainTrust)this.comboBoxExDomain.SelectedItem, this.m_DomainList, checkBoxChangePassword.Checked);
             }
-            catch(Exception)
+            catch(Exception ex)
             {
                 this.DialogResult = DialogResult.None;
 
@@ -674,6 +674,11 @@ namespace CloudAdminUI.Dialogs
                         buttonXLogin_Click(null, null);
                     }
                 }                
+                else
+                {
+                    // Otherwise the dialog stays open and says why the login failed.
+                    TaskDialog.Show(new TaskDialogInfo(ProgramName.Fullname, eTaskDialogIcon.Exclamation, Resources.Login_Failed_Header, ex.Message, eTaskDialogButton.Ok));
+                }
             }
             finally
             {
