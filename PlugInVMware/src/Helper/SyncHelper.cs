@@ -314,15 +314,15 @@ namespace PlugInVMware.Helper
          // the host therefore changes no stored items.
          sOptions.SyncExternalId = true;
          // The transaction covers both the structural sync and the host tagging below. Either both
-         // are committed or, when tagging throws, the transaction is ended with false.
+         // are committed or, when either throws, the transaction is ended with false.
          DataAccessor.StartTransaction();
-         // SyncSubObjects fills this by item id. The Hyper-V tagging later reads the values as
-         // "console|host".
-         Dictionary<Guid, string> specialParams = new Dictionary<Guid, string>();
-         CommonSyncHelper.SyncSubObjects(owner, folderParams, sourceFolders, sOptions, SyncColumns.GetVMSyncColumns(), ref specialParams);
-
          try
          {
+            // SyncSubObjects fills this by item id. The Hyper-V tagging later reads the values as
+            // "console|host".
+            Dictionary<Guid, string> specialParams = new Dictionary<Guid, string>();
+            CommonSyncHelper.SyncSubObjects(owner, folderParams, sourceFolders, sOptions, SyncColumns.GetVMSyncColumns(), ref specialParams);
+
             if (props is PlugInVMware.DataObjects.EsxSyncProperties)
             {
                // The sync folder is passed as both source and starting parent, so every entry
