@@ -955,7 +955,7 @@ namespace PlugInSync.Helper
                             dp = GetDirProvider.GetProvider(adProviderString);
                         }
 
-                        Int32 foundOUs = dp.SearchDirObject("(|(objectClass=organizationalUnit)(objectClass=Container)(objectClass=builtInDomain))", props.OU, DirSearchType.SubTree, new string[] { "Name", "objectGuid", "Description", "objectClass" }, true);
+                        Int32 foundOUs = dp.SearchDirObject("(|(objectClass=organizationalUnit)(objectClass=Container)(objectClass=builtInDomain))", props.OU, DirSearchType.OneLevel, new string[] { "Name", "objectGuid", "Description", "objectClass" }, true);
                         if (foundOUs > 0)
                         {
                             do
