@@ -103,11 +103,28 @@ Public Class MSHEnvironmentTests
             Assert.Equal(TaskStatus.Running, connector.GetTaskStatus(taskIdentifier, Nothing, VEStructureTypes.VirtualMachine).State)
             Assert.Equal(VEFunctionsResult.Executed, connector.CancelTask(taskIdentifier, Nothing))
             Assert.Equal(TaskStatus.Cancelled, connector.GetTaskStatus(taskIdentifier, Nothing, VEStructureTypes.VirtualMachine).State)
+            ' a synchronous copy waiting on the canceled job ends with a failure
+            Dim copy As New CopyResult With {.Result = CloneCreateResults.Complete}
+            Dim waiter As New Threading.Thread(Sub() connector.WaitForCopyJob(taskIdentifier, copy)) With {.IsBackground = True}
+            waiter.Start()
+            Assert.True(waiter.Join(10000))
+            Assert.Equal(CloneCreateResults.Clone_Unknown_Failure, copy.Result)
             Assert.Equal(PowerState.PowerOn, VMNamed(connector, "web01").PowerStatus)
         Finally
             ScvmmServer.JobSeconds = 1
             RemoveHandler VEConnector.CloneVMTaskIdentifier, handler
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub ASynchronousTemplateCopyThatStartsNoJobReturnsItsError()
+        Dim connector As MSHEnvironment = Connect()
+        Dim template As VirtualMachine = connector.GetTemplates().Values.Single()
+        Dim copy As CopyResult = Nothing
+        Dim worker As New Threading.Thread(Sub() copy = connector.CopyVMTemplate("W2019-Copy", "copy", template.Identifier, False)) With {.IsBackground = True}
+        worker.Start()
+        Assert.True(worker.Join(10000))
+        Assert.Equal(CloneCreateResults.ErrorOccurred, copy.Result)
     End Sub
 
     <Fact>
@@ -144,21 +161,21 @@ Public Class MSHEnvironmentTests
         Dim sources As New PropertiesToCommit(VirtualEnvironmentType.MSH)
         sources.VirtualMachineItem = New VEStructureItem("db01", VMNamed(connector, "db01").Identifier, VEStructureTypes.VirtualMachine)
         sources.Host = New VEStructureItem(hv01.Name, hv01.HostIdentifier, VEStructureTypes.VMHost)
-        sources.VMName = "db02"
+        sources.VMName = "db'02"
         sources.SCVMMFilePath = "C:\VMs"
         Dim taskIdentifier As String = Nothing
 
         Assert.Equal(CloneCreateResults.Complete, connector.CloneVM(sources, taskIdentifier))
         Threading.Thread.Sleep(1500)
         Assert.Equal(TaskStatus.Success, connector.GetTaskStatus(taskIdentifier, Nothing, VEStructureTypes.VirtualMachine).State)
-        Assert.Equal("HV01", VMNamed(connector, "db02").VMHost.Name)
+        Assert.Equal("HV01", VMNamed(connector, "db'02").VMHost.Name)
 
         ' a running VM is stopped first, then removed; a VM known by its name alone is found by it
         Assert.True(connector.DeleteVM(VMNamed(connector, "web01")))
-        Assert.True(connector.DeleteVM(New VirtualMachine("db02")))
+        Assert.True(connector.DeleteVM(New VirtualMachine("db'02")))
         Threading.Thread.Sleep(1500)
         Assert.Null(connector.GetVirtualMachineOrTemplateByName("web01", False))
-        Assert.Null(connector.GetVirtualMachineOrTemplateByName("db02", False))
+        Assert.Null(connector.GetVirtualMachineOrTemplateByName("db'02", False))
     End Sub
 
     <Fact>
